@@ -1,0 +1,754 @@
+Imports System.Web
+Imports System.Web.Script.Serialization
+Imports System.Collections.Generic
+Imports System.Security.Cryptography.X509Certificates
+Imports System.Net.Security
+Imports System.Threading
+Namespace API_GARRITO
+''' <summary>
+''' Each operation here is a pair. The function calls the service, raises its DidFinish event and
+''' returns the typed response. The _async sub starts a new thread that calls the function and
+''' throws away the return value, so for _async callers the event is the only way to get the result.
+''' Every argument is a string that is added to the URL path or query exactly as given, with no
+''' encoding here, so callers must pass values that are already fit for a URL.
+''' </summary>
+Public Class fileActions
+
+   ''' <summary>
+   ''' This event is raised on whichever thread ran removeFile. For removeFile_async that is a
+   ''' worker thread, so a Windows Forms handler must marshal to the UI thread (for example with
+   ''' Control.Invoke) before it touches controls.
+   ''' </summary>
+   Public Event removeFileDidFinish(ByVal value As basicResponse)
+   ''' <summary>
+   ''' All ids go in one request, for example "12,15,40". When the reply is empty the event receives
+   ''' Nothing, but the caller receives a new basicResponse. Event handlers must therefore check for
+   ''' Nothing, while synchronous callers always get an object.
+   ''' </summary>
+   Public Function removeFile(ByVal token As String, ByVal deviceID As String, ByVal fileIdsSeparatedByComma As String, ByVal locale As String, ByVal companyId As String, Optional ByVal largeRequest As Boolean = False) As basicResponse
+       ' http.baseURL is joined directly to "fileActions/...", so it must end with "/". For
+       ' example, token "abc" and ids "1,2" produce
+       ' ".../fileActions/removeFile/?token=abc&deviceID=...&fileIdsSeparatedByComma=1,2&locale=...&companyId=...".
+       Dim temp As String = http.callRESTfunction(http.baseURL & "fileActions/removeFile/?token=" & token & "&deviceID=" & deviceID & "&fileIdsSeparatedByComma=" & fileIdsSeparatedByComma & "&locale=" & locale & "&companyId=" & companyId & "", "POST", "", Nothing, True, 0, largeRequest)
+       ' In VB a Nothing string compares equal to "", so a Nothing reply also takes this branch
+       ' and is not parsed.
+       If temp = "" Then
+           RaiseEvent removeFileDidFinish(Nothing)
+           Return New basicResponse
+       End If
+       ' A new serializer is created for each call, so concurrent _async threads share no
+       ' serializer state. The raised MaxJsonLength lets long replies through instead of failing
+       ' on the default length limit.
+       Dim ser As New JavaScriptSerializer With {.MaxJsonLength = 2147483644}
+       ' The reply must be a JSON object at the top level. A JSON array deserializes to Object(),
+       ' and the implicit conversion to Dictionary then throws InvalidCastException. That
+       ' conversion compiles only because of late binding (Option Strict Off). Nothing in this
+       ' method catches exceptions from the call or from parsing.
+       Dim dictionary As Dictionary(Of String, Object) = ser.DeserializeObject(temp)
+       ' The type passed here must match both the event parameter and the return type, because the
+       ' same value goes to both.
+       Dim result = http.deserializeDictionary(GetType(basicResponse), dictionary)
+       ' The event is raised before Return, so every handler finishes before a synchronous caller
+       ' gets the result.
+       RaiseEvent removeFileDidFinish(result)
+       Return result
+   End Function
+    ''' <summary>
+    ''' This returns at once. The caller gets no handle to the thread and no completion signal other
+    ''' than removeFileDidFinish.
+    ''' </summary>
+    Public Sub removeFile_async(ByVal token As String, ByVal deviceID As String, ByVal fileIdsSeparatedByComma As String, ByVal locale As String, ByVal companyId As String, Optional ByVal largeRequest As Boolean = False)
+    ' Each call starts its own thread. Several _async calls run at the same time, and their
+    ' DidFinish events can arrive in any order. The thread is a foreground thread (IsBackground
+    ' defaults to False), so a request still in flight keeps the process alive after the main form
+    ' closes.
+    Dim rmt1 As New System.Threading.Thread(Sub() removeFile(token, deviceID, fileIdsSeparatedByComma, locale, companyId))
+    rmt1.Start()
+    End Sub
+   Public Event removeFileDefinitiveDidFinish(ByVal value As basicResponse)
+   ''' <summary>
+   ''' This has the same shape and arguments as removeFile but calls the removeFileDefinitive
+   ''' endpoint. Its completion is reported only through removeFileDefinitiveDidFinish, never
+   ''' through removeFileDidFinish.
+   ''' </summary>
+   Public Function removeFileDefinitive(ByVal token As String, ByVal deviceID As String, ByVal fileIdsSeparatedByComma As String, ByVal locale As String, ByVal companyId As String, Optional ByVal largeRequest As Boolean = False) As basicResponse
+       Dim temp As String = http.callRESTfunction(http.baseURL & "fileActions/removeFileDefinitive/?token=" & token & "&deviceID=" & deviceID & "&fileIdsSeparatedByComma=" & fileIdsSeparatedByComma & "&locale=" & locale & "&companyId=" & companyId & "", "POST", "", Nothing, True, 0, largeRequest)
+       If temp = "" Then
+           RaiseEvent removeFileDefinitiveDidFinish(Nothing)
+           Return New basicResponse
+       End If
+       Dim ser As New JavaScriptSerializer With {.MaxJsonLength = 2147483644}
+       Dim dictionary As Dictionary(Of String, Object) = ser.DeserializeObject(temp)
+       Dim result = http.deserializeDictionary(GetType(basicResponse), dictionary)
+       RaiseEvent removeFileDefinitiveDidFinish(result)
+       Return result
+   End Function
+    Public Sub removeFileDefinitive_async(ByVal token As String, ByVal deviceID As String, ByVal fileIdsSeparatedByComma As String, ByVal locale As String, ByVal companyId As String, Optional ByVal largeRequest As Boolean = False)
+    ' The lambda captures the parameters by value at call time. Changing the caller's variables
+    ' after this call has no effect on the request.
+    Dim rmt1 As New System.Threading.Thread(Sub() removeFileDefinitive(token, deviceID, fileIdsSeparatedByComma, locale, companyId))
+    rmt1.Start()
+    End Sub
+   Public Event restoreFileDidFinish(ByVal value As basicResponse)
+   ''' <summary>
+   ''' Unlike removeFile, this takes no companyId, and the query carries only token, deviceID, ids
+   ''' and locale.
+   ''' </summary>
+   Public Function restoreFile(ByVal token As String, ByVal deviceID As String, ByVal fileIdsSeparatedByComma As String, ByVal locale As String, Optional ByVal largeRequest As Boolean = False) As basicResponse
+       Dim temp As String = http.callRESTfunction(http.baseURL & "fileActions/restoreFile/?token=" & token & "&deviceID=" & deviceID & "&fileIdsSeparatedByComma=" & fileIdsSeparatedByComma & "&locale=" & locale & "", "POST", "", Nothing, True, 0, largeRequest)
+       If temp = "" Then
+           RaiseEvent restoreFileDidFinish(Nothing)
+           Return New basicResponse
+       End If
+       Dim ser As New JavaScriptSerializer With {.MaxJsonLength = 2147483644}
+       Dim dictionary As Dictionary(Of String, Object) = ser.DeserializeObject(temp)
+       Dim result = http.deserializeDictionary(GetType(basicResponse), dictionary)
+       RaiseEvent restoreFileDidFinish(result)
+       Return result
+   End Function
+    Public Sub restoreFile_async(ByVal token As String, ByVal deviceID As String, ByVal fileIdsSeparatedByComma As String, ByVal locale As String, Optional ByVal largeRequest As Boolean = False)
+    ' The arguments are positional. If restoreFile's parameter list is reordered, this call must
+    ' be updated to match or it will send values under the wrong names.
+    Dim rmt1 As New System.Threading.Thread(Sub() restoreFile(token, deviceID, fileIdsSeparatedByComma, locale))
+    rmt1.Start()
+    End Sub
+   Public Event restoreVersionOfDocumentDidFinish(ByVal value As versionsMetadataListResponse)
+   ''' <summary>
+   ''' Here fileId comes before token, which is not the order most methods in this class use.
+   ''' Callers and the _async wrapper depend on this order.
+   ''' </summary>
+   Public Function restoreVersionOfDocument(ByVal fileId As String, ByVal token As String, ByVal deviceId As String, ByVal locale As String, ByVal companyId As String, Optional ByVal largeRequest As Boolean = False) As versionsMetadataListResponse
+       ' fileId is a path segment, so a value containing "/" would change the route. This endpoint
+       ' is called with GET, and its query name is "deviceId" in lower case. Each endpoint's exact
+       ' spelling (deviceID or deviceId) must be kept as it is.
+       Dim temp As String = http.callRESTfunction(http.baseURL & "fileActions/restoreVersionOfDocument/" & fileId & "/?token=" & token & "&deviceId=" & deviceId & "&locale=" & locale & "&companyId=" & companyId & "", "GET", "", Nothing, True, 0, largeRequest)
+       If temp = "" Then
+           RaiseEvent restoreVersionOfDocumentDidFinish(Nothing)
+           Return New versionsMetadataListResponse
+       End If
+       Dim ser As New JavaScriptSerializer With {.MaxJsonLength = 2147483644}
+       Dim dictionary As Dictionary(Of String, Object) = ser.DeserializeObject(temp)
+       Dim result = http.deserializeDictionary(GetType(versionsMetadataListResponse), dictionary)
+       RaiseEvent restoreVersionOfDocumentDidFinish(result)
+       Return result
+   End Function
+    Public Sub restoreVersionOfDocument_async(ByVal fileId As String, ByVal token As String, ByVal deviceId As String, ByVal locale As String, ByVal companyId As String, Optional ByVal largeRequest As Boolean = False)
+    Dim rmt1 As New System.Threading.Thread(Sub() restoreVersionOfDocument(fileId, token, deviceId, locale, companyId))
+    rmt1.Start()
+    End Sub
+   Public Event removePublicLinksDidFinish(ByVal value As basicResponse)
+   ''' <summary>
+   ''' This takes public link ids, not file ids, for example "7,9".
+   ''' </summary>
+   Public Function removePublicLinks(ByVal token As String, ByVal deviceID As String, ByVal linkIdsSeparatedByComma As String, ByVal locale As String, Optional ByVal largeRequest As Boolean = False) As basicResponse
+       ' The endpoint path is "removeLinks", which differs from the method name.
+       Dim temp As String = http.callRESTfunction(http.baseURL & "fileActions/removeLinks/?token=" & token & "&deviceID=" & deviceID & "&linkIdsSeparatedByComma=" & linkIdsSeparatedByComma & "&locale=" & locale & "", "POST", "", Nothing, True, 0, largeRequest)
+       If temp = "" Then
+           RaiseEvent removePublicLinksDidFinish(Nothing)
+           Return New basicResponse
+       End If
+       Dim ser As New JavaScriptSerializer With {.MaxJsonLength = 2147483644}
+       Dim dictionary As Dictionary(Of String, Object) = ser.DeserializeObject(temp)
+       Dim result = http.deserializeDictionary(GetType(basicResponse), dictionary)
+       RaiseEvent removePublicLinksDidFinish(result)
+       Return result
+   End Function
+    Public Sub removePublicLinks_async(ByVal token As String, ByVal deviceID As String, ByVal linkIdsSeparatedByComma As String, ByVal locale As String, Optional ByVal largeRequest As Boolean = False)
+    Dim rmt1 As New System.Threading.Thread(Sub() removePublicLinks(token, deviceID, linkIdsSeparatedByComma, locale))
+    rmt1.Start()
+    End Sub
+   Public Event addPublicLinkDidFinish(ByVal value As publicLinkResponse)
+   ''' <summary>
+   ''' password, expiryDateInUTC and message go into the query string as given. No date format check
+   ''' or escaping happens here, so a message with spaces or "&amp;" must be encoded by the caller.
+   ''' </summary>
+   Public Function addPublicLink(ByVal token As String, ByVal deviceID As String, ByVal fileIdsSeparatedByComma As String, ByVal password As String, ByVal expiryDateInUTC As String, ByVal message As String, ByVal fromUserId As String, ByVal fromCompanyId As String, ByVal locale As String, Optional ByVal largeRequest As Boolean = False) As publicLinkResponse
+       ' The same "publicLink" path is used with POST here, and with GET plus a link id in
+       ' getPublicLink.
+       Dim temp As String = http.callRESTfunction(http.baseURL & "fileActions/publicLink/?token=" & token & "&deviceID=" & deviceID & "&fileIdsSeparatedByComma=" & fileIdsSeparatedByComma & "&password=" & password & "&expiryDateInUTC=" & expiryDateInUTC & "&message=" & message & "&fromUserId=" & fromUserId & "&fromCompanyId=" & fromCompanyId & "&locale=" & locale & "", "POST", "", Nothing, True, 0, largeRequest)
+       If temp = "" Then
+           RaiseEvent addPublicLinkDidFinish(Nothing)
+           Return New publicLinkResponse
+       End If
+       Dim ser As New JavaScriptSerializer With {.MaxJsonLength = 2147483644}
+       Dim dictionary As Dictionary(Of String, Object) = ser.DeserializeObject(temp)
+       Dim result = http.deserializeDictionary(GetType(publicLinkResponse), dictionary)
+       RaiseEvent addPublicLinkDidFinish(result)
+       Return result
+   End Function
+    Public Sub addPublicLink_async(ByVal token As String, ByVal deviceID As String, ByVal fileIdsSeparatedByComma As String, ByVal password As String, ByVal expiryDateInUTC As String, ByVal message As String, ByVal fromUserId As String, ByVal fromCompanyId As String, ByVal locale As String, Optional ByVal largeRequest As Boolean = False)
+    Dim rmt1 As New System.Threading.Thread(Sub() addPublicLink(token, deviceID, fileIdsSeparatedByComma, password, expiryDateInUTC, message, fromUserId, fromCompanyId, locale))
+    rmt1.Start()
+    End Sub
+   Public Event getPublicLinkDidFinish(ByVal value As publicLinkForEndUserResponse)
+   ''' <summary>
+   ''' This sends no token or device id. Only the link id in the path, password, jsoninfo and
+   ''' recipientMail are sent.
+   ''' </summary>
+   Public Function getPublicLink(ByVal linkId As String, ByVal password As String, ByVal jsoninfo As String, ByVal recipientMail As String, Optional ByVal largeRequest As Boolean = False) As publicLinkForEndUserResponse
+       ' jsoninfo is JSON text placed in the query. Characters such as "{", "\"" and "&" must
+       ' already be encoded, or the query will split at the wrong place.
+       Dim temp As String = http.callRESTfunction(http.baseURL & "fileActions/publicLink/" & linkId & "/?password=" & password & "&jsoninfo=" & jsoninfo & "&recipientMail=" & recipientMail & "", "GET", "", Nothing, True, 0, largeRequest)
+       If temp = "" Then
+           RaiseEvent getPublicLinkDidFinish(Nothing)
+           Return New publicLinkForEndUserResponse
+       End If
+       Dim ser As New JavaScriptSerializer With {.MaxJsonLength = 2147483644}
+       Dim dictionary As Dictionary(Of String, Object) = ser.DeserializeObject(temp)
+       Dim result = http.deserializeDictionary(GetType(publicLinkForEndUserResponse), dictionary)
+       RaiseEvent getPublicLinkDidFinish(result)
+       Return result
+   End Function
+    Public Sub getPublicLink_async(ByVal linkId As String, ByVal password As String, ByVal jsoninfo As String, ByVal recipientMail As String, Optional ByVal largeRequest As Boolean = False)
+    Dim rmt1 As New System.Threading.Thread(Sub() getPublicLink(linkId, password, jsoninfo, recipientMail))
+    rmt1.Start()
+    End Sub
+   Public Event addAttemptToPublicLinkDidFinish(ByVal value As basicResponse)
+   ''' <summary>
+   ''' attempts is a string and is sent unchanged, for example "3". No numeric check happens here.
+   ''' </summary>
+   Public Function addAttemptToPublicLink(ByVal linkId As String, ByVal attempts As String, Optional ByVal largeRequest As Boolean = False) As basicResponse
+       ' linkId follows "publicLink/update/" as a path segment.
+       Dim temp As String = http.callRESTfunction(http.baseURL & "fileActions/publicLink/update/" & linkId & "/?attempts=" & attempts & "", "POST", "", Nothing, True, 0, largeRequest)
+       If temp = "" Then
+           RaiseEvent addAttemptToPublicLinkDidFinish(Nothing)
+           Return New basicResponse
+       End If
+       Dim ser As New JavaScriptSerializer With {.MaxJsonLength = 2147483644}
+       Dim dictionary As Dictionary(Of String, Object) = ser.DeserializeObject(temp)
+       Dim result = http.deserializeDictionary(GetType(basicResponse), dictionary)
+       RaiseEvent addAttemptToPublicLinkDidFinish(result)
+       Return result
+   End Function
+    Public Sub addAttemptToPublicLink_async(ByVal linkId As String, ByVal attempts As String, Optional ByVal largeRequest As Boolean = False)
+    Dim rmt1 As New System.Threading.Thread(Sub() addAttemptToPublicLink(linkId, attempts))
+    rmt1.Start()
+    End Sub
+   Public Event sendPublicLinkByMailDidFinish(ByVal value As basicResponse)
+   Public Function sendPublicLinkByMail(ByVal linkId As String, ByVal token As String, ByVal deviceID As String, ByVal toMailsSeparatedByComma As String, ByVal CcoMailsSeparatedByComma As String, ByVal locale As String, Optional ByVal largeRequest As Boolean = False) As basicResponse
+       ' linkId is a path segment after "publicLink/send/".
+       Dim temp As String = http.callRESTfunction(http.baseURL & "fileActions/publicLink/send/" & linkId & "/?token=" & token & "&deviceID=" & deviceID & "&toMailsSeparatedByComma=" & toMailsSeparatedByComma & "&CcoMailsSeparatedByComma=" & CcoMailsSeparatedByComma & "&locale=" & locale & "", "POST", "", Nothing, True, 0, largeRequest)
+       If temp = "" Then
+           RaiseEvent sendPublicLinkByMailDidFinish(Nothing)
+           Return New basicResponse
+       End If
+       Dim ser As New JavaScriptSerializer With {.MaxJsonLength = 2147483644}
+       Dim dictionary As Dictionary(Of String, Object) = ser.DeserializeObject(temp)
+       Dim result = http.deserializeDictionary(GetType(basicResponse), dictionary)
+       RaiseEvent sendPublicLinkByMailDidFinish(result)
+       Return result
+   End Function
+    Public Sub sendPublicLinkByMail_async(ByVal linkId As String, ByVal token As String, ByVal deviceID As String, ByVal toMailsSeparatedByComma As String, ByVal CcoMailsSeparatedByComma As String, ByVal locale As String, Optional ByVal largeRequest As Boolean = False)
+    Dim rmt1 As New System.Threading.Thread(Sub() sendPublicLinkByMail(linkId, token, deviceID, toMailsSeparatedByComma, CcoMailsSeparatedByComma, locale))
+    rmt1.Start()
+    End Sub
+   Public Event addMailSentEntryDidFinish(ByVal value As basicResponse)
+   ''' <summary>
+   ''' This takes the same arguments as sendPublicLinkByMail but posts to "addMailSentEntry/send/",
+   ''' a different endpoint. The two calls are not interchangeable.
+   ''' </summary>
+   Public Function addMailSentEntry(ByVal linkId As String, ByVal token As String, ByVal deviceID As String, ByVal toMailsSeparatedByComma As String, ByVal CcoMailsSeparatedByComma As String, ByVal locale As String, Optional ByVal largeRequest As Boolean = False) As basicResponse
+       Dim temp As String = http.callRESTfunction(http.baseURL & "fileActions/addMailSentEntry/send/" & linkId & "/?token=" & token & "&deviceID=" & deviceID & "&toMailsSeparatedByComma=" & toMailsSeparatedByComma & "&CcoMailsSeparatedByComma=" & CcoMailsSeparatedByComma & "&locale=" & locale & "", "POST", "", Nothing, True, 0, largeRequest)
+       If temp = "" Then
+           RaiseEvent addMailSentEntryDidFinish(Nothing)
+           Return New basicResponse
+       End If
+       Dim ser As New JavaScriptSerializer With {.MaxJsonLength = 2147483644}
+       Dim dictionary As Dictionary(Of String, Object) = ser.DeserializeObject(temp)
+       Dim result = http.deserializeDictionary(GetType(basicResponse), dictionary)
+       RaiseEvent addMailSentEntryDidFinish(result)
+       Return result
+   End Function
+    Public Sub addMailSentEntry_async(ByVal linkId As String, ByVal token As String, ByVal deviceID As String, ByVal toMailsSeparatedByComma As String, ByVal CcoMailsSeparatedByComma As String, ByVal locale As String, Optional ByVal largeRequest As Boolean = False)
+    Dim rmt1 As New System.Threading.Thread(Sub() addMailSentEntry(linkId, token, deviceID, toMailsSeparatedByComma, CcoMailsSeparatedByComma, locale))
+    rmt1.Start()
+    End Sub
+   Public Event renameSingleFileDidFinish(ByVal value As basicResponse)
+   ''' <summary>
+   ''' newFileName is added to the query as is. A name containing "&amp;", "#" or "+" must be
+   ''' encoded by the caller, or the service will receive a different name.
+   ''' </summary>
+   Public Function renameSingleFile(ByVal fileId As String, ByVal token As String, ByVal deviceID As String, ByVal locale As String, ByVal newFileName As String, ByVal companyId As String, Optional ByVal largeRequest As Boolean = False) As basicResponse
+       ' fileId is a path segment after "rename/".
+       Dim temp As String = http.callRESTfunction(http.baseURL & "fileActions/rename/" & fileId & "/?token=" & token & "&deviceID=" & deviceID & "&locale=" & locale & "&newFileName=" & newFileName & "&companyId=" & companyId & "", "POST", "", Nothing, True, 0, largeRequest)
+       If temp = "" Then
+           RaiseEvent renameSingleFileDidFinish(Nothing)
+           Return New basicResponse
+       End If
+       Dim ser As New JavaScriptSerializer With {.MaxJsonLength = 2147483644}
+       Dim dictionary As Dictionary(Of String, Object) = ser.DeserializeObject(temp)
+       Dim result = http.deserializeDictionary(GetType(basicResponse), dictionary)
+       RaiseEvent renameSingleFileDidFinish(result)
+       Return result
+   End Function
+    Public Sub renameSingleFile_async(ByVal fileId As String, ByVal token As String, ByVal deviceID As String, ByVal locale As String, ByVal newFileName As String, ByVal companyId As String, Optional ByVal largeRequest As Boolean = False)
+    Dim rmt1 As New System.Threading.Thread(Sub() renameSingleFile(fileId, token, deviceID, locale, newFileName, companyId))
+    rmt1.Start()
+    End Sub
+   Public Event renameMultipleFileDidFinish(ByVal value As metadataListResponse)
+   ''' <summary>
+   ''' The reply is a metadataListResponse, not a basicResponse, so handlers of
+   ''' renameMultipleFileDidFinish receive a list type.
+   ''' </summary>
+   Public Function renameMultipleFile(ByVal token As String, ByVal deviceID As String, ByVal locale As String, ByVal fileIdsSeparatedByComma As String, ByVal renameRulesJSON As String, ByVal companyId As String, Optional ByVal largeRequest As Boolean = False) As metadataListResponse
+       ' renameRulesJSON is JSON text placed in the query string, so it is subject to the same
+       ' encoding rule as other query values.
+       Dim temp As String = http.callRESTfunction(http.baseURL & "fileActions/renameMultiple/?token=" & token & "&deviceID=" & deviceID & "&locale=" & locale & "&fileIdsSeparatedByComma=" & fileIdsSeparatedByComma & "&renameRulesJSON=" & renameRulesJSON & "&companyId=" & companyId & "", "POST", "", Nothing, True, 0, largeRequest)
+       If temp = "" Then
+           RaiseEvent renameMultipleFileDidFinish(Nothing)
+           Return New metadataListResponse
+       End If
+       Dim ser As New JavaScriptSerializer With {.MaxJsonLength = 2147483644}
+       Dim dictionary As Dictionary(Of String, Object) = ser.DeserializeObject(temp)
+       Dim result = http.deserializeDictionary(GetType(metadataListResponse), dictionary)
+       RaiseEvent renameMultipleFileDidFinish(result)
+       Return result
+   End Function
+    Public Sub renameMultipleFile_async(ByVal token As String, ByVal deviceID As String, ByVal locale As String, ByVal fileIdsSeparatedByComma As String, ByVal renameRulesJSON As String, ByVal companyId As String, Optional ByVal largeRequest As Boolean = False)
+    Dim rmt1 As New System.Threading.Thread(Sub() renameMultipleFile(token, deviceID, locale, fileIdsSeparatedByComma, renameRulesJSON, companyId))
+    rmt1.Start()
+    End Sub
+   Public Event encryptFilesDidFinish(ByVal value As metadataListResponse)
+   ''' <summary>
+   ''' deleteOriginal and encryptAsHtml are strings and are sent unchanged, for example "true" or
+   ''' "false". Nothing here converts or validates them.
+   ''' </summary>
+   Public Function encryptFiles(ByVal token As String, ByVal deviceID As String, ByVal locale As String, ByVal fileIdsSeparatedByComma As String, ByVal password As String, ByVal deleteOriginal As String, ByVal encryptAsHtml As String, ByVal companyId As String, Optional ByVal largeRequest As Boolean = False) As metadataListResponse
+       Dim temp As String = http.callRESTfunction(http.baseURL & "fileActions/encryptFiles/?token=" & token & "&deviceID=" & deviceID & "&locale=" & locale & "&fileIdsSeparatedByComma=" & fileIdsSeparatedByComma & "&password=" & password & "&deleteOriginal=" & deleteOriginal & "&encryptAsHtml=" & encryptAsHtml & "&companyId=" & companyId & "", "POST", "", Nothing, True, 0, largeRequest)
+       If temp = "" Then
+           RaiseEvent encryptFilesDidFinish(Nothing)
+           Return New metadataListResponse
+       End If
+       Dim ser As New JavaScriptSerializer With {.MaxJsonLength = 2147483644}
+       Dim dictionary As Dictionary(Of String, Object) = ser.DeserializeObject(temp)
+       Dim result = http.deserializeDictionary(GetType(metadataListResponse), dictionary)
+       RaiseEvent encryptFilesDidFinish(result)
+       Return result
+   End Function
+    Public Sub encryptFiles_async(ByVal token As String, ByVal deviceID As String, ByVal locale As String, ByVal fileIdsSeparatedByComma As String, ByVal password As String, ByVal deleteOriginal As String, ByVal encryptAsHtml As String, ByVal companyId As String, Optional ByVal largeRequest As Boolean = False)
+    Dim rmt1 As New System.Threading.Thread(Sub() encryptFiles(token, deviceID, locale, fileIdsSeparatedByComma, password, deleteOriginal, encryptAsHtml, companyId))
+    rmt1.Start()
+    End Sub
+   Public Event decryptFilesDidFinish(ByVal value As metadataListResponse)
+   ''' <summary>
+   ''' The password here is sent to decryptFiles in the query string. This method takes no
+   ''' encryptAsHtml or deleteOriginal.
+   ''' </summary>
+   Public Function decryptFiles(ByVal token As String, ByVal deviceID As String, ByVal locale As String, ByVal fileIdsSeparatedByComma As String, ByVal password As String, ByVal companyId As String, Optional ByVal largeRequest As Boolean = False) As metadataListResponse
+       Dim temp As String = http.callRESTfunction(http.baseURL & "fileActions/decryptFiles/?token=" & token & "&deviceID=" & deviceID & "&locale=" & locale & "&fileIdsSeparatedByComma=" & fileIdsSeparatedByComma & "&password=" & password & "&companyId=" & companyId & "", "POST", "", Nothing, True, 0, largeRequest)
+       If temp = "" Then
+           RaiseEvent decryptFilesDidFinish(Nothing)
+           Return New metadataListResponse
+       End If
+       Dim ser As New JavaScriptSerializer With {.MaxJsonLength = 2147483644}
+       Dim dictionary As Dictionary(Of String, Object) = ser.DeserializeObject(temp)
+       Dim result = http.deserializeDictionary(GetType(metadataListResponse), dictionary)
+       RaiseEvent decryptFilesDidFinish(result)
+       Return result
+   End Function
+    Public Sub decryptFiles_async(ByVal token As String, ByVal deviceID As String, ByVal locale As String, ByVal fileIdsSeparatedByComma As String, ByVal password As String, ByVal companyId As String, Optional ByVal largeRequest As Boolean = False)
+    Dim rmt1 As New System.Threading.Thread(Sub() decryptFiles(token, deviceID, locale, fileIdsSeparatedByComma, password, companyId))
+    rmt1.Start()
+    End Sub
+   Public Event tagFilesDidFinish(ByVal value As metadataListResponse)
+   ''' <summary>
+   ''' tagsSeparatedByComma works like the id lists. For example, "invoice,2019" sends two tags, and
+   ''' a tag that itself contains a comma cannot be expressed.
+   ''' </summary>
+   Public Function tagFiles(ByVal token As String, ByVal deviceID As String, ByVal locale As String, ByVal fileIdsSeparatedByComma As String, ByVal tagsSeparatedByComma As String, ByVal companyId As String, Optional ByVal largeRequest As Boolean = False) As metadataListResponse
+       Dim temp As String = http.callRESTfunction(http.baseURL & "fileActions/tagFiles/?token=" & token & "&deviceID=" & deviceID & "&locale=" & locale & "&fileIdsSeparatedByComma=" & fileIdsSeparatedByComma & "&tagsSeparatedByComma=" & tagsSeparatedByComma & "&companyId=" & companyId & "", "POST", "", Nothing, True, 0, largeRequest)
+       If temp = "" Then
+           RaiseEvent tagFilesDidFinish(Nothing)
+           Return New metadataListResponse
+       End If
+       Dim ser As New JavaScriptSerializer With {.MaxJsonLength = 2147483644}
+       Dim dictionary As Dictionary(Of String, Object) = ser.DeserializeObject(temp)
+       Dim result = http.deserializeDictionary(GetType(metadataListResponse), dictionary)
+       RaiseEvent tagFilesDidFinish(result)
+       Return result
+   End Function
+    Public Sub tagFiles_async(ByVal token As String, ByVal deviceID As String, ByVal locale As String, ByVal fileIdsSeparatedByComma As String, ByVal tagsSeparatedByComma As String, ByVal companyId As String, Optional ByVal largeRequest As Boolean = False)
+    Dim rmt1 As New System.Threading.Thread(Sub() tagFiles(token, deviceID, locale, fileIdsSeparatedByComma, tagsSeparatedByComma, companyId))
+    rmt1.Start()
+    End Sub
+   Public Event untagMultipleFilesDidFinish(ByVal value As basicResponse)
+   ''' <summary>
+   ''' This returns basicResponse, while tagFiles returns metadataListResponse, so the two event
+   ''' types differ.
+   ''' </summary>
+   Public Function untagMultipleFiles(ByVal token As String, ByVal deviceID As String, ByVal locale As String, ByVal fileIdsSeparatedByComma As String, ByVal tagsSeparatedByComma As String, ByVal companyId As String, Optional ByVal largeRequest As Boolean = False) As basicResponse
+       Dim temp As String = http.callRESTfunction(http.baseURL & "fileActions/untagMultipleFiles/?token=" & token & "&deviceID=" & deviceID & "&locale=" & locale & "&fileIdsSeparatedByComma=" & fileIdsSeparatedByComma & "&tagsSeparatedByComma=" & tagsSeparatedByComma & "&companyId=" & companyId & "", "POST", "", Nothing, True, 0, largeRequest)
+       If temp = "" Then
+           RaiseEvent untagMultipleFilesDidFinish(Nothing)
+           Return New basicResponse
+       End If
+       Dim ser As New JavaScriptSerializer With {.MaxJsonLength = 2147483644}
+       Dim dictionary As Dictionary(Of String, Object) = ser.DeserializeObject(temp)
+       Dim result = http.deserializeDictionary(GetType(basicResponse), dictionary)
+       RaiseEvent untagMultipleFilesDidFinish(result)
+       Return result
+   End Function
+    Public Sub untagMultipleFiles_async(ByVal token As String, ByVal deviceID As String, ByVal locale As String, ByVal fileIdsSeparatedByComma As String, ByVal tagsSeparatedByComma As String, ByVal companyId As String, Optional ByVal largeRequest As Boolean = False)
+    Dim rmt1 As New System.Threading.Thread(Sub() untagMultipleFiles(token, deviceID, locale, fileIdsSeparatedByComma, tagsSeparatedByComma, companyId))
+    rmt1.Start()
+    End Sub
+   Public Event removeAllTagsFromMultipleFilesDidFinish(ByVal value As basicResponse)
+   ''' <summary>
+   ''' No tag list is sent. Only the file ids, company and session values are passed.
+   ''' </summary>
+   Public Function removeAllTagsFromMultipleFiles(ByVal token As String, ByVal deviceID As String, ByVal locale As String, ByVal fileIdsSeparatedByComma As String, ByVal companyId As String, Optional ByVal largeRequest As Boolean = False) As basicResponse
+       Dim temp As String = http.callRESTfunction(http.baseURL & "fileActions/removeAllTagsFromMultipleFiles/?token=" & token & "&deviceID=" & deviceID & "&locale=" & locale & "&fileIdsSeparatedByComma=" & fileIdsSeparatedByComma & "&companyId=" & companyId & "", "POST", "", Nothing, True, 0, largeRequest)
+       If temp = "" Then
+           RaiseEvent removeAllTagsFromMultipleFilesDidFinish(Nothing)
+           Return New basicResponse
+       End If
+       Dim ser As New JavaScriptSerializer With {.MaxJsonLength = 2147483644}
+       Dim dictionary As Dictionary(Of String, Object) = ser.DeserializeObject(temp)
+       Dim result = http.deserializeDictionary(GetType(basicResponse), dictionary)
+       RaiseEvent removeAllTagsFromMultipleFilesDidFinish(result)
+       Return result
+   End Function
+    Public Sub removeAllTagsFromMultipleFiles_async(ByVal token As String, ByVal deviceID As String, ByVal locale As String, ByVal fileIdsSeparatedByComma As String, ByVal companyId As String, Optional ByVal largeRequest As Boolean = False)
+    Dim rmt1 As New System.Threading.Thread(Sub() removeAllTagsFromMultipleFiles(token, deviceID, locale, fileIdsSeparatedByComma, companyId))
+    rmt1.Start()
+    End Sub
+   Public Event changeFileOwnerDidFinish(ByVal value As basicResponse)
+   ''' <summary>
+   ''' newOwnerId is applied to every id in fileIdsSeparatedByComma in one request.
+   ''' </summary>
+   Public Function changeFileOwner(ByVal token As String, ByVal deviceID As String, ByVal locale As String, ByVal fileIdsSeparatedByComma As String, ByVal newOwnerId As String, ByVal companyId As String, Optional ByVal largeRequest As Boolean = False) As basicResponse
+       Dim temp As String = http.callRESTfunction(http.baseURL & "fileActions/changeFileOwner/?token=" & token & "&deviceID=" & deviceID & "&locale=" & locale & "&fileIdsSeparatedByComma=" & fileIdsSeparatedByComma & "&newOwnerId=" & newOwnerId & "&companyId=" & companyId & "", "POST", "", Nothing, True, 0, largeRequest)
+       If temp = "" Then
+           RaiseEvent changeFileOwnerDidFinish(Nothing)
+           Return New basicResponse
+       End If
+       Dim ser As New JavaScriptSerializer With {.MaxJsonLength = 2147483644}
+       Dim dictionary As Dictionary(Of String, Object) = ser.DeserializeObject(temp)
+       Dim result = http.deserializeDictionary(GetType(basicResponse), dictionary)
+       RaiseEvent changeFileOwnerDidFinish(result)
+       Return result
+   End Function
+    Public Sub changeFileOwner_async(ByVal token As String, ByVal deviceID As String, ByVal locale As String, ByVal fileIdsSeparatedByComma As String, ByVal newOwnerId As String, ByVal companyId As String, Optional ByVal largeRequest As Boolean = False)
+    Dim rmt1 As New System.Threading.Thread(Sub() changeFileOwner(token, deviceID, locale, fileIdsSeparatedByComma, newOwnerId, companyId))
+    rmt1.Start()
+    End Sub
+   Public Event getNotificationsForFileDidFinish(ByVal value As fileNotificationResponse)
+   ''' <summary>
+   ''' fileId and userMail are both path segments. A mail address containing "/" or "?" would change
+   ''' the route.
+   ''' </summary>
+   Public Function getNotificationsForFile(ByVal fileId As String, ByVal userMail As String, ByVal token As String, ByVal deviceId As String, ByVal fromCompanyId As String, ByVal locale As String, Optional ByVal largeRequest As Boolean = False) As fileNotificationResponse
+       ' This is called with GET and uses the lower-case "deviceId" key.
+       Dim temp As String = http.callRESTfunction(http.baseURL & "fileActions/fileNotifications/" & fileId & "/" & userMail & "/?token=" & token & "&deviceId=" & deviceId & "&fromCompanyId=" & fromCompanyId & "&locale=" & locale & "", "GET", "", Nothing, True, 0, largeRequest)
+       If temp = "" Then
+           RaiseEvent getNotificationsForFileDidFinish(Nothing)
+           Return New fileNotificationResponse
+       End If
+       Dim ser As New JavaScriptSerializer With {.MaxJsonLength = 2147483644}
+       Dim dictionary As Dictionary(Of String, Object) = ser.DeserializeObject(temp)
+       Dim result = http.deserializeDictionary(GetType(fileNotificationResponse), dictionary)
+       RaiseEvent getNotificationsForFileDidFinish(result)
+       Return result
+   End Function
+    Public Sub getNotificationsForFile_async(ByVal fileId As String, ByVal userMail As String, ByVal token As String, ByVal deviceId As String, ByVal fromCompanyId As String, ByVal locale As String, Optional ByVal largeRequest As Boolean = False)
+    Dim rmt1 As New System.Threading.Thread(Sub() getNotificationsForFile(fileId, userMail, token, deviceId, fromCompanyId, locale))
+    rmt1.Start()
+    End Sub
+   Public Event getNotificationsForUserDidFinish(ByVal value As fileNotificationListResponse)
+   ''' <summary>
+   ''' numberOfResults and offset are strings that are passed through unchanged. No range or number
+   ''' check happens here.
+   ''' </summary>
+   Public Function getNotificationsForUser(ByVal userMail As String, ByVal token As String, ByVal deviceId As String, ByVal fromCompanyId As String, ByVal numberOfResults As String, ByVal offset As String, ByVal locale As String, Optional ByVal largeRequest As Boolean = False) As fileNotificationListResponse
+       ' userMail is a path segment after "userFileNotifications/". The paging values travel in
+       ' the query.
+       Dim temp As String = http.callRESTfunction(http.baseURL & "fileActions/userFileNotifications/" & userMail & "/?token=" & token & "&deviceId=" & deviceId & "&fromCompanyId=" & fromCompanyId & "&numberOfResults=" & numberOfResults & "&offset=" & offset & "&locale=" & locale & "", "GET", "", Nothing, True, 0, largeRequest)
+       If temp = "" Then
+           RaiseEvent getNotificationsForUserDidFinish(Nothing)
+           Return New fileNotificationListResponse
+       End If
+       Dim ser As New JavaScriptSerializer With {.MaxJsonLength = 2147483644}
+       Dim dictionary As Dictionary(Of String, Object) = ser.DeserializeObject(temp)
+       Dim result = http.deserializeDictionary(GetType(fileNotificationListResponse), dictionary)
+       RaiseEvent getNotificationsForUserDidFinish(result)
+       Return result
+   End Function
+    Public Sub getNotificationsForUser_async(ByVal userMail As String, ByVal token As String, ByVal deviceId As String, ByVal fromCompanyId As String, ByVal numberOfResults As String, ByVal offset As String, ByVal locale As String, Optional ByVal largeRequest As Boolean = False)
+    Dim rmt1 As New System.Threading.Thread(Sub() getNotificationsForUser(userMail, token, deviceId, fromCompanyId, numberOfResults, offset, locale))
+    rmt1.Start()
+    End Sub
+   Public Event getNotificationsForCompanyDidFinish(ByVal value As fileNotificationListResponse)
+   ''' <summary>
+   ''' This is the company-wide version of getNotificationsForUser. It has no user path segment but
+   ''' uses the same paging keys.
+   ''' </summary>
+   Public Function getNotificationsForCompany(ByVal token As String, ByVal deviceId As String, ByVal fromCompanyId As String, ByVal numberOfResults As String, ByVal offset As String, ByVal locale As String, Optional ByVal largeRequest As Boolean = False) As fileNotificationListResponse
+       Dim temp As String = http.callRESTfunction(http.baseURL & "fileActions/companyFileNotifications/?token=" & token & "&deviceId=" & deviceId & "&fromCompanyId=" & fromCompanyId & "&numberOfResults=" & numberOfResults & "&offset=" & offset & "&locale=" & locale & "", "GET", "", Nothing, True, 0, largeRequest)
+       If temp = "" Then
+           RaiseEvent getNotificationsForCompanyDidFinish(Nothing)
+           Return New fileNotificationListResponse
+       End If
+       Dim ser As New JavaScriptSerializer With {.MaxJsonLength = 2147483644}
+       Dim dictionary As Dictionary(Of String, Object) = ser.DeserializeObject(temp)
+       Dim result = http.deserializeDictionary(GetType(fileNotificationListResponse), dictionary)
+       RaiseEvent getNotificationsForCompanyDidFinish(result)
+       Return result
+   End Function
+    Public Sub getNotificationsForCompany_async(ByVal token As String, ByVal deviceId As String, ByVal fromCompanyId As String, ByVal numberOfResults As String, ByVal offset As String, ByVal locale As String, Optional ByVal largeRequest As Boolean = False)
+    Dim rmt1 As New System.Threading.Thread(Sub() getNotificationsForCompany(token, deviceId, fromCompanyId, numberOfResults, offset, locale))
+    rmt1.Start()
+    End Sub
+   Public Event setNotificationForFileDidFinish(ByVal value As basicResponse)
+   ''' <summary>
+   ''' Here the id list comes first and is placed in the path, not the query.
+   ''' </summary>
+   Public Function setNotificationForFile(ByVal fileIdsSeparatedByComma As String, ByVal userMail As String, ByVal token As String, ByVal deviceId As String, ByVal fromCompanyId As String, ByVal locale As String, ByVal notificationDateInUTC As String, ByVal message As String, Optional ByVal largeRequest As Boolean = False) As basicResponse
+       Dim temp As String = http.callRESTfunction(http.baseURL & "fileActions/setNotificationForFile/" & fileIdsSeparatedByComma & "/" & userMail & "/add/?token=" & token & "&deviceId=" & deviceId & "&fromCompanyId=" & fromCompanyId & "&locale=" & locale & "&notificationDateInUTC=" & notificationDateInUTC & "&message=" & message & "", "POST", "", Nothing, True, 0, largeRequest)
+       If temp = "" Then
+           RaiseEvent setNotificationForFileDidFinish(Nothing)
+           Return New basicResponse
+       End If
+       Dim ser As New JavaScriptSerializer With {.MaxJsonLength = 2147483644}
+       Dim dictionary As Dictionary(Of String, Object) = ser.DeserializeObject(temp)
+       Dim result = http.deserializeDictionary(GetType(basicResponse), dictionary)
+       RaiseEvent setNotificationForFileDidFinish(result)
+       Return result
+   End Function
+    Public Sub setNotificationForFile_async(ByVal fileIdsSeparatedByComma As String, ByVal userMail As String, ByVal token As String, ByVal deviceId As String, ByVal fromCompanyId As String, ByVal locale As String, ByVal notificationDateInUTC As String, ByVal message As String, Optional ByVal largeRequest As Boolean = False)
+    Dim rmt1 As New System.Threading.Thread(Sub() setNotificationForFile(fileIdsSeparatedByComma, userMail, token, deviceId, fromCompanyId, locale, notificationDateInUTC, message))
+    rmt1.Start()
+    End Sub
+   Public Event removeNotificationForFileDidFinish(ByVal value As basicResponse)
+   Public Function removeNotificationForFile(ByVal fileIdsSeparatedByComma As String, ByVal userMail As String, ByVal token As String, ByVal deviceId As String, ByVal fromCompanyId As String, ByVal locale As String, Optional ByVal largeRequest As Boolean = False) As basicResponse
+       ' This mirrors setNotificationForFile with "remove" as the last path segment. It sends no
+       ' date or message.
+       Dim temp As String = http.callRESTfunction(http.baseURL & "fileActions/removeNotificationForFile/" & fileIdsSeparatedByComma & "/" & userMail & "/remove/?token=" & token & "&deviceId=" & deviceId & "&fromCompanyId=" & fromCompanyId & "&locale=" & locale & "", "POST", "", Nothing, True, 0, largeRequest)
+       If temp = "" Then
+           RaiseEvent removeNotificationForFileDidFinish(Nothing)
+           Return New basicResponse
+       End If
+       Dim ser As New JavaScriptSerializer With {.MaxJsonLength = 2147483644}
+       Dim dictionary As Dictionary(Of String, Object) = ser.DeserializeObject(temp)
+       Dim result = http.deserializeDictionary(GetType(basicResponse), dictionary)
+       RaiseEvent removeNotificationForFileDidFinish(result)
+       Return result
+   End Function
+    Public Sub removeNotificationForFile_async(ByVal fileIdsSeparatedByComma As String, ByVal userMail As String, ByVal token As String, ByVal deviceId As String, ByVal fromCompanyId As String, ByVal locale As String, Optional ByVal largeRequest As Boolean = False)
+    Dim rmt1 As New System.Threading.Thread(Sub() removeNotificationForFile(fileIdsSeparatedByComma, userMail, token, deviceId, fromCompanyId, locale))
+    rmt1.Start()
+    End Sub
+   Public Event getLibraryItemsDidFinish(ByVal value As libraryItemsResponse)
+   ''' <summary>
+   ''' This is GET with no paging. All library items come back in one reply.
+   ''' </summary>
+   Public Function getLibraryItems(ByVal token As String, ByVal deviceId As String, ByVal fromCompanyId As String, ByVal locale As String, Optional ByVal largeRequest As Boolean = False) As libraryItemsResponse
+       Dim temp As String = http.callRESTfunction(http.baseURL & "fileActions/libraryItems/?token=" & token & "&deviceId=" & deviceId & "&fromCompanyId=" & fromCompanyId & "&locale=" & locale & "", "GET", "", Nothing, True, 0, largeRequest)
+       If temp = "" Then
+           RaiseEvent getLibraryItemsDidFinish(Nothing)
+           Return New libraryItemsResponse
+       End If
+       Dim ser As New JavaScriptSerializer With {.MaxJsonLength = 2147483644}
+       Dim dictionary As Dictionary(Of String, Object) = ser.DeserializeObject(temp)
+       Dim result = http.deserializeDictionary(GetType(libraryItemsResponse), dictionary)
+       RaiseEvent getLibraryItemsDidFinish(result)
+       Return result
+   End Function
+    Public Sub getLibraryItems_async(ByVal token As String, ByVal deviceId As String, ByVal fromCompanyId As String, ByVal locale As String, Optional ByVal largeRequest As Boolean = False)
+    Dim rmt1 As New System.Threading.Thread(Sub() getLibraryItems(token, deviceId, fromCompanyId, locale))
+    rmt1.Start()
+    End Sub
+   Public Event removeLibraryItemDidFinish(ByVal value As basicResponse)
+   Public Function removeLibraryItem(ByVal libraryItemId As String, ByVal token As String, ByVal deviceId As String, ByVal fromCompanyId As String, ByVal locale As String, Optional ByVal largeRequest As Boolean = False) As basicResponse
+       ' libraryItemId is a path segment after "libraryItems/remove/".
+       Dim temp As String = http.callRESTfunction(http.baseURL & "fileActions/libraryItems/remove/" & libraryItemId & "/?token=" & token & "&deviceId=" & deviceId & "&fromCompanyId=" & fromCompanyId & "&locale=" & locale & "", "POST", "", Nothing, True, 0, largeRequest)
+       If temp = "" Then
+           RaiseEvent removeLibraryItemDidFinish(Nothing)
+           Return New basicResponse
+       End If
+       Dim ser As New JavaScriptSerializer With {.MaxJsonLength = 2147483644}
+       Dim dictionary As Dictionary(Of String, Object) = ser.DeserializeObject(temp)
+       Dim result = http.deserializeDictionary(GetType(basicResponse), dictionary)
+       RaiseEvent removeLibraryItemDidFinish(result)
+       Return result
+   End Function
+    Public Sub removeLibraryItem_async(ByVal libraryItemId As String, ByVal token As String, ByVal deviceId As String, ByVal fromCompanyId As String, ByVal locale As String, Optional ByVal largeRequest As Boolean = False)
+    Dim rmt1 As New System.Threading.Thread(Sub() removeLibraryItem(libraryItemId, token, deviceId, fromCompanyId, locale))
+    rmt1.Start()
+    End Sub
+   Public Event addLibraryItemDidFinish(ByVal value As basicResponse)
+   ''' <summary>
+   ''' postStream is the last required parameter, after editingLibraryId. Callers pass every value
+   ''' positionally.
+   ''' </summary>
+   Public Function addLibraryItem(ByVal token As String, ByVal deviceId As String, ByVal fromCompanyId As String, ByVal name As String, ByVal singularName As String, ByVal iconId As String, ByVal locale As String, ByVal hideDefaultList As String, ByVal editingLibraryId As String, ByVal postStream As String, Optional ByVal largeRequest As Boolean = False) As basicResponse
+       ' postStream is passed where the other calls pass an empty string, and the query values go
+       ' in the URL.
+       Dim temp As String = http.callRESTfunction(http.baseURL & "fileActions/libraryItems/add/?token=" & token & "&deviceId=" & deviceId & "&fromCompanyId=" & fromCompanyId & "&name=" & name & "&singularName=" & singularName & "&iconId=" & iconId & "&locale=" & locale & "&hideDefaultList=" & hideDefaultList & "&editingLibraryId=" & editingLibraryId & "", "POST", postStream, Nothing, True, 0, largeRequest)
+       If temp = "" Then
+           RaiseEvent addLibraryItemDidFinish(Nothing)
+           Return New basicResponse
+       End If
+       Dim ser As New JavaScriptSerializer With {.MaxJsonLength = 2147483644}
+       Dim dictionary As Dictionary(Of String, Object) = ser.DeserializeObject(temp)
+       Dim result = http.deserializeDictionary(GetType(basicResponse), dictionary)
+       RaiseEvent addLibraryItemDidFinish(result)
+       Return result
+   End Function
+    Public Sub addLibraryItem_async(ByVal token As String, ByVal deviceId As String, ByVal fromCompanyId As String, ByVal name As String, ByVal singularName As String, ByVal iconId As String, ByVal locale As String, ByVal hideDefaultList As String, ByVal editingLibraryId As String, ByVal postStream As String, Optional ByVal largeRequest As Boolean = False)
+    Dim rmt1 As New System.Threading.Thread(Sub() addLibraryItem(token, deviceId, fromCompanyId, name, singularName, iconId, locale, hideDefaultList, editingLibraryId, postStream))
+    rmt1.Start()
+    End Sub
+   Public Event addLibraryItemRowDidFinish(ByVal value As basicResponse)
+   ''' <summary>
+   ''' The parameter and query key are spelled "libreryItemId". The service key must keep this
+   ''' spelling.
+   ''' </summary>
+   Public Function addLibraryItemRow(ByVal token As String, ByVal deviceId As String, ByVal fromCompanyId As String, ByVal libreryItemId As String, ByVal locale As String, ByVal postStream As String, Optional ByVal largeRequest As Boolean = False) As basicResponse
+       ' Like addLibraryItem, this passes postStream in the third argument.
+       Dim temp As String = http.callRESTfunction(http.baseURL & "fileActions/libraryItems/addRow/?token=" & token & "&deviceId=" & deviceId & "&fromCompanyId=" & fromCompanyId & "&libreryItemId=" & libreryItemId & "&locale=" & locale & "", "POST", postStream, Nothing, True, 0, largeRequest)
+       If temp = "" Then
+           RaiseEvent addLibraryItemRowDidFinish(Nothing)
+           Return New basicResponse
+       End If
+       Dim ser As New JavaScriptSerializer With {.MaxJsonLength = 2147483644}
+       Dim dictionary As Dictionary(Of String, Object) = ser.DeserializeObject(temp)
+       Dim result = http.deserializeDictionary(GetType(basicResponse), dictionary)
+       RaiseEvent addLibraryItemRowDidFinish(result)
+       Return result
+   End Function
+    Public Sub addLibraryItemRow_async(ByVal token As String, ByVal deviceId As String, ByVal fromCompanyId As String, ByVal libreryItemId As String, ByVal locale As String, ByVal postStream As String, Optional ByVal largeRequest As Boolean = False)
+    Dim rmt1 As New System.Threading.Thread(Sub() addLibraryItemRow(token, deviceId, fromCompanyId, libreryItemId, locale, postStream))
+    rmt1.Start()
+    End Sub
+   Public Event editLibraryItemRowDidFinish(ByVal value As basicResponse)
+   Public Function editLibraryItemRow(ByVal token As String, ByVal deviceId As String, ByVal fromCompanyId As String, ByVal libreryItemId As String, ByVal rowId As String, ByVal locale As String, ByVal postStream As String, Optional ByVal largeRequest As Boolean = False) As basicResponse
+       ' rowId selects the row, and postStream is passed in the same position as in
+       ' addLibraryItemRow.
+       Dim temp As String = http.callRESTfunction(http.baseURL & "fileActions/libraryItems/editRow/?token=" & token & "&deviceId=" & deviceId & "&fromCompanyId=" & fromCompanyId & "&libreryItemId=" & libreryItemId & "&rowId=" & rowId & "&locale=" & locale & "", "POST", postStream, Nothing, True, 0, largeRequest)
+       If temp = "" Then
+           RaiseEvent editLibraryItemRowDidFinish(Nothing)
+           Return New basicResponse
+       End If
+       Dim ser As New JavaScriptSerializer With {.MaxJsonLength = 2147483644}
+       Dim dictionary As Dictionary(Of String, Object) = ser.DeserializeObject(temp)
+       Dim result = http.deserializeDictionary(GetType(basicResponse), dictionary)
+       RaiseEvent editLibraryItemRowDidFinish(result)
+       Return result
+   End Function
+    Public Sub editLibraryItemRow_async(ByVal token As String, ByVal deviceId As String, ByVal fromCompanyId As String, ByVal libreryItemId As String, ByVal rowId As String, ByVal locale As String, ByVal postStream As String, Optional ByVal largeRequest As Boolean = False)
+    Dim rmt1 As New System.Threading.Thread(Sub() editLibraryItemRow(token, deviceId, fromCompanyId, libreryItemId, rowId, locale, postStream))
+    rmt1.Start()
+    End Sub
+   Public Event removeLibraryItemRowDidFinish(ByVal value As basicResponse)
+   Public Function removeLibraryItemRow(ByVal token As String, ByVal deviceId As String, ByVal fromCompanyId As String, ByVal libreryItemId As String, ByVal rowId As String, ByVal locale As String, Optional ByVal largeRequest As Boolean = False) As basicResponse
+       ' This posts with an empty third argument, unlike the add and edit row calls.
+       Dim temp As String = http.callRESTfunction(http.baseURL & "fileActions/libraryItems/removeRow/?token=" & token & "&deviceId=" & deviceId & "&fromCompanyId=" & fromCompanyId & "&libreryItemId=" & libreryItemId & "&rowId=" & rowId & "&locale=" & locale & "", "POST", "", Nothing, True, 0, largeRequest)
+       If temp = "" Then
+           RaiseEvent removeLibraryItemRowDidFinish(Nothing)
+           Return New basicResponse
+       End If
+       Dim ser As New JavaScriptSerializer With {.MaxJsonLength = 2147483644}
+       Dim dictionary As Dictionary(Of String, Object) = ser.DeserializeObject(temp)
+       Dim result = http.deserializeDictionary(GetType(basicResponse), dictionary)
+       RaiseEvent removeLibraryItemRowDidFinish(result)
+       Return result
+   End Function
+    Public Sub removeLibraryItemRow_async(ByVal token As String, ByVal deviceId As String, ByVal fromCompanyId As String, ByVal libreryItemId As String, ByVal rowId As String, ByVal locale As String, Optional ByVal largeRequest As Boolean = False)
+    Dim rmt1 As New System.Threading.Thread(Sub() removeLibraryItemRow(token, deviceId, fromCompanyId, libreryItemId, rowId, locale))
+    rmt1.Start()
+    End Sub
+   Public Event getLibraryItemRowsDidFinish(ByVal value As libraryItemRowsResponse)
+   ''' <summary>
+   ''' This method spells the parameter "libraryItemId" and places it in the path. The other row
+   ''' calls use "libreryItemId" in the query.
+   ''' </summary>
+   Public Function getLibraryItemRows(ByVal libraryItemId As String, ByVal token As String, ByVal deviceId As String, ByVal fromCompanyId As String, ByVal numrows As String, ByVal offset As String, ByVal locale As String, Optional ByVal largeRequest As Boolean = False) As libraryItemRowsResponse
+       ' numrows and offset are strings that are passed through unchanged.
+       Dim temp As String = http.callRESTfunction(http.baseURL & "fileActions/libraryItems/getRows/" & libraryItemId & "/?token=" & token & "&deviceId=" & deviceId & "&fromCompanyId=" & fromCompanyId & "&numrows=" & numrows & "&offset=" & offset & "&locale=" & locale & "", "GET", "", Nothing, True, 0, largeRequest)
+       If temp = "" Then
+           RaiseEvent getLibraryItemRowsDidFinish(Nothing)
+           Return New libraryItemRowsResponse
+       End If
+       Dim ser As New JavaScriptSerializer With {.MaxJsonLength = 2147483644}
+       Dim dictionary As Dictionary(Of String, Object) = ser.DeserializeObject(temp)
+       Dim result = http.deserializeDictionary(GetType(libraryItemRowsResponse), dictionary)
+       RaiseEvent getLibraryItemRowsDidFinish(result)
+       Return result
+   End Function
+    Public Sub getLibraryItemRows_async(ByVal libraryItemId As String, ByVal token As String, ByVal deviceId As String, ByVal fromCompanyId As String, ByVal numrows As String, ByVal offset As String, ByVal locale As String, Optional ByVal largeRequest As Boolean = False)
+    Dim rmt1 As New System.Threading.Thread(Sub() getLibraryItemRows(libraryItemId, token, deviceId, fromCompanyId, numrows, offset, locale))
+    rmt1.Start()
+    End Sub
+   Public Event searchLibraryItemRowDidFinish(ByVal value As libraryItemRowsResponse)
+   ''' <summary>
+   ''' postStream is the last required parameter. numrows and offset page the search results in the
+   ''' same way as in getLibraryItemRows.
+   ''' </summary>
+   Public Function searchLibraryItemRow(ByVal token As String, ByVal deviceId As String, ByVal fromCompanyId As String, ByVal libreryItemId As String, ByVal numrows As String, ByVal offset As String, ByVal locale As String, ByVal postStream As String, Optional ByVal largeRequest As Boolean = False) As libraryItemRowsResponse
+       ' This is a POST with postStream, even though it returns rows like the GET in
+       ' getLibraryItemRows.
+       Dim temp As String = http.callRESTfunction(http.baseURL & "fileActions/libraryItems/search/?token=" & token & "&deviceId=" & deviceId & "&fromCompanyId=" & fromCompanyId & "&libreryItemId=" & libreryItemId & "&numrows=" & numrows & "&offset=" & offset & "&locale=" & locale & "", "POST", postStream, Nothing, True, 0, largeRequest)
+       If temp = "" Then
+           RaiseEvent searchLibraryItemRowDidFinish(Nothing)
+           Return New libraryItemRowsResponse
+       End If
+       Dim ser As New JavaScriptSerializer With {.MaxJsonLength = 2147483644}
+       Dim dictionary As Dictionary(Of String, Object) = ser.DeserializeObject(temp)
+       Dim result = http.deserializeDictionary(GetType(libraryItemRowsResponse), dictionary)
+       RaiseEvent searchLibraryItemRowDidFinish(result)
+       Return result
+   End Function
+    Public Sub searchLibraryItemRow_async(ByVal token As String, ByVal deviceId As String, ByVal fromCompanyId As String, ByVal libreryItemId As String, ByVal numrows As String, ByVal offset As String, ByVal locale As String, ByVal postStream As String, Optional ByVal largeRequest As Boolean = False)
+    Dim rmt1 As New System.Threading.Thread(Sub() searchLibraryItemRow(token, deviceId, fromCompanyId, libreryItemId, numrows, offset, locale, postStream))
+    rmt1.Start()
+    End Sub
+   Public Event addFileToLibraryItemRowDidFinish(ByVal value As basicResponse)
+   ''' <summary>
+   ''' fromCompanyId comes first here, unlike the other library calls. The _async wrapper keeps this
+   ''' order.
+   ''' </summary>
+   Public Function addFileToLibraryItemRow(ByVal fromCompanyId As String, ByVal libreryItemId As String, ByVal rowId As String, ByVal token As String, ByVal deviceId As String, ByVal fileId As String, ByVal locale As String, Optional ByVal largeRequest As Boolean = False) As basicResponse
+       ' The path order is company, library item, then row, for example
+       ' ".../addFileToRow/5/12/3/?...". fileId goes in the query.
+       Dim temp As String = http.callRESTfunction(http.baseURL & "fileActions/libraryItems/addFileToRow/" & fromCompanyId & "/" & libreryItemId & "/" & rowId & "/?token=" & token & "&deviceId=" & deviceId & "&fileId=" & fileId & "&locale=" & locale & "", "POST", "", Nothing, True, 0, largeRequest)
+       If temp = "" Then
+           RaiseEvent addFileToLibraryItemRowDidFinish(Nothing)
+           Return New basicResponse
+       End If
+       Dim ser As New JavaScriptSerializer With {.MaxJsonLength = 2147483644}
+       Dim dictionary As Dictionary(Of String, Object) = ser.DeserializeObject(temp)
+       Dim result = http.deserializeDictionary(GetType(basicResponse), dictionary)
+       RaiseEvent addFileToLibraryItemRowDidFinish(result)
+       Return result
+   End Function
+    Public Sub addFileToLibraryItemRow_async(ByVal fromCompanyId As String, ByVal libreryItemId As String, ByVal rowId As String, ByVal token As String, ByVal deviceId As String, ByVal fileId As String, ByVal locale As String, Optional ByVal largeRequest As Boolean = False)
+    Dim rmt1 As New System.Threading.Thread(Sub() addFileToLibraryItemRow(fromCompanyId, libreryItemId, rowId, token, deviceId, fileId, locale))
+    rmt1.Start()
+    End Sub
+   Public Event getFullPreviewDidFinish(ByVal value As fullPreviewResponse)
+   ''' <summary>
+   ''' offset and numberOfPages are strings that select a page range of the preview. They are passed
+   ''' through unchanged, with no check here.
+   ''' </summary>
+   Public Function getFullPreview(ByVal fileId As String, ByVal token As String, ByVal deviceId As String, ByVal locale As String, ByVal companyId As String, ByVal offset As String, ByVal numberOfPages As String, Optional ByVal largeRequest As Boolean = False) As fullPreviewResponse
+       ' fileId is a path segment, and this is called with GET using the lower-case "deviceId"
+       ' key.
+       Dim temp As String = http.callRESTfunction(http.baseURL & "fileActions/fullPreview/" & fileId & "/?token=" & token & "&deviceId=" & deviceId & "&locale=" & locale & "&companyId=" & companyId & "&offset=" & offset & "&numberOfPages=" & numberOfPages & "", "GET", "", Nothing, True, 0, largeRequest)
+       If temp = "" Then
+           RaiseEvent getFullPreviewDidFinish(Nothing)
+           Return New fullPreviewResponse
+       End If
+       Dim ser As New JavaScriptSerializer With {.MaxJsonLength = 2147483644}
+       Dim dictionary As Dictionary(Of String, Object) = ser.DeserializeObject(temp)
+       Dim result = http.deserializeDictionary(GetType(fullPreviewResponse), dictionary)
+       RaiseEvent getFullPreviewDidFinish(result)
+       Return result
+   End Function
+    Public Sub getFullPreview_async(ByVal fileId As String, ByVal token As String, ByVal deviceId As String, ByVal locale As String, ByVal companyId As String, ByVal offset As String, ByVal numberOfPages As String, Optional ByVal largeRequest As Boolean = False)
+    ' As in every _async wrapper, the full preview reply reaches the caller only through
+    ' getFullPreviewDidFinish, and that event is raised on this new thread.
+    Dim rmt1 As New System.Threading.Thread(Sub() getFullPreview(fileId, token, deviceId, locale, companyId, offset, numberOfPages))
+    rmt1.Start()
+    End Sub
+End Class
+End Namespace
