@@ -28,7 +28,7 @@ Public MustInherit Class DAL
         Select Case databaseProperties.DATABASE_TYPE
             Case databaseSettings.SQLType.SQLite
                 Return New DALite(databaseConfigurationFolderPath)
-            Case databaseSettings.SQLType.ServerSQL
+            Case databaseSettings.SQLType.SQLServer
                 Return New DALServer(databaseName, databaseConfigurationFolderPath)
             Case databaseSettings.SQLType.Azure
                 Return New DALAzure(databaseName, databaseConfigurationFolderPath)

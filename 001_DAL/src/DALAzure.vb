@@ -32,6 +32,7 @@ Imports System.IO
     End Property
     Sub New()
         MyBase.New()
+        Me.databaseSettings = New databaseSettings("")
         dbName = Me.databaseSettings.DATABASE_NAME
     End Sub
 
@@ -74,7 +75,7 @@ Imports System.IO
     Sub createDatabase(databasename As String)
         Try
             Dim connection As DbConnection
-            connection = New SqlConnection(Me.databaseSettings.connectionString())
+            connection = New SqlConnection(Me.databaseSettings.masterConnectionString())
             connection.Open()
             Using connection
                 Dim cmd As DbCommand = getSqlCommandObject(connection)
@@ -90,7 +91,7 @@ Imports System.IO
 
         Try
             Dim connection As DbConnection
-            connection = New SqlConnection(Me.databaseSettings.connectionString())
+            connection = New SqlConnection(Me.databaseSettings.masterConnectionString())
             connection.Open()
             Using connection
                 Dim cmd As DbCommand = getSqlCommandObject(connection)
@@ -211,6 +212,7 @@ Imports System.IO
                 End If
                 cmd.ExecuteNonQuery()
             End Using
+            Return New DALOperationResult(True, "", Nothing)
         Catch ex As Exception
             log.Anotacion(ex)
             Return New DALOperationResult(False, ex.Message, ex)
@@ -296,7 +298,7 @@ Imports System.IO
                                     cond.conditionString = "%" & cond.conditionString & "%"
                             End Select
 
-                            If cond.ANDorOR = selectCondition.operatorANDorOR.AND Then
+                            If cond.ANDorOR = selectCondition.AndOrOrenum.ANDvalue Then
                                 logicCondition = "AND"
                             Else
                                 logicCondition = "OR"
@@ -306,7 +308,7 @@ Imports System.IO
                             If cond.endsParenthesis Then logicCondition = ") " & logicCondition
                             If cond.conditionString <> "" Then
                                 command.CommandText += cond.name & operatorToUseString & "'" & cond.conditionString.Replace("'", "''") & "' " & logicCondition & " "
-                            ElseIf cond.conditionInt <> Nothing Then
+                            ElseIf cond.conditionInt <> Int32.MinValue Then
                                 command.CommandText += cond.name & operatorToUseString & cond.conditionInt.ToString & " " & logicCondition & " "
                             ElseIf cond.conditionDate <> Nothing Then
                                 command.CommandText += cond.name & operatorToUseString & "'" & formatDateToUNIXtimestamp(cond.conditionDate).ToString & "' " & logicCondition & " "
@@ -345,7 +347,7 @@ Imports System.IO
                             If columnFound Is Nothing Then Exit For
 
                             Try
-                                columnFound.name = "[" & columnFound.name & "]"
+                                columnFound = New sqlColumnProperties("[" & columnFound.name & "]", columnFound.type, columnFound.isPrimaryKey)
                                 Select Case columnFound.type
                                     Case dbTypes.varchar
                                         command.CommandText += columnFound.name & " = '" & arrayOfTheNewValues(count).ToString.Replace("'", "''") & "', " & vbCrLf
@@ -396,7 +398,7 @@ Imports System.IO
                                     cond.conditionString = "%" & cond.conditionString & "%"
                             End Select
 
-                            If cond.ANDorOR = selectCondition.operatorANDorOR.AND Then
+                            If cond.ANDorOR = selectCondition.AndOrOrenum.ANDvalue Then
                                 logicCondition = "AND"
                             Else
                                 logicCondition = "OR"
@@ -406,7 +408,7 @@ Imports System.IO
                             If cond.endsParenthesis Then logicCondition = ") " & logicCondition
                             If cond.conditionString <> "" Then
                                 command.CommandText += cond.name & operatorToUseString & "'" & cond.conditionString.Replace("'", "''") & "' " & logicCondition & " "
-                            ElseIf cond.conditionInt <> Nothing Then
+                            ElseIf cond.conditionInt <> Int32.MinValue Then
                                 command.CommandText += cond.name & operatorToUseString & cond.conditionInt.ToString & " " & logicCondition & " "
                             ElseIf cond.conditionDate <> Nothing Then
                                 command.CommandText += cond.name & operatorToUseString & "'" & formatDateToUNIXtimestamp(cond.conditionDate).ToString & "' " & logicCondition & " "
@@ -601,7 +603,7 @@ Imports System.IO
                                 cd.conditionString = "%" & cd.conditionString & "%"
 
                         End Select
-                        If cd.ANDorOR = selectCondition.operatorANDorOR.AND Then
+                        If cd.ANDorOR = selectCondition.AndOrOrenum.ANDvalue Then
                             logicCondition = "AND"
                         Else
                             logicCondition = "OR"
@@ -610,7 +612,7 @@ Imports System.IO
                         If cd.endsParenthesis Then logicCondition = ") " & logicCondition
                         If cd.conditionString <> "" Then
                             command.CommandText += cd.name & operatorToUseString & "'" & cd.conditionString.Replace("'", "''") & "' " & logicCondition & " "
-                        ElseIf cd.conditionInt <> Nothing Then
+                        ElseIf cd.conditionInt <> Int32.MinValue Then
                             command.CommandText += cd.name & operatorToUseString & cd.conditionInt.ToString & " " & logicCondition & " "
                         ElseIf cd.conditionDate <> Nothing Then
                             command.CommandText += cd.name & operatorToUseString & " " & formatDateToUNIXtimestamp(cd.conditionDate).ToString & " " & logicCondition & " "
@@ -625,7 +627,7 @@ Imports System.IO
 
                 Dim toptoAdd As String = ""
                 If Not topResults Is Nothing Then
-                    toptoAdd = topResults.toDBstring(sortResultsCondition.dbTypeEnum.Azure)
+                    toptoAdd = topResults.orderString(sortResultsCondition.dbTypeEnum.Azure)
                     command.CommandText += " " & toptoAdd
                 End If
                 Dim dataReader As DbDataReader = command.ExecuteReader

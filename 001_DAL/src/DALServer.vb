@@ -12,11 +12,12 @@ Imports DAL.cryptoLib
 	Private Shared _command As DbCommand
 
 	Public Sub New()
+		Me.databaseSettings = New databaseSettings("")
 		dbName = Me.databaseSettings.DATABASE_NAME
 	End Sub
 	Public Sub New(ByVal pDBname As String)
 		dbName = pDBname
-		Me.databaseSettings = New databaseSettings
+		Me.databaseSettings = New databaseSettings("")
 	End Sub
 	Public ReadOnly Property connectionString As String
 		Get
@@ -91,7 +92,7 @@ Imports DAL.cryptoLib
 	End Function
 	Public Sub createDatabase(ByVal databasename As String)
 		Try
-			Dim connection As DbConnection = New SqlConnection(databaseSettings(30))
+			Dim connection As DbConnection = New SqlConnection(databaseSettings.masterConnectionString(30))
 			connection.Open()
 
 			Using connection
@@ -107,7 +108,7 @@ Imports DAL.cryptoLib
 	End Sub
 	Public Function checkIfDatabaseExists(ByVal databasename As String) As Boolean
 		Try
-			Dim connection As DbConnection = New SqlConnection(databaseSettings(30))
+			Dim connection As DbConnection = New SqlConnection(databaseSettings.masterConnectionString(30))
 			connection.Open()
 			Using connection
 
@@ -240,6 +241,7 @@ Imports DAL.cryptoLib
 
 				command.ExecuteNonQuery()
 			End Using
+			Return New DALOperationResult(True)
 		Catch ex As Exception
 			Try
 				log.Anotacion(command.CommandText)
@@ -329,7 +331,7 @@ Imports DAL.cryptoLib
 									operatorString = " LIKE"
 									condition.conditionString = "%" & condition.conditionString & "%"
 							End Select
-							If condition.ANDorOR = selectCondition.ANDorOREnum.AND_ Then
+							If condition.ANDorOR = selectCondition.AndOrOrenum.ANDvalue Then
 								andorString = "AND"
 							Else
 								andorString = "OR"
@@ -392,7 +394,7 @@ Imports DAL.cryptoLib
 								Exit For
 							End If
 							Try
-								col.name = "[" & col.name & "]"
+								col = New sqlColumnProperties("[" & col.name & "]", col.type, col.isPrimaryKey)
 								Select Case col.type
 									Case dbTypes.varchar
 										If valuesToUpdate(currentValueIndex) Is Nothing Then
@@ -471,7 +473,7 @@ Imports DAL.cryptoLib
 									operatorString = " LIKE"
 									condition.conditionString = "%" & condition.conditionString & "%"
 							End Select
-							If condition.ANDorOR = selectCondition.ANDorOREnum.AND_ Then
+							If condition.ANDorOR = selectCondition.AndOrOrenum.ANDvalue Then
 								andorString = "AND"
 							Else
 								andorString = "OR"
@@ -608,7 +610,7 @@ Imports DAL.cryptoLib
 	End Function
 
 	Public Overloads Overrides Sub testConnection(ByVal timeoutInSeconds As Integer)
-		Dim connection As DbConnection = New SqlConnection(databaseSettings(timeoutInSeconds))
+		Dim connection As DbConnection = New SqlConnection(databaseSettings.masterConnectionString(timeoutInSeconds))
 		connection.Open()
 		Using connection
 			Dim command As DbCommand = getSqlCommandObject(connection)
@@ -641,6 +643,7 @@ Imports DAL.cryptoLib
 				command.CommandText = command.CommandText.Substring(0, command.CommandText.LastIndexOf(",")) & ") VALUES("
 				Dim index As Integer = 0
 				For Each col As sqlColumnProperties In columns
+					If col.autoIncrement Then index += 1 : Continue For
 					Select Case col.type
 						Case dbTypes.varchar
 							Dim val As String = itemsToAdd(index)
@@ -761,7 +764,7 @@ Imports DAL.cryptoLib
 									condition.conditionInt = Integer.MinValue
 								End If
 						End Select
-						If condition.ANDorOR = selectCondition.ANDorOREnum.AND_ Then
+						If condition.ANDorOR = selectCondition.AndOrOrenum.ANDvalue Then
 							andorString = "AND"
 						Else
 							andorString = "OR"
@@ -799,7 +802,7 @@ Imports DAL.cryptoLib
 				Dim topResultsString As String = ""
 				If topResults IsNot Nothing Then
 
-					topResultsString = topResults(sortResultsCondition.dbTypeEnum.SQLServer)
+					topResultsString = topResults.orderString(sortResultsCondition.dbTypeEnum.SQLServer)
 					command.CommandText &= " " & topResultsString
 				End If
 

@@ -92,6 +92,8 @@ Public Class DALite
                             comando.CommandText += "[" & col.name & "] " & "INTEGER"
                         Case dbTypes.encrypted
                             comando.CommandText += "[" & col.name & "] " & "TEXT"
+                        Case dbTypes.float
+                            comando.CommandText += "[" & col.name & "] " & "REAL"
                     End Select
 
                     If col.isPrimaryKey Then
@@ -123,6 +125,7 @@ Public Class DALite
                 comando.ExecuteNonQuery()
 
             End Using
+            Return New DALOperationResult(True, "")
         Catch ex As Exception
             Return New DALOperationResult(False, ex.Message, ex)
         End Try
@@ -212,7 +215,7 @@ Public Class DALite
                                         condition.conditionString = "%" & condition.conditionString & "%"
                                 End Select
 
-                                If condition.ANDorOR = selectCondition.andOrEnum.AND Then
+                                If condition.ANDorOR = selectCondition.AndOrOrenum.ANDvalue Then
                                     additionalOperators = "AND"
                                 Else
                                     additionalOperators = "OR"
@@ -229,7 +232,7 @@ Public Class DALite
 
                                 If Not condition.conditionString = "" Then
                                     comando.CommandText += condition.name & queryCharacter & "'" & condition.conditionString.Replace("'", "''") & "' " & additionalOperators & " "
-                                ElseIf Not condition.conditionInt = Nothing Then
+                                ElseIf Not condition.conditionInt = Int32.MinValue Then
                                     comando.CommandText += condition.name & queryCharacter & condition.conditionInt.ToString & " " & additionalOperators & " "
                                 ElseIf Not condition.conditionDate = Nothing Then
                                     comando.CommandText += String.Concat(condition.name & queryCharacter, formatDateToUNIXtimestamp(condition.conditionDate).ToString(), " ", additionalOperators, " ")
@@ -274,7 +277,7 @@ Public Class DALite
                                 End If
 
                                 Try
-                                    col.name = "[" & col.name & "]"
+                                    col = New sqlColumnProperties("[" & col.name & "]", col.type, col.isPrimaryKey)
 
                                     Select Case col.type
                                         Case dbTypes.varchar
@@ -331,7 +334,7 @@ Public Class DALite
                                         condition.conditionString = "%" & condition.conditionString & "%"
                                 End Select
 
-                                If condition.ANDorOR = selectCondition.andOrEnum.AND Then
+                                If condition.ANDorOR = selectCondition.AndOrOrenum.ANDvalue Then
                                     additionalOperators = "AND"
                                 Else
                                     additionalOperators = "OR"
@@ -348,7 +351,7 @@ Public Class DALite
 
                                 If Not condition.conditionString = "" Then
                                     comando.CommandText += condition.name & queryCharacter & "'" & condition.conditionString.Replace("'", "''") & "' " & additionalOperators & " "
-                                ElseIf Not condition.conditionInt = Nothing Then
+                                ElseIf Not condition.conditionInt = Int32.MinValue Then
                                     comando.CommandText += condition.name & queryCharacter & condition.conditionInt.ToString & " " & additionalOperators & " "
                                 ElseIf Not condition.conditionDate = Nothing Then
                                     comando.CommandText += String.Concat(condition.name & queryCharacter, formatDateToUNIXtimestamp(condition.conditionDate).ToString(), " ", additionalOperators, " ")
@@ -398,10 +401,12 @@ Public Class DALite
                                     comando.CommandText += formatDateToUNIXtimestamp(CDate(CallByName(itemToAdd, col.name, CallType.Get))).ToString + "," & vbNewLine
                                 Case dbTypes.encrypted
                                     comando.CommandText += "'" + Encrypt.EncryptText(serializer.objectToString(CallByName(itemToAdd, col.name, CallType.Get))).Replace("'", "''") + "'," & vbNewLine
+                                Case dbTypes.float
+                                    comando.CommandText += CallByName(itemToAdd, col.name, CallType.Get).ToString.Replace(",", ".") + "," & vbNewLine
                             End Select
                         End If
                     Next
-                    comando.CommandText = comando.CommandText.Substring(0, comando.CommandText.LastIndexOf(",")) & ")"
+                    comando.CommandText = comando.CommandText.Substring(0, comando.CommandText.LastIndexOf(",")) & ");"
                 Next
                 comando.ExecuteNonQuery()
                 Return New DALOperationResult(True, "")
@@ -461,6 +466,7 @@ Public Class DALite
                 comando.CommandText = comando.CommandText.Substring(0, comando.CommandText.LastIndexOf(",")) & ") VALUES("
                 Dim i As Integer = 0
                 For Each col As sqlColumnProperties In columns
+                    If col.autoIncrement Then i += 1 : Continue For
                     Select Case col.type
                         Case dbTypes.varchar
                             Dim tempStrng As String = CType(itemsToAdd.Item(i), String)
@@ -538,18 +544,18 @@ Public Class DALite
                                 queryCharacter = "<"
                             'compatibiliza con ç,á,é,í,ó,ú,ñ,grave,agudas etc
                             Case selectCondition.operatorEnum.beginsWith
-                                queryCharacter = " COLLATE Latin1_General_CI_AI LIKE "
+                                queryCharacter = " LIKE "
                                 condition.conditionString += "%"
                             'compatibiliza con ç,á,é,í,ó,ú,ñ,grave,agudas etc
                             Case selectCondition.operatorEnum.endsWith
-                                queryCharacter = " COLLATE Latin1_General_CI_AI LIKE "
+                                queryCharacter = " LIKE "
                                 condition.conditionString = "%" & condition.conditionString
                             Case selectCondition.operatorEnum.contains
-                                queryCharacter = " COLLATE Latin1_General_CI_AI LIKE "
+                                queryCharacter = " LIKE "
                                 condition.conditionString = "%" & condition.conditionString & "%"
                         End Select
 
-                        If condition.ANDorOR = selectCondition.andOrEnum.AND Then
+                        If condition.ANDorOR = selectCondition.AndOrOrenum.ANDvalue Then
                             additionalOperators = "AND"
                         Else
                             additionalOperators = "OR"
@@ -566,7 +572,7 @@ Public Class DALite
 
                         If Not condition.conditionString = "" Then
                             command.CommandText += condition.name & queryCharacter & "'" & condition.conditionString.Replace("'", "''") & "' " & additionalOperators & " "
-                        ElseIf Not condition.conditionInt = Nothing Then
+                        ElseIf Not condition.conditionInt = Int32.MinValue Then
                             command.CommandText += condition.name & queryCharacter & condition.conditionInt.ToString & " " & additionalOperators & " "
                         ElseIf Not condition.conditionDate = Nothing Then
                             command.CommandText += condition.name & queryCharacter & formatDateToUNIXtimestamp(condition.conditionDate).ToString() & " " & additionalOperators & " "
@@ -581,7 +587,7 @@ Public Class DALite
                     Dim topResult As String = ""
 
                     If Not topResults Is Nothing Then
-                        topResult = topResults(sortResultsCondition.dbTypeEnum.SQLite)
+                        topResult = topResults.orderString(sortResultsCondition.dbTypeEnum.SQLite)
                     End If
 
                     additionalOperators = additionalOperators.Replace(") ", "").Replace(" (", "")
@@ -591,7 +597,7 @@ Public Class DALite
                     Dim topResult As String = ""
 
                     If Not topResults Is Nothing Then
-                        topResult = topResults(sortResultsCondition.dbTypeEnum.SQLite)
+                        topResult = topResults.orderString(sortResultsCondition.dbTypeEnum.SQLite)
                     End If
 
                     command.CommandText += topResult

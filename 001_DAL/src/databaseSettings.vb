@@ -121,7 +121,7 @@ Public Class databaseSettings
             Case databaseSettings.SQLType.SQLite
                 db = New DALite(databaseConfigurationFolderPath)
             Case databaseSettings.SQLType.Azure
-                db = New DALAzure(databaseConfigurationFolderPath)
+                db = New DALAzure("", databaseConfigurationFolderPath)
             Case databaseSettings.SQLType.CustomConnectionString
                 ' A custom connection string is opened through DALServer, the same as SQL Server.
                 db = New DALServer("", databaseConfigurationFolderPath)

@@ -210,14 +210,12 @@ Public MustInherit Class persistentList
         If allowDuplicates Then
             listOfAdditions.Add(obj)
         Else
-            If Me.list.Count = 0 Then
-                listOfAdditions.Add(obj)
-            Else
-                For Each o As Object In Me.list
-                    listOfAdditions.Add(obj)
-                    Exit Sub
-                Next
-            End If
+            ' A stored row whose non-key columns all hold the same values is a duplicate.
+            Dim columns = databaseTypesOfObjectProperties().FindAll(Function(c) Not c.isPrimaryKey)
+            For Each o As Object In Me.list
+                If columns.TrueForAll(Function(c) Object.Equals(CallByName(o, c.name, CallType.Get), CallByName(obj, c.name, CallType.Get))) Then Exit Sub
+            Next
+            listOfAdditions.Add(obj)
 
         End If
     End Sub

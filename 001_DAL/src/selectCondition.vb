@@ -3,11 +3,10 @@
 ''' previous term, and optional parentheses.
 ''' </summary>
 Public Class selectCondition
-    Public Property conditionLong As Long
+    Public Property conditionLong As Long = Int64.MinValue
     Public Property operatorToUse As operatorEnum
     ''' <summary>
-    ''' Int32.MinValue and Double.MinValue mark a numeric value that was not given. conditionLong
-    ''' has no initializer and stays 0 unless a constructor sets Int64.MinValue.
+    ''' Int32.MinValue, Int64.MinValue and Double.MinValue mark a numeric value that was not given.
     ''' </summary>
     Public Property conditionInt As Integer = Int32.MinValue
     Public Property conditionFloat As Double = Double.MinValue
@@ -90,7 +89,6 @@ Public Class selectCondition
 
     Public Sub New(ByVal _name As String, ByVal _operator As operatorEnum, ByVal _condition As Date, pAndOrOr As AndOrOrenum, Optional ByVal pBeginsParenthesis As Boolean = False, Optional pEndsWithParentesis As Boolean = False)
         operatorToUse = _operator
-        ' This overload does not reset conditionLong, so it stays 0 instead of Int64.MinValue.
         conditionDate = _condition
         name = _name
         ANDorOR = pAndOrOr

@@ -42,6 +42,13 @@ Public Class localSettings
         End Get
     End Property
 
+    ''' <summary>The system temp folder, ending in a separator.</summary>
+    Public Shared ReadOnly Property tempPathDirectory() As String
+        Get
+            Return Path.GetTempPath()
+        End Get
+    End Property
+
     Public Shared ReadOnly Property uploadPath() As String
         Get
             Dim dir = "C:\inetpub\wwwotros\API Firmas\auxiliar\upload\"
@@ -193,5 +200,26 @@ Public Class localSettings
         commonsettings.setValue("coordinates", li)
     End Sub
 
+    ''' <summary>Session token and mail of the signing client's user, kept in the per-user store.</summary>
+    Public Shared Property token As String
+        Get
+            Return settings.getValue("token", "")
+        End Get
+        Set(value As String)
+            settings.setValue("token", value)
+        End Set
+    End Property
+
+    Public Shared Property userName As String
+        Get
+            Return settings.getValue("userName", "")
+        End Get
+        Set(value As String)
+            settings.setValue("userName", value)
+        End Set
+    End Property
+
+    ''' <summary>free, fixed or debug: how the signature is placed in this run.</summary>
+    Public Shared Property signatureMode As String = ""
 
 End Class

@@ -29,7 +29,7 @@ Public Class mailSender
 
     Sub sendMail(ByVal sendToAdresses() As String, ByVal ccoAdresses() As String, ByVal subject As String, ByVal htmlbody As String, Optional ByVal rutaAdjunto As String = "", Optional ByVal imagePathArray() As String = Nothing)
         Try
-            sendMailWithoutTryCatch(sendToAdresses, New String() {}, subject, htmlbody, rutaAdjunto, imagePathArray)
+            sendMailWithoutTryCatch(sendToAdresses, ccoAdresses, subject, htmlbody, rutaAdjunto, imagePathArray)
         Catch ex As Exception
             log.Anotacion(ex)
             log.Anotacion("Parámetros: " & vbCrLf &

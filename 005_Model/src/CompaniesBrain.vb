@@ -1,4 +1,3 @@
-Imports System.Security.Cryptography
 Imports DAL
 Imports settingsCS
 
@@ -88,7 +87,7 @@ Public Class CompaniesBrain
     End Function
 
     Function searchCompany(Optional order As DAL.sortResultsCondition.orderWay = 1, Optional offset As Integer = 0, Optional numresults As Integer = 999999999, Optional conditions As selectCondition() = Nothing, Optional orderByField As String = "idCompany") As List(Of Company)
-        Dim ret As List(Of Company) = Me.oCompanies.list(New DAL.sortResultsCondition(numresults, orderByField, order, offset), conditions).ConvertAll(Of Company)(Function(x As Company) x)
+        Dim ret As List(Of Company) = Me.oCompanies.list(New DAL.sortResultsCondition(numresults, orderByField, order, offset), If(conditions, New selectCondition() {})).ConvertAll(Of Company)(Function(x As Company) x)
         Return ret
     End Function
 

@@ -7,7 +7,7 @@ Imports System.Runtime.Serialization
 <DataContract(), Serializable()> _
 Public Class DistributorOtherInfo
     ''' <summary>
-    ''' Contents of the single dbObject column "other". addDistributor substitutes an empty
+    ''' Contents of the single serialized column "other". addDistributor substitutes an empty
     ''' instance when Nothing is passed, so stored rows carry a value.
     ''' </summary>
     Private _dummyDistributorOtherInfo As String

@@ -2,7 +2,7 @@ Imports DAL
 
 ''' <summary>
 ''' Column definitions for Distributor rows. Column names equal the Distributor property names
-''' that are stored. The "other" column holds the whole DistributorOtherInfo as a dbObject.
+''' that are stored. The "other" column holds the whole DistributorOtherInfo as a serialized column.
 ''' </summary>
 Public Class Distributors
     Inherits persistentList
@@ -11,17 +11,17 @@ Public Class Distributors
 
         Dim ret As List(Of DAL.sqlColumnProperties) = New List(Of DAL.sqlColumnProperties)
         ' idDistributor is the only column passed True as the third argument.
-        ret.Add(New DAL.sqlColumnProperties("idDistributor", dbTypes.dbInteger, True))
-        ret.Add(New DAL.sqlColumnProperties("name", dbTypes.dbString, False))
-        ret.Add(New DAL.sqlColumnProperties("CIF", dbTypes.dbString, False))
-        ret.Add(New DAL.sqlColumnProperties("mail", dbTypes.dbString, False))
-        ret.Add(New DAL.sqlColumnProperties("contactMails", dbTypes.dbString, False))
-        ret.Add(New DAL.sqlColumnProperties("parentDistributor", dbTypes.dbInteger, False))
-        ret.Add(New DAL.sqlColumnProperties("passwordHash", dbTypes.dbString, False))
-        ret.Add(New DAL.sqlColumnProperties("passwordSalt", dbTypes.dbString, False))
-        ret.Add(New DAL.sqlColumnProperties("logoBase64", dbTypes.dbString, False))
-        ret.Add(New DAL.sqlColumnProperties("enabled", dbTypes.dbBoolean, False))
-        ret.Add(New DAL.sqlColumnProperties("other", dbTypes.dbObject, False))
+        ret.Add(New DAL.sqlColumnProperties("idDistributor", dbTypes.int, True))
+        ret.Add(New DAL.sqlColumnProperties("name", dbTypes.varchar, False))
+        ret.Add(New DAL.sqlColumnProperties("CIF", dbTypes.varchar, False))
+        ret.Add(New DAL.sqlColumnProperties("mail", dbTypes.varchar, False))
+        ret.Add(New DAL.sqlColumnProperties("contactMails", dbTypes.varchar, False))
+        ret.Add(New DAL.sqlColumnProperties("parentDistributor", dbTypes.int, False))
+        ret.Add(New DAL.sqlColumnProperties("passwordHash", dbTypes.varchar, False))
+        ret.Add(New DAL.sqlColumnProperties("passwordSalt", dbTypes.varchar, False))
+        ret.Add(New DAL.sqlColumnProperties("logoBase64", dbTypes.varchar, False))
+        ret.Add(New DAL.sqlColumnProperties("enabled", dbTypes.bool, False))
+        ret.Add(New DAL.sqlColumnProperties("other", dbTypes.serialized, False))
 
         Return ret
     End Function

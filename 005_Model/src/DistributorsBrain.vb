@@ -1,4 +1,3 @@
-Imports System.Security.Cryptography
 Imports DAL
 Imports settingsCS
 
@@ -102,7 +101,7 @@ Public Class DistributorsBrain
     ''' paging.
     ''' </summary>
     Function searchDistributor(Optional order As DAL.sortResultsCondition.orderWay = 1, Optional offset As Integer = 0, Optional numresults As Integer = 999999999, Optional conditions As selectCondition() = Nothing, Optional orderByField As String = "idDistributor") As List(Of Distributor)
-        Dim ret As List(Of Distributor) = Me.oDistributors.list(New DAL.sortResultsCondition(numresults, orderByField, order, offset), conditions).ConvertAll(Of Distributor)(Function(x As Distributor) x)
+        Dim ret As List(Of Distributor) = Me.oDistributors.list(New DAL.sortResultsCondition(numresults, orderByField, order, offset), If(conditions, New selectCondition() {})).ConvertAll(Of Distributor)(Function(x As Distributor) x)
         Return ret
     End Function
 

@@ -18,11 +18,9 @@ Imports DAL
 
     Private _SignedDocumentHash As String
     ''' <summary>
-    ''' Holds the signed document hash. It serializes as lorradex, but its column name comes from
-    ''' propertyNames.SignedDocumentHash, so renaming the property and renaming the enum member
-    ''' affect different contracts.
+    ''' Holds the signed document hash, under the same name as its column.
     ''' </summary>
-    <DataMember> Public Property lorradex As String
+    <DataMember> Public Property SignedDocumentHash As String
         Get
             Return Me._SignedDocumentHash
         End Get
@@ -52,9 +50,9 @@ Imports DAL
     End Property
 
     Public Overrides Function ToString() As String
-        ' Throws NullReferenceException when lorradex or userId is Nothing. The date is formatted
+        ' Throws NullReferenceException when SignedDocumentHash or userId is Nothing. The date is formatted
         ' with the current culture.
-        Return Me.lorradex.ToString + " --- " + Me.userId.ToString + " --- " + Me.SignatureDate.ToString
+        Return Me.SignedDocumentHash.ToString + " --- " + Me.userId.ToString + " --- " + Me.SignatureDate.ToString
     End Function
 
     ''' <summary>
@@ -88,7 +86,7 @@ Public Class SignedDocumentHashesBrain
     ''' synchronize fails.
     ''' </summary>
     Public Sub addSignedDocumentHash(ByVal OriginalDocumentHash As String, ByVal SignedDocumentHash As String, ByVal userId As String, ByVal SignatureDate As DateTime)
-        oSignedDocumentHashes.add(New SignedDocumentHash With {.OriginalDocumentHash = OriginalDocumentHash, .lorradex = SignedDocumentHash, .userId = userId, .SignatureDate = SignatureDate})
+        oSignedDocumentHashes.add(New SignedDocumentHash With {.OriginalDocumentHash = OriginalDocumentHash, .SignedDocumentHash = SignedDocumentHash, .userId = userId, .SignatureDate = SignatureDate})
         Dim operationResult As DALOperationResult = oSignedDocumentHashes.synchronize(True)
         If operationResult.success = False Then
             Throw New Exception(operationResult.errorMessage)
@@ -103,7 +101,7 @@ Public Class SignedDocumentHashesBrain
         Return list.ConvertAll(Function(x) CType(x, SignedDocumentHash))
     End Function
     Public Function getAllSignedDocumentHashByUserId(ByVal userId As String, Optional ByVal order As DAL.sortResultsCondition.orderWay = sortResultsCondition.orderWay.asc, Optional ByVal offset As Integer = 0, Optional ByVal numresults As Integer = 999999999, Optional ByVal orderByField As String = "SignedDocumentHash") As List(Of SignedDocumentHash)
-        Dim list As List(Of Object) = oSignedDocumentHashes.list(New DAL.sortResultsCondition(numresults, orderByField, order, offset), New DAL.selectCondition("userId", DAL.selectCondition.operatorEnum.equal, userId))
+        Dim list As List(Of Object) = oSignedDocumentHashes.list(New DAL.sortResultsCondition(numresults, orderByField, order, offset), New DAL.selectCondition("userId", DAL.selectCondition.operatorEnum.equals, userId))
         Return list.ConvertAll(Function(x) CType(x, SignedDocumentHash))
     End Function
     ''' <summary>
@@ -111,7 +109,7 @@ Public Class SignedDocumentHashesBrain
     ''' first listed row is returned.
     ''' </summary>
     Public Function getSignedDocumentHash(ByVal SignedDocumentHash As String) As SignedDocumentHash
-        Dim list As List(Of Object) = oSignedDocumentHashes.list(New DAL.selectCondition("SignedDocumentHash", DAL.selectCondition.operatorEnum.equal, SignedDocumentHash))
+        Dim list As List(Of Object) = oSignedDocumentHashes.list(New DAL.selectCondition("SignedDocumentHash", DAL.selectCondition.operatorEnum.equals, SignedDocumentHash))
         Dim objList As List(Of SignedDocumentHash) = list.ConvertAll(Function(x) CType(x, SignedDocumentHash))
         If objList.Count > 0 Then
             Return objList.Item(0)
@@ -126,10 +124,10 @@ Public Class SignedDocumentHashes
         Dim l As New List(Of sqlColumnProperties)
         ' The column name is a literal here because propertyNames has no OriginalDocumentHash
         ' member.
-        l.Add(New DAL.sqlColumnProperties("OriginalDocumentHash", DAL.dbTypes.VARCHAR))
-        l.Add(New DAL.sqlColumnProperties(SignedDocumentHash.propertyNames.SignedDocumentHash.ToString, DAL.dbTypes.VARCHAR))
-        l.Add(New DAL.sqlColumnProperties(SignedDocumentHash.propertyNames.userId.ToString, DAL.dbTypes.VARCHAR))
-        l.Add(New DAL.sqlColumnProperties(SignedDocumentHash.propertyNames.SignatureDate.ToString, DAL.dbTypes.DATE))
+        l.Add(New DAL.sqlColumnProperties("OriginalDocumentHash", DAL.dbTypes.VARCHAR, False))
+        l.Add(New DAL.sqlColumnProperties(SignedDocumentHash.propertyNames.SignedDocumentHash.ToString, DAL.dbTypes.VARCHAR, False))
+        l.Add(New DAL.sqlColumnProperties(SignedDocumentHash.propertyNames.userId.ToString, DAL.dbTypes.VARCHAR, False))
+        l.Add(New DAL.sqlColumnProperties(SignedDocumentHash.propertyNames.SignatureDate.ToString, DAL.dbTypes.datetime, False))
         Return l
     End Function
     Public Overrides Function getObjectType() As System.Type

@@ -11,7 +11,7 @@ Public Class Tablets
 	Public Overrides Function databaseTypesOfObjectProperties() As System.Collections.Generic.List(Of DAL.sqlColumnProperties)
 		Dim list As System.Collections.Generic.List(Of DAL.sqlColumnProperties) = New System.Collections.Generic.List(Of DAL.sqlColumnProperties)
 		' Only idTablet passes True as the third argument. Every other column passes False.
-		list.Add(New DAL.sqlColumnProperties("idTablet", DAL.dbTypes.intNumber, True))
+		list.Add(New DAL.sqlColumnProperties("idTablet", DAL.dbTypes.int, True))
 		list.Add(New DAL.sqlColumnProperties("userMail", DAL.dbTypes.varchar, False))
 		list.Add(New DAL.sqlColumnProperties("tabletName", DAL.dbTypes.varchar, False))
 		list.Add(New DAL.sqlColumnProperties("appVersion", DAL.dbTypes.varchar, False))
@@ -211,7 +211,7 @@ Public Class TabletsBrain
 	''' <summary>
 	''' The default numresults of 999999999 acts as "no limit". orderByField is a raw column name.
 	''' </summary>
-	Public Function getAllTablet(Optional ByVal order As sortResultsCondition.orderWay = sortResultsCondition.orderWay.ascendent, Optional ByVal offset As Integer = 0, Optional ByVal numresults As Integer = 999999999, Optional ByVal orderByField As String = "idTablet") As List(Of Tablet)
+	Public Function getAllTablet(Optional ByVal order As sortResultsCondition.orderWay = sortResultsCondition.orderWay.asc, Optional ByVal offset As Integer = 0, Optional ByVal numresults As Integer = 999999999, Optional ByVal orderByField As String = "idTablet") As List(Of Tablet)
         Dim lista As List(Of Object) = Me.oTablets.list(New sortResultsCondition(numresults, orderByField, order, offset))
 
         Return lista.ConvertAll(Function(x) DirectCast(x, Tablet))
@@ -269,8 +269,8 @@ Public Class TabletsBrain
     ''' <summary>
     ''' conditions may be Nothing, which is passed on as is.
     ''' </summary>
-    Public Function searchTablet(Optional ByVal order As sortResultsCondition.orderWay = sortResultsCondition.orderWay.ascendent, Optional ByVal offset As Integer = 0, Optional ByVal numresults As Integer = 999999999, Optional ByVal conditions As selectCondition() = Nothing, Optional ByVal orderByField As String = "idTablet") As List(Of Tablet)
-        Dim lista As List(Of Object) = Me.oTablets.list(New sortResultsCondition(numresults, orderByField, order, offset), conditions)
+    Public Function searchTablet(Optional ByVal order As sortResultsCondition.orderWay = sortResultsCondition.orderWay.asc, Optional ByVal offset As Integer = 0, Optional ByVal numresults As Integer = 999999999, Optional ByVal conditions As selectCondition() = Nothing, Optional ByVal orderByField As String = "idTablet") As List(Of Tablet)
+        Dim lista As List(Of Object) = Me.oTablets.list(New sortResultsCondition(numresults, orderByField, order, offset), If(conditions, New selectCondition() {}))
 
         Return lista.ConvertAll(Function(x) DirectCast(x, Tablet))
     End Function

@@ -5,17 +5,18 @@ Public Class Tokens
 	Inherits DAL.persistentList
 
 	''' <summary>
-	''' Table mapping for Token. Only idToken passes True as the third argument. idAlternativeLogin,
-	''' company and the Boolean flags are not declared columns.
+	''' Table mapping for Token. Only idToken passes True as the third argument. company and the
+	''' Boolean flags are not declared columns.
 	''' </summary>
 	Public Overrides Function databaseTypesOfObjectProperties() As System.Collections.Generic.List(Of DAL.sqlColumnProperties)
 		Dim list As System.Collections.Generic.List(Of DAL.sqlColumnProperties) = New System.Collections.Generic.List(Of DAL.sqlColumnProperties)
-		list.Add(New DAL.sqlColumnProperties("idToken", DAL.dbTypes.intNumber, True))
+		list.Add(New DAL.sqlColumnProperties("idToken", DAL.dbTypes.int, True))
 		list.Add(New DAL.sqlColumnProperties("userId", DAL.dbTypes.varchar, False))
 		list.Add(New DAL.sqlColumnProperties("token", DAL.dbTypes.varchar, False))
 		list.Add(New DAL.sqlColumnProperties("generated", DAL.dbTypes.datetime, False))
-        list.Add(New DAL.sqlColumnProperties("idDistributor", DAL.dbTypes.intNumber, False))
-        list.Add(New DAL.sqlColumnProperties("idCompany", DAL.dbTypes.intNumber, False))
+        list.Add(New DAL.sqlColumnProperties("idDistributor", DAL.dbTypes.int, False))
+        list.Add(New DAL.sqlColumnProperties("idCompany", DAL.dbTypes.int, False))
+        list.Add(New DAL.sqlColumnProperties("idAlternativeLogin", DAL.dbTypes.int, False))
         Return list
 	End Function
 
@@ -238,7 +239,7 @@ Public Class TokensBrain
         Me.oTokens.synchronize(False, False)
     End Sub
 
-	Public Function getAllToken(Optional ByVal order As sortResultsCondition.orderWay = sortResultsCondition.orderWay.ascendent, Optional ByVal offset As Integer = 0, Optional ByVal numresults As Integer = 999999999, Optional ByVal orderByField As String = "idToken") As List(Of Token)
+	Public Function getAllToken(Optional ByVal order As sortResultsCondition.orderWay = sortResultsCondition.orderWay.asc, Optional ByVal offset As Integer = 0, Optional ByVal numresults As Integer = 999999999, Optional ByVal orderByField As String = "idToken") As List(Of Token)
         Dim lista As List(Of Object) = Me.oTokens.list(New sortResultsCondition(numresults, orderByField, order, offset))
 
         Return lista.ConvertAll(Function(x) DirectCast(x, Token))
@@ -249,7 +250,7 @@ Public Class TokensBrain
     ''' </summary>
     Public Function getToken(token As String) As Token
 
-        Dim lista As List(Of Object) = Me.oTokens.list(New selectCondition() {New selectCondition(Token.propertyNames.token.ToString, selectCondition.operatorEnum.equals, token)})
+        Dim lista As List(Of Object) = Me.oTokens.list(New selectCondition() {New selectCondition(Model.Token.propertyNames.token.ToString, selectCondition.operatorEnum.equals, token)})
         Dim retList As List(Of Token) = lista.ConvertAll(Function(x) DirectCast(x, Token))
         If retList.Count > 0 Then
             Return retList(0)
@@ -263,7 +264,7 @@ Public Class TokensBrain
     ''' Runs the same token filter as getToken, with the same Nothing on no match.
     ''' </summary>
     Public Function getTokenByToken(token As String) As Token
-        Dim lista As List(Of Object) = Me.oTokens.list(New selectCondition() {New selectCondition(Token.propertyNames.token.ToString, selectCondition.operatorEnum.equals, token)})
+        Dim lista As List(Of Object) = Me.oTokens.list(New selectCondition() {New selectCondition(Model.Token.propertyNames.token.ToString, selectCondition.operatorEnum.equals, token)})
 
         Dim retList As List(Of Token) = lista.ConvertAll(Function(x) DirectCast(x, Token))
         If retList.Count > 0 Then
@@ -273,8 +274,8 @@ Public Class TokensBrain
         End If
     End Function
 
-    Public Function searchToken(Optional ByVal order As sortResultsCondition.orderWay = sortResultsCondition.orderWay.ascendent, Optional ByVal offset As Integer = 0, Optional ByVal numresults As Integer = 999999999, Optional ByVal conditions As selectCondition() = Nothing, Optional ByVal orderByField As String = "idToken") As List(Of Token)
-        Dim lista As List(Of Object) = Me.oTokens.list(New sortResultsCondition(numresults, orderByField, order, offset), conditions)
+    Public Function searchToken(Optional ByVal order As sortResultsCondition.orderWay = sortResultsCondition.orderWay.asc, Optional ByVal offset As Integer = 0, Optional ByVal numresults As Integer = 999999999, Optional ByVal conditions As selectCondition() = Nothing, Optional ByVal orderByField As String = "idToken") As List(Of Token)
+        Dim lista As List(Of Object) = Me.oTokens.list(New sortResultsCondition(numresults, orderByField, order, offset), If(conditions, New selectCondition() {}))
 
         Return lista.ConvertAll(Function(x) DirectCast(x, Token))
     End Function

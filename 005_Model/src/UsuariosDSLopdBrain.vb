@@ -19,7 +19,7 @@ Public Class UsuariosDSLopdBrain
 
     Public Overloads Function getUser(ByVal userCod As String) As Model.UsuarioDSLopd
         Try
-            Return _usrs.list(New selectCondition("UserCod", selectCondition.operatorEnum.EqualTo, userCod))(0)
+            Return _usrs.list(New selectCondition("UserCod", selectCondition.operatorEnum.equals, userCod))(0)
         Catch ex As Exception
             Return Nothing
         End Try
@@ -27,7 +27,7 @@ Public Class UsuariosDSLopdBrain
 
     Public Function passwordIsValid(ByVal userCod As String, ByVal userPwd As String) As Boolean
         Try
-            Return _usrs.list(New selectCondition("UserCod", selectCondition.operatorEnum.EqualTo, userCod), New selectCondition("UserPwd", selectCondition.operatorEnum.EqualTo, userPwd)).Count > 0
+            Return _usrs.list(New selectCondition("UserCod", selectCondition.operatorEnum.equals, userCod), New selectCondition("UserPwd", selectCondition.operatorEnum.equals, userPwd)).Count > 0
         Catch ex As Exception
             Return False
         End Try

@@ -1,10 +1,10 @@
 Public Class setup
 
     ''' <summary>
-    ''' Saves DAL connection settings of type conexAzureAppService named "APIFirmas".
+    ''' Saves DAL connection settings of type Azure named "APIFirmas".
     ''' </summary>
     Shared Sub setupConnection()
-        DAL.databaseSettings.saveConnectionSettings(DAL.databaseSettings.SQLType.conexAzureAppService, "APIFirmas", "", "sqlserver.example", "dbuser", "<password>", "sqlserver.example", "dbuser", "<password>", "", False, False)
+        DAL.databaseSettings.saveConnectionSettings(DAL.databaseSettings.SQLType.Azure, "APIFirmas", "", "sqlserver.example", "dbuser", "<password>", "sqlserver.example", "dbuser", "<password>", "", False, False)
 
 
     End Sub

@@ -10,14 +10,14 @@ Public Class usuarios
     Public Overrides Function databaseTypesOfObjectProperties() As System.Collections.Generic.List(Of DAL.sqlColumnProperties)
 
         Dim ret As List(Of DAL.sqlColumnProperties) = New List(Of DAL.sqlColumnProperties)
-        ret.Add(New DAL.sqlColumnProperties("UserCod", dbTypes.dbString, False))
-        ret.Add(New DAL.sqlColumnProperties("UserPwd", dbTypes.dbString, False))
+        ret.Add(New DAL.sqlColumnProperties("UserCod", dbTypes.varchar, False))
+        ret.Add(New DAL.sqlColumnProperties("UserPwd", dbTypes.varchar, False))
 
 
         Return ret
     End Function
     Public Overrides Function getObjectType() As System.Type
-        Return GetType(formulario)
+        Return GetType(UsuarioDSLopd)
     End Function
     Sub New()
         MyBase.databaseName = "DSLopd"

@@ -20,7 +20,7 @@ Public Class download
     Public Function getSmallThumbnails(token As String, deviceId As String, locale As String, shaCommaSeparated As String, Optional largeRequest As Boolean = False) As Model.API.listOfThumbnails
         ' Arguments are joined into the query text exactly as given, and nothing here escapes
         ' them.
-        Dim answere As String = Model.API.http.callRESTfunction(Model.API.http.baseURL & "download/small_thumbnails/?token=" & token & "&deviceId=" & deviceId & "&locale=" & locale & "&shaCommaSeparated=" & shaCommaSeparated & "", "GET", "", Nothing, True, 0, largeRequest)
+        Dim answere As String = Model.http.callRESTfunction(Model.http.baseURL & "download/small_thumbnails/?token=" & token & "&deviceId=" & deviceId & "&locale=" & locale & "&shaCommaSeparated=" & shaCommaSeparated & "", "GET", "", Nothing, True, 0, largeRequest)
         ' On an empty reply the event gets Nothing, but callers get a new empty list, so event
         ' handlers and direct callers see different values for the same outcome.
         If answere = "" Then
@@ -34,7 +34,7 @@ Public Class download
         ' The reply must be a JSON object at the top level. An array or a bare value cannot become
         ' this dictionary and throws here.
         Dim lastDict As Dictionary(Of String, Object) = oJavascriptSerializer.DeserializeObject(answere)
-        Dim returnObj = Model.API.http.deserializeDictionary(GetType(Model.API.listOfThumbnails), lastDict)
+        Dim returnObj = Model.http.deserializeDictionary(GetType(Model.API.listOfThumbnails), lastDict)
         ' The event fires on the calling thread before the return, so an exception thrown by a
         ' handler escapes this function and the value is never returned.
         RaiseEvent getSmallThumbnailsDidFinish(returnObj)
@@ -49,7 +49,7 @@ Public Class download
     Public Event getBigThumbnailsDidFinish(value As Model.API.listOfThumbnails)
 
     Public Function getBigThumbnails(token As String, deviceId As String, locale As String, shaCommaSeparated As String, Optional largeRequest As Boolean = False) As Model.API.listOfThumbnails
-        Dim answere As String = Model.API.http.callRESTfunction(Model.API.http.baseURL & "download/big_thumbnails/?token=" & token & "&deviceId=" & deviceId & "&locale=" & locale & "&shaCommaSeparated=" & shaCommaSeparated & "", "GET", "", Nothing, True, 0, largeRequest)
+        Dim answere As String = Model.http.callRESTfunction(Model.http.baseURL & "download/big_thumbnails/?token=" & token & "&deviceId=" & deviceId & "&locale=" & locale & "&shaCommaSeparated=" & shaCommaSeparated & "", "GET", "", Nothing, True, 0, largeRequest)
         If answere = "" Then
             RaiseEvent getBigThumbnailsDidFinish(Nothing)
             Return New Model.API.listOfThumbnails
@@ -57,7 +57,7 @@ Public Class download
         Dim oJavascriptSerializer As JavaScriptSerializer = New JavaScriptSerializer()
         oJavascriptSerializer.MaxJsonLength = Int32.MaxValue - 3
         Dim lastDict As Dictionary(Of String, Object) = oJavascriptSerializer.DeserializeObject(answere)
-        Dim returnObj = Model.API.http.deserializeDictionary(GetType(Model.API.listOfThumbnails), lastDict)
+        Dim returnObj = Model.http.deserializeDictionary(GetType(Model.API.listOfThumbnails), lastDict)
         RaiseEvent getBigThumbnailsDidFinish(returnObj)
         Return returnObj
     End Function
@@ -72,7 +72,7 @@ Public Class download
     Public Event downloadFileDidFinish(value As System.IO.Stream)
 
     Public Function downloadFile(fileId As String, token As String, deviceId As String, locale As String, Optional largeRequest As Boolean = False) As System.IO.Stream
-        Dim answere As String = Model.API.http.callRESTfunction(Model.API.http.baseURL & "download/files/" & fileId & "/?token=" & token & "&deviceId=" & deviceId & "&locale=" & locale & "", "GET", "", Nothing, True, 0, largeRequest)
+        Dim answere As String = Model.http.callRESTfunction(Model.http.baseURL & "download/files/" & fileId & "/?token=" & token & "&deviceId=" & deviceId & "&locale=" & locale & "", "GET", "", Nothing, True, 0, largeRequest)
         ' On an empty reply both the event and the return value are Nothing, unlike the thumbnail
         ' calls, which return an empty list.
         If answere = "" Then
@@ -82,7 +82,7 @@ Public Class download
         Dim oJavascriptSerializer As JavaScriptSerializer = New JavaScriptSerializer()
         oJavascriptSerializer.MaxJsonLength = Int32.MaxValue - 3
         Dim lastDict As Dictionary(Of String, Object) = oJavascriptSerializer.DeserializeObject(answere)
-        Dim returnObj = Model.API.http.deserializeDictionary(GetType(System.IO.Stream), lastDict)
+        Dim returnObj = Model.http.deserializeDictionary(GetType(System.IO.Stream), lastDict)
         RaiseEvent downloadFileDidFinish(returnObj)
         Return returnObj
     End Function
@@ -97,7 +97,7 @@ Public Class download
     Public Function downloadBulk(token As String, deviceId As String, fileIdsSeparatedByComma As String, locale As String, Optional largeRequest As Boolean = False) As System.IO.Stream
         ' File ids go in as one comma-separated string, with the same empty-reply handling as
         ' downloadFile.
-        Dim answere As String = Model.API.http.callRESTfunction(Model.API.http.baseURL & "download/bulk/?token=" & token & "&deviceId=" & deviceId & "&fileIdsSeparatedByComma=" & fileIdsSeparatedByComma & "&locale=" & locale & "", "GET", "", Nothing, True, 0, largeRequest)
+        Dim answere As String = Model.http.callRESTfunction(Model.http.baseURL & "download/bulk/?token=" & token & "&deviceId=" & deviceId & "&fileIdsSeparatedByComma=" & fileIdsSeparatedByComma & "&locale=" & locale & "", "GET", "", Nothing, True, 0, largeRequest)
         If answere = "" Then
             RaiseEvent downloadBulkDidFinish(Nothing)
             Return Nothing
@@ -105,7 +105,7 @@ Public Class download
         Dim oJavascriptSerializer As JavaScriptSerializer = New JavaScriptSerializer()
         oJavascriptSerializer.MaxJsonLength = Int32.MaxValue - 3
         Dim lastDict As Dictionary(Of String, Object) = oJavascriptSerializer.DeserializeObject(answere)
-        Dim returnObj = Model.API.http.deserializeDictionary(GetType(System.IO.Stream), lastDict)
+        Dim returnObj = Model.http.deserializeDictionary(GetType(System.IO.Stream), lastDict)
         RaiseEvent downloadBulkDidFinish(returnObj)
         Return returnObj
     End Function
@@ -119,7 +119,7 @@ Public Class download
     Public Function downloadPublicFile(fileId As String, linkId As String, jsoninfo As String, recipientMail As String, Optional largeRequest As Boolean = False) As System.IO.Stream
         ' Public downloads send linkId, jsoninfo and recipientMail in place of token, deviceId and
         ' locale.
-        Dim answere As String = Model.API.http.callRESTfunction(Model.API.http.baseURL & "download/publicFiles/" & fileId & "/?linkId=" & linkId & "&jsoninfo=" & jsoninfo & "&recipientMail=" & recipientMail & "", "GET", "", Nothing, True, 0, largeRequest)
+        Dim answere As String = Model.http.callRESTfunction(Model.http.baseURL & "download/publicFiles/" & fileId & "/?linkId=" & linkId & "&jsoninfo=" & jsoninfo & "&recipientMail=" & recipientMail & "", "GET", "", Nothing, True, 0, largeRequest)
         If answere = "" Then
             RaiseEvent downloadPublicFileDidFinish(Nothing)
             Return Nothing
@@ -127,7 +127,7 @@ Public Class download
         Dim oJavascriptSerializer As JavaScriptSerializer = New JavaScriptSerializer()
         oJavascriptSerializer.MaxJsonLength = Int32.MaxValue - 3
         Dim lastDict As Dictionary(Of String, Object) = oJavascriptSerializer.DeserializeObject(answere)
-        Dim returnObj = Model.API.http.deserializeDictionary(GetType(System.IO.Stream), lastDict)
+        Dim returnObj = Model.http.deserializeDictionary(GetType(System.IO.Stream), lastDict)
         RaiseEvent downloadPublicFileDidFinish(returnObj)
         Return returnObj
     End Function
@@ -138,7 +138,7 @@ Public Class download
     End Sub
     Public Event downloadPublicBulkDidFinish(value As System.IO.Stream)
     Public Function downloadPublicBulk(fileIdsSeparatedByComma As String, linkId As String, jsoninfo As String, recipientMail As String, Optional largeRequest As Boolean = False) As System.IO.Stream
-        Dim answere As String = Model.API.http.callRESTfunction(Model.API.http.baseURL & "download/publicBulk/?fileIdsSeparatedByComma=" & fileIdsSeparatedByComma & "&linkId=" & linkId & "&jsoninfo=" & jsoninfo & "&recipientMail=" & recipientMail & "", "GET", "", Nothing, True, 0, largeRequest)
+        Dim answere As String = Model.http.callRESTfunction(Model.http.baseURL & "download/publicBulk/?fileIdsSeparatedByComma=" & fileIdsSeparatedByComma & "&linkId=" & linkId & "&jsoninfo=" & jsoninfo & "&recipientMail=" & recipientMail & "", "GET", "", Nothing, True, 0, largeRequest)
         If answere = "" Then
             RaiseEvent downloadPublicBulkDidFinish(Nothing)
             Return Nothing
@@ -146,7 +146,7 @@ Public Class download
         Dim oJavascriptSerializer As JavaScriptSerializer = New JavaScriptSerializer()
         oJavascriptSerializer.MaxJsonLength = Int32.MaxValue - 3
         Dim lastDict As Dictionary(Of String, Object) = oJavascriptSerializer.DeserializeObject(answere)
-        Dim returnObj = Model.API.http.deserializeDictionary(GetType(System.IO.Stream), lastDict)
+        Dim returnObj = Model.http.deserializeDictionary(GetType(System.IO.Stream), lastDict)
         RaiseEvent downloadPublicBulkDidFinish(returnObj)
         Return returnObj
     End Function

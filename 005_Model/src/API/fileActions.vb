@@ -204,7 +204,7 @@ Public Class fileActions
         removePublicLinksThread.Start()
     End Sub
 
-    Event addPublicLinkDidFinish(value As Model.publicLinkResponse)
+    Event addPublicLinkDidFinish(value As Model.API.publicLinkResponse)
     ''' <summary>
     ''' Creates a public link for one or more files. password, expiryDateInUTC and message are sent
     ''' exactly as given. Any of them passed as Nothing is still sent, as an empty value. The method
@@ -213,7 +213,7 @@ Public Class fileActions
     Public Function addPublicLink(ByVal token As String, ByVal deviceID As String, ByVal fileIdsSeparatedByComma As String, _
                                   ByVal password As String, ByVal expiryDateInUTC As String, ByVal message As String, _
                                   ByVal fromUserId As String, ByVal fromCompanyId As String, _
-                                  ByVal locale As String, Optional ByVal largeRequest As Boolean = False) As Model.publicLinkResponse
+                                  ByVal locale As String, Optional ByVal largeRequest As Boolean = False) As Model.API.publicLinkResponse
         ' addPublicLink and getPublicLink share the fileActions/publicLink/ prefix. This call uses
         ' POST with no id after the prefix. getPublicLink uses GET with the link id appended. The
         ' verb and the presence of the id segment are the only things that separate the two
@@ -230,10 +230,10 @@ Public Class fileActions
                                                   "", "POST", "", Nothing, True, 0, largeRequest)
         If response = "" Then
             RaiseEvent addPublicLinkDidFinish(Nothing)
-            Return New Model.publicLinkResponse
+            Return New Model.API.publicLinkResponse
         End If
         Dim responseDictionary As Dictionary(Of String, Object) = (New JavaScriptSerializer() With {.MaxJsonLength = 2147483644}).DeserializeObject(response)
-        Dim publicLinkResponse As Model.publicLinkResponse = http.deserializeDictionary(GetType(Model.publicLinkResponse), responseDictionary)
+        Dim publicLinkResponse As Model.API.publicLinkResponse = http.deserializeDictionary(GetType(Model.API.publicLinkResponse), responseDictionary)
 
         RaiseEvent addPublicLinkDidFinish(publicLinkResponse)
         Return publicLinkResponse
@@ -247,13 +247,13 @@ Public Class fileActions
     End Sub
 
 
-    Event getPublicLinkDidFinish(value As Model.publicLinkForEndUserResponse)
+    Event getPublicLinkDidFinish(value As Model.API.publicLinkForEndUserResponse)
     ''' <summary>
     ''' Sends no token and no device id. The request carries only the link id in the route, plus
     ''' password, jsoninfo and recipientMail as query values. jsoninfo is passed through as text;
     ''' the method never parses it.
     ''' </summary>
-    Public Function getPublicLink(ByVal linkId As String, ByVal password As String, ByVal jsoninfo As String, ByVal recipientMail As String, Optional ByVal largeRequest As Boolean = False) As Model.publicLinkForEndUserResponse
+    Public Function getPublicLink(ByVal linkId As String, ByVal password As String, ByVal jsoninfo As String, ByVal recipientMail As String, Optional ByVal largeRequest As Boolean = False) As Model.API.publicLinkForEndUserResponse
         Dim response As String = http.callRESTfunction(http.baseURL & "fileActions/publicLink/" & linkId & "/" & _
                                                   "?password=" & encodeParam(password) & _
                                                   "&jsoninfo=" & encodeParam(jsoninfo) & _
@@ -261,10 +261,10 @@ Public Class fileActions
                                                   "", "GET", "", Nothing, True, 0, largeRequest)
         If response = "" Then
             RaiseEvent getPublicLinkDidFinish(Nothing)
-            Return New Model.publicLinkForEndUserResponse
+            Return New Model.API.publicLinkForEndUserResponse
         End If
         Dim responseDictionary As Dictionary(Of String, Object) = (New JavaScriptSerializer() With {.MaxJsonLength = 2147483644}).DeserializeObject(response)
-        Dim publicLinkResponse As Model.publicLinkForEndUserResponse = http.deserializeDictionary(GetType(Model.publicLinkForEndUserResponse), responseDictionary)
+        Dim publicLinkResponse As Model.API.publicLinkForEndUserResponse = http.deserializeDictionary(GetType(Model.API.publicLinkForEndUserResponse), responseDictionary)
 
         RaiseEvent getPublicLinkDidFinish(publicLinkResponse)
         Return publicLinkResponse
@@ -437,7 +437,7 @@ Public Class fileActions
     ' contenuti in pluginMetaData: se trova su quella cartella esattamente il valore di quel tag (con la stessa chiave presente)
     ' prende quel tag come parte del percorso della cartella.
 
-    Event renameMultipleFileDidFinish(value As Model.metadataListResponse)
+    Event renameMultipleFileDidFinish(value As Model.API.metadataListResponse)
     ''' <summary>
     ''' Renames many files in one request, using the rule set described above. The whole
     ''' renameRulesJSON string goes into the query after escaping, and its escaped length is what
@@ -449,7 +449,7 @@ Public Class fileActions
                                        ByVal fileIdsSeparatedByComma As String, _
                                        ByVal renameRulesJSON As String, _
                                        ByVal companyId As String, _
-                                       Optional ByVal largeRequest As Boolean = False) As Model.metadataListResponse
+                                       Optional ByVal largeRequest As Boolean = False) As Model.API.metadataListResponse
         Dim response As String = http.callRESTfunction(http.baseURL & "fileActions/renameMultiple/" & _
                                                   "?token=" & encodeParam(token) & _
                                                   "&deviceID=" & encodeParam(deviceID) & _
@@ -460,10 +460,10 @@ Public Class fileActions
                                                   "", "POST", "", Nothing, True, 0, largeRequest)
         If response = "" Then
             RaiseEvent renameMultipleFileDidFinish(Nothing)
-            Return New Model.metadataListResponse
+            Return New Model.API.metadataListResponse
         End If
         Dim responseDictionary As Dictionary(Of String, Object) = (New JavaScriptSerializer() With {.MaxJsonLength = 2147483644}).DeserializeObject(response)
-        Dim filesResponse As Model.metadataListResponse = http.deserializeDictionary(GetType(Model.metadataListResponse), responseDictionary)
+        Dim filesResponse As Model.API.metadataListResponse = http.deserializeDictionary(GetType(Model.API.metadataListResponse), responseDictionary)
 
         RaiseEvent renameMultipleFileDidFinish(filesResponse)
         Return filesResponse
@@ -479,7 +479,7 @@ Public Class fileActions
         renameThread.Start()
     End Sub
 
-    Event encryptFilesDidFinish(value As Model.metadataListResponse)
+    Event encryptFilesDidFinish(value As Model.API.metadataListResponse)
     ''' <summary>
     ''' deleteOriginal and encryptAsHtml are strings, not Booleans, and reach the service exactly as
     ''' the caller spells them. Nothing here converts True to text or checks the value. The password
@@ -491,7 +491,7 @@ Public Class fileActions
                                        ByVal deleteOriginal As String, _
                                        ByVal encryptAsHtml As String, _
                                        ByVal companyId As String, _
-                                       Optional ByVal largeRequest As Boolean = False) As Model.metadataListResponse
+                                       Optional ByVal largeRequest As Boolean = False) As Model.API.metadataListResponse
         Dim response As String = http.callRESTfunction(http.baseURL & "fileActions/encryptFiles/" & _
                                                   "?token=" & encodeParam(token) & _
                                                   "&deviceID=" & encodeParam(deviceID) & _
@@ -504,10 +504,10 @@ Public Class fileActions
                                                   "", "POST", "", Nothing, True, 0, largeRequest)
         If response = "" Then
             RaiseEvent encryptFilesDidFinish(Nothing)
-            Return New Model.metadataListResponse
+            Return New Model.API.metadataListResponse
         End If
         Dim responseDictionary As Dictionary(Of String, Object) = (New JavaScriptSerializer() With {.MaxJsonLength = 2147483644}).DeserializeObject(response)
-        Dim filesResponse As Model.metadataListResponse = http.deserializeDictionary(GetType(Model.metadataListResponse), responseDictionary)
+        Dim filesResponse As Model.API.metadataListResponse = http.deserializeDictionary(GetType(Model.API.metadataListResponse), responseDictionary)
 
         RaiseEvent encryptFilesDidFinish(filesResponse)
         Return filesResponse
@@ -523,14 +523,14 @@ Public Class fileActions
         encryptThread.Start()
     End Sub
 
-    Event decryptFilesDidFinish(value As Model.metadataListResponse)
+    Event decryptFilesDidFinish(value As Model.API.metadataListResponse)
     ''' <summary>
     ''' Counterpart of encryptFiles. It takes the same id list and password, without the
     ''' deleteOriginal and encryptAsHtml switches, and returns the affected files as a
     ''' metadataListResponse.
     ''' </summary>
     Public Function decryptFiles(ByVal token As String, ByVal deviceID As String, ByVal locale As String, ByVal fileIdsSeparatedByComma As String, ByVal password As String, _
-                                       ByVal companyId As String, Optional ByVal largeRequest As Boolean = False) As Model.metadataListResponse
+                                       ByVal companyId As String, Optional ByVal largeRequest As Boolean = False) As Model.API.metadataListResponse
         Dim response As String = http.callRESTfunction(http.baseURL & "fileActions/decryptFiles/" & _
                                                   "?token=" & encodeParam(token) & _
                                                   "&deviceID=" & encodeParam(deviceID) & _
@@ -541,10 +541,10 @@ Public Class fileActions
                                                   "", "POST", "", Nothing, True, 0, largeRequest)
         If response = "" Then
             RaiseEvent decryptFilesDidFinish(Nothing)
-            Return New Model.metadataListResponse
+            Return New Model.API.metadataListResponse
         End If
         Dim responseDictionary As Dictionary(Of String, Object) = (New JavaScriptSerializer() With {.MaxJsonLength = 2147483644}).DeserializeObject(response)
-        Dim filesResponse As Model.metadataListResponse = http.deserializeDictionary(GetType(Model.metadataListResponse), responseDictionary)
+        Dim filesResponse As Model.API.metadataListResponse = http.deserializeDictionary(GetType(Model.API.metadataListResponse), responseDictionary)
 
         RaiseEvent decryptFilesDidFinish(filesResponse)
         Return filesResponse
@@ -555,7 +555,7 @@ Public Class fileActions
         decryptThread.Start()
     End Sub
 
-    Event tagFilesDidFinish(value As Model.metadataListResponse)
+    Event tagFilesDidFinish(value As Model.API.metadataListResponse)
     ''' <summary>
     ''' Adds tags to files. Both lists are single comma-joined values, so a tag that itself contains
     ''' a comma cannot be told apart from two tags once joined. Returns a metadataListResponse,
@@ -564,7 +564,7 @@ Public Class fileActions
     Public Function tagFiles(ByVal token As String, ByVal deviceID As String, ByVal locale As String, _
                                            ByVal fileIdsSeparatedByComma As String, ByVal tagsSeparatedByComma As String, _
                                            ByVal companyId As String, _
-                                           Optional ByVal largeRequest As Boolean = False) As Model.metadataListResponse
+                                           Optional ByVal largeRequest As Boolean = False) As Model.API.metadataListResponse
         Dim response As String = http.callRESTfunction(http.baseURL & "fileActions/tagFiles/?token=" & encodeParam(token) & _
                                                   "&deviceID=" & encodeParam(deviceID) & _
                                                   "&locale=" & encodeParam(locale) & _
@@ -574,10 +574,10 @@ Public Class fileActions
                                                   "", "POST", "", Nothing, True, 0, largeRequest)
         If response = "" Then
             RaiseEvent tagFilesDidFinish(Nothing)
-            Return New Model.metadataListResponse
+            Return New Model.API.metadataListResponse
         End If
         Dim responseDictionary As Dictionary(Of String, Object) = (New JavaScriptSerializer() With {.MaxJsonLength = 2147483644}).DeserializeObject(response)
-        Dim filesResponse As Model.metadataListResponse = http.deserializeDictionary(GetType(Model.metadataListResponse), responseDictionary)
+        Dim filesResponse As Model.API.metadataListResponse = http.deserializeDictionary(GetType(Model.API.metadataListResponse), responseDictionary)
 
         RaiseEvent tagFilesDidFinish(filesResponse)
         Return filesResponse
@@ -699,7 +699,7 @@ Public Class fileActions
     ' Ottiene, per l'utente passato, la notificazione associata al documento, se l'utente non è il proprietario del documento.
     ' Nel caso l'utente sia il proprietario la funzione restituisce una stringa vuota
 
-    Event getNotificationsForFileDidFinish(value As Model.fileNotificationResponse)
+    Event getNotificationsForFileDidFinish(value As Model.API.fileNotificationResponse)
     ''' <summary>
     ''' userMail is a route segment after the file id; token, deviceId, fromCompanyId and locale are
     ''' query values.
@@ -707,7 +707,7 @@ Public Class fileActions
     Public Function getNotificationsForFile(ByVal fileId As String, ByVal userMail As String, _
                 ByVal token As String, ByVal deviceId As String, ByVal fromCompanyId As String, _
                 ByVal locale As String, _
-                Optional ByVal largeRequest As Boolean = False) As Model.fileNotificationResponse
+                Optional ByVal largeRequest As Boolean = False) As Model.API.fileNotificationResponse
         Dim response As String = http.callRESTfunction(http.baseURL & "fileActions/fileNotifications/" & fileId & "/" & userMail & "/" & _
                                                   "?token=" & encodeParam(token) & _
                                                   "&deviceId=" & encodeParam(deviceId) & _
@@ -717,10 +717,10 @@ Public Class fileActions
 
         If response = "" Then
             RaiseEvent getNotificationsForFileDidFinish(Nothing)
-            Return New Model.fileNotificationResponse
+            Return New Model.API.fileNotificationResponse
         End If
         Dim responseDictionary As Dictionary(Of String, Object) = (New JavaScriptSerializer() With {.MaxJsonLength = 2147483644}).DeserializeObject(response)
-        Dim fileNotificationsResponse As Model.fileNotificationResponse = http.deserializeDictionary(GetType(Model.fileNotificationResponse), responseDictionary)
+        Dim fileNotificationsResponse As Model.API.fileNotificationResponse = http.deserializeDictionary(GetType(Model.API.fileNotificationResponse), responseDictionary)
 
         RaiseEvent getNotificationsForFileDidFinish(fileNotificationsResponse)
         Return fileNotificationsResponse
@@ -737,7 +737,7 @@ Public Class fileActions
     ' Ottiene tutte le notifiche associate ai documenti per tale utente.
     ' Una notifica è associata a un documento se l'utente sopra specificato non possiede quel documento.
 
-    Event getNotificationsForUserDidFinish(value As Model.fileNotificationListResponse)
+    Event getNotificationsForUserDidFinish(value As Model.API.fileNotificationListResponse)
     ''' <summary>
     ''' numberOfResults and offset are strings sent as given. If either is passed as Nothing, it is
     ''' sent as an empty value.
@@ -745,7 +745,7 @@ Public Class fileActions
     Public Function getNotificationsForUser(ByVal userMail As String, _
                 ByVal token As String, ByVal deviceId As String, ByVal fromCompanyId As String, _
                 ByVal numberOfResults As String, ByVal offset As String, ByVal locale As String, _
-                Optional ByVal largeRequest As Boolean = False) As Model.fileNotificationListResponse
+                Optional ByVal largeRequest As Boolean = False) As Model.API.fileNotificationListResponse
         Dim response As String = http.callRESTfunction(http.baseURL & "fileActions/userFileNotifications/" & userMail & "/" & _
                                                   "?token=" & encodeParam(token) & _
                                                   "&deviceId=" & encodeParam(deviceId) & _
@@ -757,10 +757,10 @@ Public Class fileActions
 
         If response = "" Then
             RaiseEvent getNotificationsForUserDidFinish(Nothing)
-            Return New Model.fileNotificationListResponse
+            Return New Model.API.fileNotificationListResponse
         End If
         Dim responseDictionary As Dictionary(Of String, Object) = (New JavaScriptSerializer() With {.MaxJsonLength = 2147483644}).DeserializeObject(response)
-        Dim fileNotificationsResponse As Model.fileNotificationListResponse = http.deserializeDictionary(GetType(Model.fileNotificationListResponse), responseDictionary)
+        Dim fileNotificationsResponse As Model.API.fileNotificationListResponse = http.deserializeDictionary(GetType(Model.API.fileNotificationListResponse), responseDictionary)
 
         RaiseEvent getNotificationsForUserDidFinish(fileNotificationsResponse)
         Return fileNotificationsResponse
@@ -777,13 +777,13 @@ Public Class fileActions
     ' Ottiene tutte le notifiche associate ai documenti per i documenti il cui owner appartiene all' azienda
     ' Una notifica è associata a un documento se l'utente sopra specificato non possiede quel documento.
 
-    Event getNotificationsForCompanyDidFinish(value As Model.fileNotificationListResponse)
+    Event getNotificationsForCompanyDidFinish(value As Model.API.fileNotificationListResponse)
     ''' <summary>
     ''' Takes the same paging strings as getNotificationsForUser, but the route has no user segment.
     ''' </summary>
     Public Function getNotificationsForCompany(ByVal token As String, ByVal deviceId As String, ByVal fromCompanyId As String, _
                 ByVal numberOfResults As String, ByVal offset As String, ByVal locale As String, _
-                Optional ByVal largeRequest As Boolean = False) As Model.fileNotificationListResponse
+                Optional ByVal largeRequest As Boolean = False) As Model.API.fileNotificationListResponse
         Dim response As String = http.callRESTfunction(http.baseURL & "fileActions/companyFileNotifications/" & _
                                                   "?token=" & encodeParam(token) & _
                                                   "&deviceId=" & encodeParam(deviceId) & _
@@ -795,10 +795,10 @@ Public Class fileActions
 
         If response = "" Then
             RaiseEvent getNotificationsForCompanyDidFinish(Nothing)
-            Return New Model.fileNotificationListResponse
+            Return New Model.API.fileNotificationListResponse
         End If
         Dim responseDictionary As Dictionary(Of String, Object) = (New JavaScriptSerializer() With {.MaxJsonLength = 2147483644}).DeserializeObject(response)
-        Dim fileNotificationsResponse As Model.fileNotificationListResponse = http.deserializeDictionary(GetType(Model.fileNotificationListResponse), responseDictionary)
+        Dim fileNotificationsResponse As Model.API.fileNotificationListResponse = http.deserializeDictionary(GetType(Model.API.fileNotificationListResponse), responseDictionary)
 
         RaiseEvent getNotificationsForCompanyDidFinish(fileNotificationsResponse)
         Return fileNotificationsResponse
@@ -882,10 +882,10 @@ Public Class fileActions
     End Sub
 
     ' Ottiene la lista dei tipi di documento associati all' azienda o dall' utente
-    Event getDocumentTypesDidFinish(value As Model.documentTypesResponse)
+    Event getDocumentTypesDidFinish(value As Model.API.documentTypesResponse)
     Public Function getDocumentTypes(ByVal token As String, ByVal deviceId As String, _
                     ByVal fromCompanyId As String, ByVal locale As String, _
-                    Optional ByVal largeRequest As Boolean = False) As Model.documentTypesResponse
+                    Optional ByVal largeRequest As Boolean = False) As Model.API.documentTypesResponse
         ' Read with GET. It returns a documentTypesResponse, which is a different type from the
         ' documentTypeResponse returned by getDocumentType.
         Dim response As String = http.callRESTfunction(http.baseURL & "fileActions/documentTypes/" & _
@@ -897,11 +897,11 @@ Public Class fileActions
 
         If response = "" Then
             RaiseEvent getDocumentTypesDidFinish(Nothing)
-            Return New Model.documentTypesResponse
+            Return New Model.API.documentTypesResponse
         End If
 
         Dim responseDictionary As Dictionary(Of String, Object) = (New JavaScriptSerializer() With {.MaxJsonLength = 2147483644}).DeserializeObject(response)
-        Dim documentTypesResponse As Model.documentTypesResponse = http.deserializeDictionary(GetType(Model.documentTypesResponse), responseDictionary)
+        Dim documentTypesResponse As Model.API.documentTypesResponse = http.deserializeDictionary(GetType(Model.API.documentTypesResponse), responseDictionary)
 
         RaiseEvent getDocumentTypesDidFinish(documentTypesResponse)
         Return documentTypesResponse
@@ -1050,10 +1050,10 @@ Public Class fileActions
         tagWithDocumentTypeThread.Start()
     End Sub
 
-    Event getDocumentTypeDidFinish(value As Model.documentTypeResponse)
+    Event getDocumentTypeDidFinish(value As Model.API.documentTypeResponse)
     Public Function getDocumentType(ByVal fileId As String, ByVal token As String, ByVal deviceId As String, _
                     ByVal fromCompanyId As String, ByVal locale As String, _
-                    Optional ByVal largeRequest As Boolean = False) As Model.documentTypeResponse
+                    Optional ByVal largeRequest As Boolean = False) As Model.API.documentTypeResponse
         ' The file id is a route segment. The reply is parsed as a single documentTypeResponse.
         Dim response As String = http.callRESTfunction(http.baseURL & "fileActions/documentTypes/get/" & fileId & "/" & _
                                                   "?token=" & encodeParam(token) & _
@@ -1064,11 +1064,11 @@ Public Class fileActions
 
         If response = "" Then
             RaiseEvent getDocumentTypeDidFinish(Nothing)
-            Return New Model.documentTypeResponse
+            Return New Model.API.documentTypeResponse
         End If
 
         Dim responseDictionary As Dictionary(Of String, Object) = (New JavaScriptSerializer() With {.MaxJsonLength = 2147483644}).DeserializeObject(response)
-        Dim documentTypesResponse As Model.documentTypeResponse = http.deserializeDictionary(GetType(Model.documentTypeResponse), responseDictionary)
+        Dim documentTypesResponse As Model.API.documentTypeResponse = http.deserializeDictionary(GetType(Model.API.documentTypeResponse), responseDictionary)
 
         RaiseEvent getDocumentTypeDidFinish(documentTypesResponse)
         Return documentTypesResponse
@@ -1080,8 +1080,8 @@ Public Class fileActions
         getDocumentTypeThread.Start()
     End Sub
 
-    Event getFullPreviewDidFinish(value As Model.fullPreviewResponse)
-    Public Function getFullPreview(ByVal fileId As String, ByVal token As String, ByVal deviceId As String, ByVal locale As String, ByVal companyId As String, ByVal offset As String, ByVal numberOfPages As String, Optional ByVal largeRequest As Boolean = False) As Model.fullPreviewResponse
+    Event getFullPreviewDidFinish(value As Model.API.fullPreviewResponse)
+    Public Function getFullPreview(ByVal fileId As String, ByVal token As String, ByVal deviceId As String, ByVal locale As String, ByVal companyId As String, ByVal offset As String, ByVal numberOfPages As String, Optional ByVal largeRequest As Boolean = False) As Model.API.fullPreviewResponse
         ' offset and numberOfPages are strings sent as given. The file id is a route segment and
         ' companyId uses the companyId key, not fromCompanyId.
         Dim response As String = http.callRESTfunction(http.baseURL & "fileActions/fullPreview/" & fileId & "/" & _
@@ -1095,11 +1095,11 @@ Public Class fileActions
 
         If response = "" Then
             RaiseEvent getFullPreviewDidFinish(Nothing)
-            Return New Model.fullPreviewResponse
+            Return New Model.API.fullPreviewResponse
         End If
 
         Dim responseDictionary As Dictionary(Of String, Object) = (New JavaScriptSerializer() With {.MaxJsonLength = 2147483644}).DeserializeObject(response)
-        Dim fullPreviewResponse As Model.fullPreviewResponse = http.deserializeDictionary(GetType(Model.fullPreviewResponse), responseDictionary)
+        Dim fullPreviewResponse As Model.API.fullPreviewResponse = http.deserializeDictionary(GetType(Model.API.fullPreviewResponse), responseDictionary)
 
         RaiseEvent getFullPreviewDidFinish(fullPreviewResponse)
         Return fullPreviewResponse
