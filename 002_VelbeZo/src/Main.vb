@@ -153,6 +153,7 @@ Module Main
     End Sub
 
     Private Sub commonInitOperations()
+        http.baseURL = If(Configuration.ConfigurationManager.AppSettings("apiBaseURL"), http.baseURL)
         closeOtherInstances()
         My.User.InitializeWithWindowsUser()
         Application.EnableVisualStyles()

@@ -41,7 +41,7 @@ Public Class pdfEditor
     End Function
 
     Public Shared Function signPdf(pdfPath As String, signatureImagePath As String, signatureBase64Data As String, Optional signature2ImagePath As String = "", Optional signature2Base64Data As String = "", Optional signDigitally As Boolean = True) As String
-        Return multipleSignPdf("", pdfPath, {signatureImagePath, signature2ImagePath}, {signatureBase64Data, signature2Base64Data}, {60, 700}, {}, 375, 150)
+        Return multipleSignPdf("", pdfPath, {signatureImagePath, signature2ImagePath}, {signatureBase64Data, signature2Base64Data}, {60, 700}, {200, 200}, 375, 150)
     End Function
     Public Shared Function multipleSignPdf(prefixId As String, pdfPath As String, signatureImagePaths As String(), signaturesBase64Data As String(), xCoordinates As String(), yCoordinates As String(), sinatureWidth As Integer, signatureHeight As Integer,
                                             Optional pageNumbers As List(Of Integer) = Nothing, Optional isRevoking As Boolean = False) As String
@@ -101,16 +101,16 @@ Public Class pdfEditor
         End Try
         Return finalOutputPdfPath
     End Function
-    Private Shared Property certPass As String = "CERT_PASSWORD"
-    Private Shared Property CRL_URL As String = "http://www.cert.fnmt.es/crlsrep/CRL172.crl"
-    Private Shared Property timestamp_URL As String = "http://timestamp.digicert.com"
-    Private Shared Property certPath As String = "C:\inetpub\wwwotros\ET Firma API\auxiliar\GARTENEX.pfx"
-    Private Shared Property tempCertDirectory As String = "C:\inetpub\wwwotros\ET Firma API\auxiliar\certificados temp\"
+    Public Shared Property certPass As String = If(Configuration.ConfigurationManager.AppSettings("pdfEditor.certPass"), "CERT_PASSWORD")
+    Public Shared Property CRL_URL As String = If(Configuration.ConfigurationManager.AppSettings("pdfEditor.CRL_URL"), "http://www.cert.fnmt.es/crlsrep/CRL172.crl")
+    Public Shared Property timestamp_URL As String = If(Configuration.ConfigurationManager.AppSettings("pdfEditor.timestamp_URL"), "http://timestamp.digicert.com")
+    Public Shared Property certPath As String = If(Configuration.ConfigurationManager.AppSettings("pdfEditor.certPath"), "C:\inetpub\wwwotros\ET Firma API\auxiliar\GARTENEX.pfx")
+    Public Shared Property tempCertDirectory As String = If(Configuration.ConfigurationManager.AppSettings("pdfEditor.tempCertDirectory"), "C:\inetpub\wwwotros\ET Firma API\auxiliar\certificados temp\")
 
     Private Shared Sub Sign(inputPDF As String, outputPDF As String, SigReason As String, SigContact As String, SigLocation As String, visible As Boolean, biometricDataBase64 As String, signatureIdentifier As String, fileSHA As String, Optional image As iTextSharp.text.Image = Nothing, Optional position As iTextSharp.text.Rectangle = Nothing, Optional pageNumber As Integer = -1, Optional isRevoking As Boolean = False, Optional originalFileName As String = "")
         Dim tempCert As String = tempCertDirectory & System.Guid.NewGuid.ToString & ".pfx"
-        If Not IO.Directory.Exists(tempCertDirectory) Then
-            IO.Directory.CreateDirectory(tempCertDirectory)
+        If Not System.IO.Directory.Exists(tempCertDirectory) Then
+            System.IO.Directory.CreateDirectory(tempCertDirectory)
         End If
         File.Copy(certPath, tempCert)
 
@@ -119,7 +119,7 @@ Public Class pdfEditor
         Dim cert As New Cert(tempCert, certPass)
         ' Creating the reader and the stamper
         Using reader As New PdfReader(inputPDF)
-            Using stamper As PdfStamper = PdfStamper.CreateSignature(reader, New IO.FileStream(outputPDF, IO.FileMode.Create, FileAccess.Write), vbNullChar, Nothing, True)
+            Using output As New System.IO.FileStream(outputPDF, System.IO.FileMode.Create, FileAccess.Write), stamper As PdfStamper = PdfStamper.CreateSignature(reader, output, vbNullChar, Nothing, True)
                 reader.Appendable = True
 
 
@@ -127,21 +127,21 @@ Public Class pdfEditor
                     pageNumber = reader.NumberOfPages
                 End If
                 Dim appearance As PdfSignatureAppearance = stamper.SignatureAppearance
-                appearance.SignatureRenderingMode = PdfSignatureAppearance.RenderingMode.GRAPHIC
+                appearance.Render = PdfSignatureAppearance.SignatureRender.GraphicAndDescription : appearance.Layer2Text = ""
                 If isRevoking Then
-                    appearance.SignatureRenderingMode = PdfSignatureAppearance.RenderingMode.GRAPHIC_AND_DESCRIPTION
+                    appearance.Render = PdfSignatureAppearance.SignatureRender.GraphicAndDescription
                     appearance.Layer2Text = "Revoco " & vbNewLine & Now.ToShortDateString()
                 End If
                 ' Set signature appearance
                 appearance.Reason = SigReason
-                appearance.LocationCaption = SigLocation
+                appearance.Location = SigLocation
                 appearance.SignatureGraphic = image
                 appearance.SetVisibleSignature(position, pageNumber, name)
 
                 appearance.SignatureEvent = New signatureEvent(signatureIdentifier, biometricDataBase64, My.Application.Info.Version.ToString, fileSHA, originalFileName)
                 ' Creating the signature 
                 Dim pks As IExternalSignature = New PrivateKeySignature(cert.Akp, DigestAlgorithms.SHA256)
-                Dim ocspclient As IOcspClient = New OcspClientBouncyCastle(New OcspVerifier(Nothing, Nothing))
+                Dim ocspclient As IOcspClient = New OcspClientBouncyCastle(cert.Chain(0), cert.Chain(cert.Chain.Length - 1), CertificateUtil.GetOcspUrl(cert.Chain(0)))
                 Dim crlList As ICollection(Of ICrlClient) = New List(Of ICrlClient)
                 Dim crlclient As New CrlClientOnline(cert.Chain)
                 crlList.Add(New CrlClientOnline(CRL_URL))
@@ -217,8 +217,8 @@ Class Cert
     Private Sub processCert()
         Dim keyAlias As String = Nothing
         Dim pk12 As Pkcs12Store
-        Using certStream As New IO.FileStream(Path, IO.FileMode.Open, IO.FileAccess.Read)
-            pk12 = New Pkcs12Store(certStream, m_password.ToCharArray())
+        Using certStream As New System.IO.FileStream(Path, System.IO.FileMode.Open, System.IO.FileAccess.Read)
+            pk12 = New Pkcs12StoreBuilder().Build() : pk12.Load(certStream, m_password.ToCharArray())
         End Using
         For Each Alias1 As Object In pk12.Aliases
             keyAlias = CStr(Alias1)
