@@ -11,7 +11,7 @@ Public Class uploadForm
         tabletName = ptabletName
     End Sub
 
-    Private Sub uploadForm_Load(sender As Object, e As EventArgs) Handles MyBase.Load
+    Private Sub uploadForm_Shown(sender As Object, e As EventArgs) Handles MyBase.Shown
         Dim hilo As New Thread(New ThreadStart(AddressOf Me.sendAction))
         hilo.Start()
     End Sub
@@ -19,7 +19,7 @@ Public Class uploadForm
 
     Delegate Sub callBack(ByVal params As Object)
     Private Sub sendAction()
-        ' Load starts this on a worker thread, so InvokeRequired is true; the upload runs here and
+        ' Shown starts this on a worker thread, so InvokeRequired is true; the upload runs here and
         ' only the close goes back to the UI thread.
         If Me.InvokeRequired Then
             startUploadFDoc(filepaths)

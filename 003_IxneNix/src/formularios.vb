@@ -7,7 +7,7 @@ Public Class formularios
         If Me.TreeView1.SelectedNode IsNot Nothing Then
             Dim rutaPlantilla As String = IxneNix.localSettings.rutaCarpetaFormularios & Me.TreeView1.SelectedNode.Text & ".xml"
             ' Every file in the output folder is deleted before each generation.
-            For Each str In Directory.GetFiles(IxneNix.localSettings.rutaCarpetaFormulariosCreados)
+            For Each str As String In Directory.GetFiles(IxneNix.localSettings.rutaCarpetaFormulariosCreados)
                 File.Delete(str)
             Next
 
@@ -94,7 +94,7 @@ Public Class formularios
         IO.File.WriteAllText(path, xmlContent, System.Text.Encoding.Default)
         ' Blocks this window until the signing tool exits; the save dialog opens only if the
         ' signed PDF exists.
-        System.Diagnostics.Process.Start("LorvoTo API.exe", "src=" & Chr(34) & path & Chr(34)).WaitForExit()
+        System.Diagnostics.Process.Start("ETFirma API.exe", "src=" & Chr(34) & path & Chr(34)).WaitForExit()
         If File.Exists(path2) Then
             Dim f As New saveSignedDocument(path2)
             f.ShowDialog()

@@ -160,7 +160,8 @@ Public Class start
 
     ''' <summary>
     ''' A left click starts a 200 ms timer whose tick opens the menu through NotifyIcon's non-public
-    ''' ShowContextMenu. Otherwise only a right click opens it.
+    ''' ShowContextMenu, or at the pointer where NotifyIcon has none (Mono). Otherwise only a right
+    ''' click opens it.
     ''' </summary>
     Private Sub icon_click(sender As Object, e As MouseEventArgs)
         If (e.Button = MouseButtons.Left) Then
@@ -174,7 +175,8 @@ Public Class start
     ''Mostramos el menú en modo de notificación
     Sub timerSingleClickOnIconTimerTick(sender As Timer, e As EventArgs)
         ''usamos reflexion (introspección se llama así, no?)
-        GetType(NotifyIcon).GetMethod("ShowContextMenu", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(icon, Nothing)
+        Dim showContextMenu = GetType(NotifyIcon).GetMethod("ShowContextMenu", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic)
+        If showContextMenu IsNot Nothing Then showContextMenu.Invoke(icon, Nothing) Else menu.Show(Control.MousePosition)
         ' Turning the timer off makes the menu open once per click rather than every 200 ms.
         timerSingleClickOnIcon.Enabled = False
     End Sub

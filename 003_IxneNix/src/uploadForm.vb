@@ -20,7 +20,7 @@ Public Class uploadForm
     End Sub
 
 
-    Private Sub uploadForm_Load(sender As Object, e As EventArgs) Handles MyBase.Load
+    Private Sub uploadForm_Shown(sender As Object, e As EventArgs) Handles MyBase.Shown
         Me.Label1.Text = "Cargando en ET Documental"
         Dim t = New Thread(AddressOf Me.sendAction)
         t.Start()
@@ -28,8 +28,8 @@ Public Class uploadForm
     End Sub
 
     Private Sub sendAction()
-        ' This is true here because the handle exists once Load fires. Called on the UI thread, it
-        ' would do nothing.
+        ' This is true here because the form is shown before the thread starts. Called on the UI
+        ' thread, it would do nothing.
         If Me.InvokeRequired Then
             startUploadFDoc(filepaths)
             ' Files are deleted even when a chunk failed and the upload stopped early.
@@ -186,7 +186,7 @@ fin:
                         localSettings.computerId,
                         "es",
                         99,
-                        9,
+                        0,
                         "",
                         False
                         ).value
