@@ -63,6 +63,8 @@ Module Main
         Else
             needsLogin = Not New API.Login().tokenIsValid(localSettings.token, False).success
         End If
+        ' A token the server no longer accepts is dropped, so the login below asks for a new one.
+        If needsLogin Then localSettings.token = ""
         ' An explicit login request shows the login dialog and then always ends the process.
         If (showLoginWindow.ToLower() = "true") Then
             Dim login = New Login()
@@ -82,16 +84,16 @@ Module Main
             End If
         End If
 
-        pdflocation = getValueForArgument(arguments, "src").ToLower()
+        pdflocation = getValueForArgument(arguments, "src")
         If pdflocation = "" Then
             message.print("Error: falta el parámetro src")
             Application.Exit()
             Environment.Exit(0)
         End If
         ' A value without "\" is treated as relative, e.g. "doc.pdf" becomes "<current
-        ' dir>\doc.pdf", all lowercased.
+        ' dir>\doc.pdf". The case is kept, so the file is found where names are case-sensitive.
         If Not pdflocation.Contains("\") Then
-            pdflocation = Environment.CurrentDirectory.ToLower() + "\" + pdflocation.ToLower()
+            pdflocation = Environment.CurrentDirectory + "\" + pdflocation
         End If
 
         Dim mode = getValueForArgument(arguments, "mode")

@@ -25,10 +25,14 @@ Public Class localSettings
         End Get
     End Property
 
+    ''' <summary>
+    ''' Written with "\" as the print folder is (printerBrain), so the signing program takes the
+    ''' paths it is given as absolute.
+    ''' </summary>
     Private Shared Function folder(ByVal name As String) As String
-        Dim dir As String = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData), "IxneNix", name)
+        Dim dir As String = Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData) & "\IxneNix\" & name & "\"
         Directory.CreateDirectory(dir)
-        Return dir & Path.DirectorySeparatorChar
+        Return dir
     End Function
 
     Public Shared ReadOnly Property token As String

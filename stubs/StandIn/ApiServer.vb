@@ -91,6 +91,20 @@ Public Class ApiServer
         t.Start()
     End Sub
 
+    ''' <summary>
+    ''' Logs the user in to the document server as its desktop programs do, writing the session
+    ''' to their common store (ETBox).
+    ''' </summary>
+    Public Sub writeDocumentServerSession()
+        Dim token As String = Guid.NewGuid.ToString
+        validTokens.Add(token)
+        Dim store = settingsCS.settingsHandler.defaultInCommonApplicationDataFromETBox("")
+        store.setValue("token", token)
+        store.setValue("computerId", "stand-in")
+        store.setValue("userName", userMail)
+        store.setValue("OTLK_selectedCompanyId", "1")
+    End Sub
+
     Public Sub [Stop]()
         listener.Stop()
     End Sub

@@ -1,6 +1,8 @@
 ' Stand-in servers for runs of the two programs on this machine. Usage:
 '   mono StandIn.exe [port] [mail=user@example.com] [password=secret] [tablet=Tableta 1]
 ' The HTTP server listens on 127.0.0.1:port (8765 by default) and the SMTP server on port + 1.
+' Like the document server's desktop programs, it writes a session of the user to their common
+' store (ETBox), where the virtual printer reads it.
 Module Program
     Sub Main(args As String())
         Dim port As Integer = 8765
@@ -17,6 +19,7 @@ Module Program
         Next
         If server.tablets.Count = 0 Then server.addTablet("Tableta 1")
         server.Start()
+        server.writeDocumentServerSession()
         Dim smtp As New SmtpServer(port + 1)
         smtp.Start()
         Console.WriteLine("API server: " & server.apiBaseURL)
