@@ -210,10 +210,11 @@ Public MustInherit Class persistentList
         If allowDuplicates Then
             listOfAdditions.Add(obj)
         Else
-            ' A stored row whose non-key columns all hold the same values is a duplicate.
+            ' A stored row whose non-key columns all hold the same values is a duplicate. Values are
+            ' compared serialized, so lists and other objects compare by content.
             Dim columns = databaseTypesOfObjectProperties().FindAll(Function(c) Not c.isPrimaryKey)
             For Each o As Object In Me.list
-                If columns.TrueForAll(Function(c) Object.Equals(CallByName(o, c.name, CallType.Get), CallByName(obj, c.name, CallType.Get))) Then Exit Sub
+                If columns.TrueForAll(Function(c) serializer.objectToString(CallByName(o, c.name, CallType.Get)) = serializer.objectToString(CallByName(obj, c.name, CallType.Get))) Then Exit Sub
             Next
             listOfAdditions.Add(obj)
 

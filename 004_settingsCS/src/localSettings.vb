@@ -69,12 +69,13 @@ Public Class localSettings
 
     ''' <summary>
     ''' Throws if userCod resolves outside baseDir, for example "..\x". On success it returns the
-    ''' joined path as built, with a trailing backslash, not the normalized one.
+    ''' joined path as built, with a trailing backslash, not the normalized one. The check reads
+    ''' "\" as this system's separator.
     ''' </summary>
     Private Shared Function userFolder(baseDir As String, userCod As String) As String
         Dim dir = baseDir & userCod & "\"
-        Dim basePath = Path.GetFullPath(baseDir)
-        Dim fullPath = Path.GetFullPath(dir)
+        Dim basePath = Path.GetFullPath(baseDir.Replace("\"c, Path.DirectorySeparatorChar))
+        Dim fullPath = Path.GetFullPath(dir.Replace("\"c, Path.DirectorySeparatorChar))
         If Not fullPath.StartsWith(basePath, StringComparison.OrdinalIgnoreCase) Then
             Throw New ArgumentException("Invalid user code.", "userCod")
         End If
