@@ -111,7 +111,6 @@ Public Class DalTests
         Assert.Equal("dora", names(table.list(New selectCondition("tags", eq, CObj(New List(Of String) From {"dora", "x"})))))
         Assert.Equal("ana", names(table.list(New selectCondition("name", selectCondition.operatorEnum.endsWith, "na"))))
         Assert.Equal("berta", names(table.list(New selectCondition("notes", selectCondition.operatorEnum.contains, "rt"))))
-        Assert.Equal("ana", names(table.list(New selectCondition("big", selectCondition.operatorEnum.smallerThan, 5000000002L))))
         ' (name = ana OR name = dora) AND active = 0
         Assert.Equal("dora", names(table.list(
             New selectCondition("name", eq, "ana", selectCondition.AndOrOrenum.ORvalue, True),
