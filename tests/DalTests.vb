@@ -111,11 +111,11 @@ Public Class DalTests
         Assert.Equal("dora", names(table.list(New selectCondition("tags", eq, CObj(New List(Of String) From {"dora", "x"})))))
         Assert.Equal("ana", names(table.list(New selectCondition("name", selectCondition.operatorEnum.endsWith, "na"))))
         Assert.Equal("berta", names(table.list(New selectCondition("notes", selectCondition.operatorEnum.contains, "rt"))))
-        ' (name = ana OR name = dora) AND active = 0
+        ' active = 0 AND (name = ana OR name = dora): each condition carries the link to the next.
         Assert.Equal("dora", names(table.list(
-            New selectCondition("name", eq, "ana", selectCondition.AndOrOrenum.ORvalue, True),
-            New selectCondition("name", eq, "dora", selectCondition.AndOrOrenum.ANDvalue, False, True),
-            New selectCondition("active", eq, 0))))
+            New selectCondition("active", eq, 0, selectCondition.AndOrOrenum.ANDvalue, True),
+            New selectCondition("name", eq, "ana", selectCondition.AndOrOrenum.ORvalue),
+            New selectCondition("name", eq, "dora", selectCondition.AndOrOrenum.ANDvalue, False, True))))
     End Sub
 
     <SQLiteFact>
