@@ -7,7 +7,7 @@ Public Class serializer
         Try
             Dim bf As New BinaryFormatter()
             Using ms As New MemoryStream()
-                If value.GetType().Name = "String" AndAlso value = Nothing Then
+                If value Is Nothing OrElse (value.GetType().Name = "String" AndAlso value = Nothing) Then
                     value = ""
                 End If
                 bf.Serialize(ms, value)

@@ -264,8 +264,6 @@ Public Class ApiServer
             For Each key In campo.Keys
                 If campo(key) IsNot Nothing Then CallByName(field, key, CallType.Set, campo(key))
             Next
-            field.respuestaMultiple = If(field.respuestaMultipleStr, "").Split({"$$"}, StringSplitOptions.RemoveEmptyEntries).ToList
-            field.idPregunta = campos.Count.ToString
             campos.Add(field)
         Next
         Dim patientForm As New formulariosPacienteObj With {.formulario = New formulario With {.campos = campos}}
