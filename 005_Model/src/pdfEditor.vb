@@ -141,12 +141,14 @@ Public Class pdfEditor
                 appearance.SignatureEvent = New signatureEvent(signatureIdentifier, biometricDataBase64, My.Application.Info.Version.ToString, fileSHA, originalFileName)
                 ' Creating the signature 
                 Dim pks As IExternalSignature = New PrivateKeySignature(cert.Akp, DigestAlgorithms.SHA256)
-                Dim ocspclient As IOcspClient = New OcspClientBouncyCastle(cert.Chain(0), cert.Chain(cert.Chain.Length - 1), CertificateUtil.GetOcspUrl(cert.Chain(0)))
+                Dim ocspclient As IOcspClient = If(CertificateUtil.GetOcspUrl(cert.Chain(0)) Is Nothing, Nothing, New OcspClientBouncyCastle(cert.Chain(0), cert.Chain(cert.Chain.Length - 1), CertificateUtil.GetOcspUrl(cert.Chain(0))))
                 Dim crlList As ICollection(Of ICrlClient) = New List(Of ICrlClient)
                 Dim crlclient As New CrlClientOnline(cert.Chain)
                 crlList.Add(New CrlClientOnline(CRL_URL))
                 Dim tsaClient As ITSAClient = New TSAClientBouncyCastle(timestamp_URL)
-                MakeSignature.SignDetached(appearance, pks, cert.Chain, crlList, ocspclient, tsaClient, 0, CryptoStandard.CMS)
+                ' The iTextSharp port signs the revocation lists into the signed attributes but leaves them
+                ' out of the CMS it writes, which breaks the signature; so they are not handed on.
+                MakeSignature.SignDetached(appearance, pks, cert.Chain, Nothing, ocspclient, tsaClient, 0, CryptoStandard.CMS)
                 stamper.Close()
                 reader.Close()
             End Using
