@@ -1,5 +1,6 @@
 ' Stand-in servers for runs of the two programs on this machine. Usage:
 '   mono StandIn.exe [port] [mail=user@example.com] [password=secret] [tablet=Tableta 1]
+'                    [update=<program offered as update> version=<its version>]
 ' The HTTP server listens on 127.0.0.1:port (8765 by default) and the SMTP server on port + 1.
 ' Like the document server's desktop programs, it writes a session of the user to their common
 ' store (ETBox), where the virtual printer reads it.
@@ -15,6 +16,8 @@ Module Program
                 Case "mail" : server.userMail = parts(1)
                 Case "password" : server.userPassword = parts(1)
                 Case "tablet" : server.addTablet(parts(1))
+                Case "update" : server.updateFile = parts(1)
+                Case "version" : server.updateVersion = parts(1)
             End Select
         Next
         If server.tablets.Count = 0 Then server.addTablet("Tableta 1")
