@@ -63,6 +63,41 @@ Public Module UiSupport
         Return boxes.Count
     End Function
 
+    ''' <summary>Keeps closing the message boxes of this process until the timer is stopped.</summary>
+    Public Function closeMessageBoxesSoon() As Windows.Forms.Timer
+        Dim timer As New Windows.Forms.Timer With {.Interval = 200}
+        AddHandler timer.Tick, Sub() closeMessageBoxes()
+        timer.Start()
+        Return timer
+    End Function
+
+    Private Function run(ByVal program As String, ByVal arguments As String) As String
+        Dim info As New ProcessStartInfo(program, arguments) With {.UseShellExecute = False, .RedirectStandardOutput = True}
+        Using process = Diagnostics.Process.Start(info)
+            Dim output = process.StandardOutput.ReadToEnd()
+            process.WaitForExit()
+            Return output
+        End Using
+    End Function
+
+    ''' <summary>
+    ''' Clicks, as a user would, inside the first window of another program whose title is title,
+    ''' once it is shown (xdotool, on the X display of the tests). x and y are fractions of the
+    ''' window's width and height, as its controls scale with the fonts of the system.
+    ''' </summary>
+    Public Sub clickInWindow(ByVal title As String, ByVal x As Double, ByVal y As Double)
+        Dim window = run("timeout", "120 xdotool search --sync --onlyvisible --name """ & title & """").Split({vbLf}, StringSplitOptions.RemoveEmptyEntries).First
+        Thread.Sleep(1000)
+        Dim geometry = run("xdotool", "getwindowgeometry --shell " & window).Split({vbLf}, StringSplitOptions.RemoveEmptyEntries).Select(Function(l) l.Split("="c)).ToDictionary(Function(p) p(0), Function(p) CInt(p(1)))
+        run("xdotool", "mousemove " & CInt(geometry("X") + x * geometry("WIDTH")).ToString & " " & CInt(geometry("Y") + y * geometry("HEIGHT")).ToString & " click 1")
+    End Sub
+
+    ''' <summary>Does action on a new background thread, as the test waits elsewhere.</summary>
+    Public Sub meanwhile(ByVal action As Action)
+        Dim t As New Thread(Sub() action()) With {.IsBackground = True}
+        t.Start()
+    End Sub
+
     ''' <summary>The folder where the build puts both programs and their stand-ins.</summary>
     Public ReadOnly Property runFolder As String = Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "..", "..", "run"))
 
@@ -88,6 +123,13 @@ Public Module UiSupport
     End Function
 
     ''' <summary>Ends every process started from folder, as the tests leave dialogs open.</summary>
+    Public Function isRunning(ByVal commandLine As String) As Boolean
+        Using pgrep = Process.Start(New ProcessStartInfo("pgrep", "-f """ & commandLine & """") With {.UseShellExecute = False, .RedirectStandardOutput = True})
+            pgrep.WaitForExit()
+            Return pgrep.ExitCode = 0
+        End Using
+    End Function
+
     Public Sub killProgramsIn(ByVal folder As String)
         Process.Start("pkill", "-f """ & folder & """").WaitForExit()
     End Sub
