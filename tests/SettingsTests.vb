@@ -58,8 +58,15 @@ Public Class SettingsTests
             File.WriteAllText(attachment, "contenido adjunto")
             Dim image = Path.Combine(Path.GetTempPath(), "logo.png")
             File.WriteAllBytes(image, Convert.FromBase64String("iVBORw0KGgoAAAANSUhEUgAAAAEAAAABCAIAAACQd1PeAAAADElEQVR4nGP4//8/AAX+Av4N70a4AAAAAElFTkSuQmCC"))
-            Dim sender As New mailSender("from@example.com", "user", "pwd", "127.0.0.1", False, "reply@example.com")
-            sender.sendMail({"a@example.com", "b@example.com"}, {"hidden@example.com"}, "Asunto", "<b>Hola</b><img src=""cid:img0"">", attachment, {image})
+            ' A domain of its own reads the SMTP port from the tests' configuration even after other
+            ' tests have loaded System.Web, which replaces the configuration of this domain.
+            Dim domain = AppDomain.CreateDomain("mail", Nothing, AppDomain.CurrentDomain.SetupInformation)
+            Try
+                Dim sender = CType(domain.CreateInstanceAndUnwrap(GetType(MailSending).Assembly.FullName, GetType(MailSending).FullName), MailSending)
+                sender.send(attachment, image)
+            Finally
+                AppDomain.Unload(domain)
+            End Try
             Assert.Single(smtp.messages)
             Dim message = smtp.messages(0)
             Assert.Equal({"a@example.com", "b@example.com", "hidden@example.com"}, message.recipients.ToArray)
@@ -107,4 +114,13 @@ Public Class SettingsTests
         Assert.Equal("ar-SA", uicultures.Arabic_Saudi_Arabia)
     End Sub
 
+End Class
+
+Public Class MailSending
+    Inherits MarshalByRefObject
+
+    Public Sub send(ByVal attachment As String, ByVal image As String)
+        Dim sender As New mailSender("from@example.com", "user", "pwd", "127.0.0.1", False, "reply@example.com")
+        sender.sendMail({"a@example.com", "b@example.com"}, {"hidden@example.com"}, "Asunto", "<b>Hola</b><img src=""cid:img0"">", attachment, {image})
+    End Sub
 End Class
