@@ -19,6 +19,15 @@ Public Class VelbeZoTests
         End Using
     End Sub
 
+    ''' <summary>False too while another program is still writing one of the files.</summary>
+    Private Shared Function sameContent(ByVal path As String, ByVal other As String) As Boolean
+        Try
+            Return File.ReadAllBytes(path).SequenceEqual(File.ReadAllBytes(other))
+        Catch ex As IOException
+            Return False
+        End Try
+    End Function
+
     <Fact>
     Sub UpdatePathCopiesTheProgramOverThePath()
         Dim folder = copyOfRunFolder()
@@ -26,8 +35,7 @@ Public Class VelbeZoTests
         File.WriteAllText(target, "versión antigua")
         Try
             startProgram(folder, "ETFirma API.exe", """updatepath=" & target & """")
-            pumpUntil(Function() File.ReadAllBytes(target).Length > 100)
-            Assert.Equal(File.ReadAllBytes(Path.Combine(folder, "ETFirma API.exe")), File.ReadAllBytes(target))
+            pumpUntil(Function() sameContent(target, Path.Combine(folder, "ETFirma API.exe")))
         Finally
             killProgramsIn(folder)
         End Try
@@ -196,8 +204,7 @@ Public Class VelbeZoTests
         server.updateVersion = "9.9.9.9"
         Try
             startProgram(folder, "ETFirma API.exe", "")
-            pumpUntil(Function() File.ReadAllBytes(exe).Length = File.ReadAllBytes(newer).Length)
-            Assert.Equal(File.ReadAllBytes(newer), File.ReadAllBytes(exe))
+            pumpUntil(Function() sameContent(exe, newer))
         Finally
             server.updateFile = ""
             server.updateVersion = "0.0.0.0"
