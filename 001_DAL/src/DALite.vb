@@ -542,11 +542,10 @@ Public Class DALite
                                 queryCharacter = ">"
                             Case selectCondition.operatorEnum.smallerThan
                                 queryCharacter = "<"
-                            'compatibiliza con ç,á,é,í,ó,ú,ñ,grave,agudas etc
+                            ' SQLite has no accent-insensitive collation; its LIKE ignores the case of ASCII letters.
                             Case selectCondition.operatorEnum.beginsWith
                                 queryCharacter = " LIKE "
                                 condition.conditionString += "%"
-                            'compatibiliza con ç,á,é,í,ó,ú,ñ,grave,agudas etc
                             Case selectCondition.operatorEnum.endsWith
                                 queryCharacter = " LIKE "
                                 condition.conditionString = "%" & condition.conditionString
