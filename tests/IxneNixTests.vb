@@ -57,11 +57,9 @@ Public Class IxneNixTests
         brain.check()
         Assert.NotNull(offered)
         Assert.EndsWith("factura_signed.pdf", offered)
-        Using document = UglyToad.PdfPig.PdfDocument.Open(Path.Combine(printFolder, "factura_signed.pdf"))
-            Dim text = String.Join(" ", document.GetPage(1).GetWords().Select(Function(w) w.Text))
-            Assert.Contains("Factura impresa", text)
-            Assert.Contains("Firmado en Tableta 1", text)
-        End Using
+        Dim text = pdfText(Path.Combine(printFolder, "factura_signed.pdf"))
+        Assert.Contains("Factura impresa", text)
+        Assert.Contains("Firmado en Tableta 1", text)
     End Sub
 
     <Fact>
@@ -124,9 +122,7 @@ Public Class IxneNixTests
         Assert.Contains("Consentimiento de Ana", File.ReadAllText(created, Text.Encoding.Default))
         Assert.Contains(Now.ToShortDateString, File.ReadAllText(created, Text.Encoding.Default))
         Assert.Equal(created.Replace(".xml", "_signed.pdf"), offered)
-        Using document = UglyToad.PdfPig.PdfDocument.Open(offered)
-            Assert.Contains("Ana", String.Join(" ", document.GetPage(1).GetWords().Select(Function(w) w.Text)))
-        End Using
+        Assert.Contains("Consentimiento de Ana", pdfText(offered))
     End Sub
 
     Private Shared Function documentToKeep() As String

@@ -20,6 +20,13 @@ Public Module TestSupport
         Return folder
     End Function
 
+    ''' <summary>The words of every page of a PDF, joined by spaces.</summary>
+    Public Function pdfText(ByVal path As String) As String
+        Using document = UglyToad.PdfPig.PdfDocument.Open(path)
+            Return String.Join(" ", document.GetPages().SelectMany(Function(p) p.GetWords()).Select(Function(w) w.Text))
+        End Using
+    End Function
+
     ''' <summary>Writes DAL settings of type SQLite for a new database file into folder.</summary>
     Public Sub saveSQLiteSettings(ByVal folder As String)
         DAL.databaseSettings.saveConnectionSettings(DAL.databaseSettings.SQLType.SQLite, "tests", Path.Combine(folder, "tests.sqlite"), "", "", "", "", "", "", folder)

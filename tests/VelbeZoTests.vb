@@ -127,11 +127,9 @@ Public Class VelbeZoTests
         request.Show()
         Dim signed = pdf.Replace(".pdf", "_signed.pdf")
         pumpUntil(Function() request.IsDisposed)
-        Using document = UglyToad.PdfPig.PdfDocument.Open(signed)
-            Dim text = String.Join(" ", document.GetPage(1).GetWords().Select(Function(w) w.Text))
-            Assert.Contains("Consentimiento informado", text)
-            Assert.Contains("Firmado en Tableta 1", text)
-        End Using
+        Dim text = pdfText(signed)
+        Assert.Contains("Consentimiento informado", text)
+        Assert.Contains("Firmado en Tableta 1", text)
     End Sub
 
     <Fact>
@@ -152,12 +150,10 @@ Public Class VelbeZoTests
         Dim request As New requestSignForm(xml, "Tableta 1")
         request.Show()
         pumpUntil(Function() request.IsDisposed)
-        Using document = UglyToad.PdfPig.PdfDocument.Open(Path.Combine(Path.GetDirectoryName(xml), "Formulario Ana_signed.pdf"))
-            Dim text = String.Join(" ", document.GetPages().Select(Function(p) String.Join(" ", p.GetWords().Select(Function(w) w.Text))))
-            Assert.Contains("Consentimiento de Ana", text)
-            Assert.Contains("¿Acepta?", text)
-            Assert.Contains("Firmado en Tableta 1", text)
-        End Using
+        Dim text = pdfText(Path.Combine(Path.GetDirectoryName(xml), "Formulario Ana_signed.pdf"))
+        Assert.Contains("Consentimiento de Ana", text)
+        Assert.Contains("¿Acepta?", text)
+        Assert.Contains("Firmado en Tableta 1", text)
     End Sub
 
     <Fact>
