@@ -127,6 +127,8 @@ Public Class pdfEditor
                     pageNumber = reader.NumberOfPages
                 End If
                 Dim appearance As PdfSignatureAppearance = stamper.SignatureAppearance
+                ' iText 5 draws only the appearance layers by default; the port needs to be told.
+                appearance.Acro6Layers = True
                 appearance.Render = PdfSignatureAppearance.SignatureRender.GraphicAndDescription : appearance.Layer2Text = ""
                 If isRevoking Then
                     appearance.Render = PdfSignatureAppearance.SignatureRender.GraphicAndDescription
