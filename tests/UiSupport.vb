@@ -11,6 +11,8 @@ Public Module UiSupport
             standIn = New StandIn.ApiServer(8795)
             standIn.addTablet("Tableta 1")
             standIn.Start()
+            standIn.writeDocumentServerSession()
+
             Model.http.baseURL = standIn.apiBaseURL
             IxneNix.http.baseURL = standIn.documentServerBaseURL
         End If

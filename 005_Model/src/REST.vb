@@ -191,6 +191,17 @@ Public Class http
         Next
         Return results
     End Function
+    ''' <summary>The bytes that url answers with, as a stream; Nothing when the request fails.</summary>
+    Public Shared Function downloadStream(ByVal url As String) As Stream
+        Try
+            Using client As New WebClient
+                Return New MemoryStream(client.DownloadData(url))
+            End Using
+        Catch ex As Exception
+            Return Nothing
+        End Try
+    End Function
+
     Public Shared Property callRestFunctionIterations As Integer = 0
 
     Public Shared Function callRESTfunction(ByVal restPath As String, ByVal verb As String, Optional postString As String = "", Optional headerData() As postInfo = Nothing, Optional resetcallRestFunctionIterations As Boolean = True, Optional tryNumber As Integer = 0, Optional largeRequest As Boolean = False) As String

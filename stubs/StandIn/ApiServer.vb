@@ -6,7 +6,7 @@ Imports System.Web.Script.Serialization
 ''' 127.0.0.1. Everything it is sent is kept in memory. The tablet takes a committed document or
 ''' form at the first poll and hands it back signed at the next one.
 ''' </summary>
-Public Class ApiServer
+Partial Public Class ApiServer
 
     Public Class storedTablet
         Public Property idTablet As Integer
@@ -41,7 +41,11 @@ Public Class ApiServer
     Public Property updateVersion As String = "0.0.0.0"
     ''' <summary>The document server's files, the newest first.</summary>
     Public ReadOnly Property files As New List(Of Model.API.gdFileInfo)
-    Public ReadOnly Property smartCollections As New List(Of Dictionary(Of String, Object))
+    Public ReadOnly Property smartCollections As List(Of Dictionary(Of String, Object))
+        Get
+            Return table("smartCollections")
+        End Get
+    End Property
     Public ReadOnly Property timestamps As New TimestampAuthority
 
     Public ReadOnly Property baseURL As String
@@ -130,6 +134,8 @@ Public Class ApiServer
                     result = timestamps.crl
                 ElseIf path = "tsa" Then
                     result = timestamps.respond(data)
+                ElseIf path.StartsWith("soap") Then
+                    result = soap(body)
                 Else
                     result = Nothing
                 End If
@@ -141,7 +147,11 @@ Public Class ApiServer
         If result Is Nothing Then
             context.Response.StatusCode = 404
             bytes = New Byte() {}
+        ElseIf TypeOf result Is Xml.Linq.XDocument Then
+            bytes = Text.Encoding.UTF8.GetBytes(result.ToString)
+            context.Response.ContentType = "text/xml; charset=utf-8"
         ElseIf TypeOf result Is Byte() Then
+
             bytes = result
             context.Response.ContentType = "application/octet-stream"
         Else
@@ -174,17 +184,16 @@ Public Class ApiServer
 
     ''' <summary>The signing API server's routes, below api/.</summary>
     Private Function api(ByVal path As String, ByVal query As Specialized.NameValueCollection, ByVal body As String) As Object
-        If path = "Login/request" Then
-            If query("mail") <> userMail OrElse query("password") <> userPassword Then Return fail("Usuario o contraseña incorrectos")
-            Dim token As String = Guid.NewGuid.ToString
-            validTokens.Add(token)
-            Return New With {.value = token, .success = True, .errorMessage = ""}
-        End If
+        Dim open = openAdministration(path, query)
+        If open IsNot Nothing Then Return open
+
         If path = "update/latest" Then
             If updateFile = "" Then Return New With {.name = "", .downloadUrl = "", .version = updateVersion, .md5 = "", .changelog = ""}
             Return New With {.name = IO.Path.GetFileName(updateFile), .downloadUrl = apiBaseURL & "update/file", .version = updateVersion, .md5 = settingsCS.md5Class.GetFileMD5(updateFile), .changelog = "Versión " & updateVersion}
         End If
         If path = "update/file" Then Return File.ReadAllBytes(updateFile)
+        ' Model's http has one address, so Model.API's document-server calls come here too.
+        If {"users", "login", "chat", "collections", "download", "fileActions", "filePermissions", "groups", "metadata", "platformpreferences"}.Contains(path.Split("/"c)(0)) Then Return documentServer(path.Split("/"c), query, body)
 
         If Not validTokens.Contains(query("token")) Then Return fail("Token no válido")
         Dim tabletName As String = query("tabletName")
@@ -236,7 +245,7 @@ Public Class ApiServer
             tablets.RemoveAll(Function(t) ids.Contains(t.idTablet.ToString))
             Return ok()
         End If
-        Return Nothing
+        Return administration(path.Split("/"c), query, body)
     End Function
 
     ''' <summary>What the tablet sends back: the document with the signer's mark on its last page.</summary>
@@ -268,39 +277,6 @@ Public Class ApiServer
         Next
         Dim patientForm As New formulariosPacienteObj With {.formulario = New formulario With {.campos = campos}}
         Return New formulariosPacienteBrain().createFormPDF(patientForm)
-    End Function
-
-    ''' <summary>The document server's routes, below garrito/, split at each "/".</summary>
-    Private Function documentServer(ByVal path As String(), ByVal query As Specialized.NameValueCollection, ByVal body As String) As Object
-        Select Case path(0) & "/" & path(1)
-            Case "upload/chunkUpload"
-                Return chunk(query("upload_id"), body)
-            Case "upload/commitChunkedUpload"
-                Dim bytes = uploads(query("upload_id")).ToArray
-                files.Insert(0, New Model.API.gdFileInfo With {.fileId = files.Count + 1, .fromCompanyId = CInt(Val(query("fromCompanyId"))), .ownerMail = userMail, .name = query("file_name"), .dateAdded = Now, .sizeInBytes = bytes.Length, .SHA = settingsCS.md5Class.GetMd5Hash(Convert.ToBase64String(bytes)), .exists = True})
-                Return ok()
-            Case "metadata/user"
-                Dim offset As Integer = CInt(Val(query("offset")))
-                Return New With {.metadata = files.Where(Function(f) f.ownerMail = HttpUtility.UrlDecode(path(2))).Skip(offset).Take(CInt(Val(query("numberOfResults")))), .success = True, .errorMessage = ""}
-            Case "fileActions/tagFiles"
-                Dim tags = query("tagsSeparatedByComma").Split(","c).Where(Function(t) t <> "").ToList
-                Dim tagged = files.Where(Function(f) query("fileIdsSeparatedByComma").Split(","c).Contains(f.fileId.ToString)).ToList
-                For Each f In tagged
-                    For i As Integer = 1 To 15
-                        CallByName(f, "tag" & i.ToString, CallType.Set, If(i <= tags.Count, tags(i - 1), Nothing))
-                    Next
-                Next
-                Return New With {.metadata = tagged, .success = True, .errorMessage = ""}
-            Case "users/token"
-                Return New With {.user = New With {.info = New With {.idUser = 1, .mail = userMail, .name = userMail}}, .success = True, .errorMessage = ""}
-            Case "collections/smartcollections"
-                If path(2) = "add" Then
-                    smartCollections.Add(New Dictionary(Of String, Object) From {{"collectionId", smartCollections.Count + 1}, {"name", query("name")}, {"fromUserId", CInt(Val(query("userId")))}, {"fromCompanyId", CInt(Val(query("companyId")))}, {"conditions", json.DeserializeObject(query("collectionConditions"))}})
-                    Return ok()
-                End If
-                Return New With {.value = smartCollections.Skip(CInt(Val(query("offset")))).Take(CInt(Val(query("numberOfResults")))), .success = True, .errorMessage = ""}
-        End Select
-        Return Nothing
     End Function
 
 End Class

@@ -27,6 +27,7 @@ Module Program
         smtp.Start()
         Console.WriteLine("API server: " & server.apiBaseURL)
         Console.WriteLine("Document server: " & server.documentServerBaseURL)
+        Console.WriteLine("SOAP services: " & server.baseURL & "soap/<service>  Platform secret: " & server.secret)
         Console.WriteLine("CRL: " & server.crlURL & "  Timestamps: " & server.tsaURL)
         Console.WriteLine("SMTP: 127.0.0.1:" & (port + 1).ToString & "  User: " & server.userMail & " / " & server.userPassword)
         Thread.Sleep(Timeout.Infinite)

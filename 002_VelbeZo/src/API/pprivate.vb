@@ -173,19 +173,13 @@ End Sub
 Function downloadDocument(ByVal token As String, ByVal name As String, ByVal tabletName As String, Optional largeRequest As Boolean = False) As IO.Stream
       ' The path shares the prefix of downloadSignedDocument. The only difference between the two
       ' calls is the trailing "signed/" segment.
-      Dim response = http.callRESTfunction(http.baseURL & "pprivate/downloadDocument/?token=" & token & "&name=" & name & "&tabletName=" & tabletName & "", "GET", "", Nothing, True, 0, largeRequest)
-      ' Unlike the calls that return response objects, an empty response here gives Nothing to
+      Dim output = http.downloadStream(http.baseURL & "pprivate/downloadDocument/?token=" & token & "&name=" & name & "&tabletName=" & tabletName & "")
+      ' Unlike the calls that return response objects, a failed download here gives Nothing to
       ' both the event and the caller, so both must check for Nothing.
-      If response = "" Then
+      If output Is Nothing Then
       RaiseEvent downloadDocumentDidFinish(Nothing)
       Return Nothing
       End If
-      Dim json_serializer As New System.Web.Script.Serialization.JavaScriptSerializer()
-      json_serializer.MaxJsonLength = 2147483644
-      Dim Dictionary = json_serializer.DeserializeObject(response)
-      ' The parsed dictionary is handed to deserializeDictionary with IO.Stream as the target
-      ' type, and the result is passed on unchanged to the event and the caller.
-      Dim output = http.deserializeDictionary(GetType(IO.Stream),Dictionary)
       RaiseEvent downloadDocumentDidFinish(output)
       Return CType(output, IO.Stream)
       
@@ -196,15 +190,11 @@ Public Sub downloadSignedDocument_async(ByVal token As String, ByVal name As Str
     thread.Start()
 End Sub
 Function downloadSignedDocument(ByVal token As String, ByVal name As String, ByVal tabletName As String, Optional largeRequest As Boolean = False) As IO.Stream
-      Dim response = http.callRESTfunction(http.baseURL & "pprivate/downloadDocument/signed/?token=" & token & "&name=" & name & "&tabletName=" & tabletName & "", "GET", "", Nothing, True, 0, largeRequest)
-      If response = "" Then
+      Dim output = http.downloadStream(http.baseURL & "pprivate/downloadDocument/signed/?token=" & token & "&name=" & name & "&tabletName=" & tabletName & "")
+      If output Is Nothing Then
       RaiseEvent downloadSignedDocumentDidFinish(Nothing)
       Return Nothing
       End If
-      Dim json_serializer As New System.Web.Script.Serialization.JavaScriptSerializer()
-      json_serializer.MaxJsonLength = 2147483644
-      Dim Dictionary = json_serializer.DeserializeObject(response)
-      Dim output = http.deserializeDictionary(GetType(IO.Stream),Dictionary)
       RaiseEvent downloadSignedDocumentDidFinish(output)
       Return CType(output, IO.Stream)
       
@@ -236,15 +226,11 @@ Public Sub downloadForm_async(ByVal token As String, ByVal tabletName As String,
     thread.Start()
 End Sub
 Function downloadForm(ByVal token As String, ByVal tabletName As String, Optional largeRequest As Boolean = False) As IO.Stream
-      Dim response = http.callRESTfunction(http.baseURL & "pprivate/downloadForm/?token=" & token & "&tabletName=" & tabletName & "", "GET", "", Nothing, True, 0, largeRequest)
-      If response = "" Then
+      Dim output = http.downloadStream(http.baseURL & "pprivate/downloadForm/?token=" & token & "&tabletName=" & tabletName & "")
+      If output Is Nothing Then
       RaiseEvent downloadFormDidFinish(Nothing)
       Return Nothing
       End If
-      Dim json_serializer As New System.Web.Script.Serialization.JavaScriptSerializer()
-      json_serializer.MaxJsonLength = 2147483644
-      Dim Dictionary = json_serializer.DeserializeObject(response)
-      Dim output = http.deserializeDictionary(GetType(IO.Stream),Dictionary)
       RaiseEvent downloadFormDidFinish(output)
       Return CType(output, IO.Stream)
       

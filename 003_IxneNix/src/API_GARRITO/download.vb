@@ -68,17 +68,15 @@ Public Class download
 
     Public Event downloadFileDidFinish(value As Stream)
     ''' <summary>
-    ''' Unlike the thumbnail calls, an empty response returns Nothing as well as passing Nothing to
+    ''' Unlike the thumbnail calls, a failed download returns Nothing as well as passing Nothing to
     ''' the event.
     ''' </summary>
     Public Function downloadFile(fileId As String, token As String, deviceId As String, locale As String, Optional largeRequest As Boolean = False) As Stream
-        Dim response = http.callRESTfunction(http.baseURL & "download/files/" & fileId & "/?token=" & token & "&deviceId=" & deviceId & "&locale=" & locale & "", "GET", "", Nothing, True, 0, largeRequest)
-        If response = "" Then
+        Dim retour = Model.http.downloadStream(http.baseURL & "download/files/" & fileId & "/?token=" & token & "&deviceId=" & deviceId & "&locale=" & locale & "")
+        If retour Is Nothing Then
             RaiseEvent downloadFileDidFinish(Nothing)
             Return Nothing
         Else
-            Dim dict As Dictionary(Of String, Object) = New JavaScriptSerializer() With {.MaxJsonLength = Int32.MaxValue - 3}.DeserializeObject(response)
-            Dim retour = http.deserializeDictionary(GetType(Stream), dict)
             RaiseEvent downloadFileDidFinish(retour)
             Return retour
         End If
@@ -115,13 +113,11 @@ Public Class download
     ''' request.
     ''' </summary>
     Public Function downloadBulk(token As String, deviceId As String, fileIdsSeparatedByComma As String, locale As String, Optional largeRequest As Boolean = False) As Stream
-        Dim response = http.callRESTfunction(http.baseURL & "download/bulk/?token=" & token & "&deviceId=" & deviceId & "&fileIdsSeparatedByComma=" & fileIdsSeparatedByComma & "&locale=" & locale & "", "GET", "", Nothing, True, 0, largeRequest)
-        If response = "" Then
+        Dim retour = Model.http.downloadStream(http.baseURL & "download/bulk/?token=" & token & "&deviceId=" & deviceId & "&fileIdsSeparatedByComma=" & fileIdsSeparatedByComma & "&locale=" & locale & "")
+        If retour Is Nothing Then
             RaiseEvent downloadBulkDidFinish(Nothing)
             Return Nothing
         Else
-            Dim dict As Dictionary(Of String, Object) = New JavaScriptSerializer() With {.MaxJsonLength = Int32.MaxValue - 3}.DeserializeObject(response)
-            Dim retour = http.deserializeDictionary(GetType(Stream), dict)
             RaiseEvent downloadBulkDidFinish(retour)
             Return retour
         End If
@@ -134,16 +130,14 @@ Public Class download
     Public Event downloadPublicFileDidFinish(value As Stream)
     ''' <summary>
     ''' No token or deviceId is sent; the request is identified by linkId, jsoninfo and
-    ''' recipientMail. An empty response returns Nothing.
+    ''' recipientMail. A failed download returns Nothing.
     ''' </summary>
     Public Function downloadPublicFile(fileId As String, linkId As String, jsoninfo As String, recipientMail As String, Optional largeRequest As Boolean = False) As Stream
-        Dim response = http.callRESTfunction(http.baseURL & "download/publicFiles/" & fileId & "/?linkId=" & linkId & "&jsoninfo=" & jsoninfo & "&recipientMail=" & recipientMail & "", "GET", "", Nothing, True, 0, largeRequest)
-        If response = "" Then
+        Dim retour = Model.http.downloadStream(http.baseURL & "download/publicFiles/" & fileId & "/?linkId=" & linkId & "&jsoninfo=" & jsoninfo & "&recipientMail=" & recipientMail & "")
+        If retour Is Nothing Then
             RaiseEvent downloadPublicFileDidFinish(Nothing)
             Return Nothing
         Else
-            Dim dict As Dictionary(Of String, Object) = New JavaScriptSerializer() With {.MaxJsonLength = Int32.MaxValue - 3}.DeserializeObject(response)
-            Dim retour = http.deserializeDictionary(GetType(Stream), dict)
             RaiseEvent downloadPublicFileDidFinish(retour)
             Return retour
         End If
@@ -158,13 +152,11 @@ Public Class download
     ''' Like downloadPublicFile, but the ids are sent in one request as a single query value.
     ''' </summary>
     Public Function downloadPublicBulk(fileIdsSeparatedByComma As String, linkId As String, jsoninfo As String, recipientMail As String, Optional largeRequest As Boolean = False) As Stream
-        Dim response = http.callRESTfunction(http.baseURL & "download/publicBulk/?fileIdsSeparatedByComma=" & fileIdsSeparatedByComma & "&linkId=" & linkId & "&jsoninfo=" & jsoninfo & "&recipientMail=" & recipientMail & "", "GET", "", Nothing, True, 0, largeRequest)
-        If response = "" Then
+        Dim retour = Model.http.downloadStream(http.baseURL & "download/publicBulk/?fileIdsSeparatedByComma=" & fileIdsSeparatedByComma & "&linkId=" & linkId & "&jsoninfo=" & jsoninfo & "&recipientMail=" & recipientMail & "")
+        If retour Is Nothing Then
             RaiseEvent downloadPublicBulkDidFinish(Nothing)
             Return Nothing
         Else
-            Dim dict As Dictionary(Of String, Object) = New JavaScriptSerializer() With {.MaxJsonLength = Int32.MaxValue - 3}.DeserializeObject(response)
-            Dim retour = http.deserializeDictionary(GetType(Stream), dict)
             RaiseEvent downloadPublicBulkDidFinish(retour)
             Return retour
         End If

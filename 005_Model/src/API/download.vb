@@ -72,17 +72,13 @@ Public Class download
     Public Event downloadFileDidFinish(value As System.IO.Stream)
 
     Public Function downloadFile(fileId As String, token As String, deviceId As String, locale As String, Optional largeRequest As Boolean = False) As System.IO.Stream
-        Dim answere As String = Model.http.callRESTfunction(Model.http.baseURL & "download/files/" & fileId & "/?token=" & token & "&deviceId=" & deviceId & "&locale=" & locale & "", "GET", "", Nothing, True, 0, largeRequest)
-        ' On an empty reply both the event and the return value are Nothing, unlike the thumbnail
+        Dim returnObj = Model.http.downloadStream(Model.http.baseURL & "download/files/" & fileId & "/?token=" & token & "&deviceId=" & deviceId & "&locale=" & locale & "")
+        ' When the download fails both the event and the return value are Nothing, unlike the thumbnail
         ' calls, which return an empty list.
-        If answere = "" Then
+        If returnObj Is Nothing Then
             RaiseEvent downloadFileDidFinish(Nothing)
             Return Nothing
         End If
-        Dim oJavascriptSerializer As JavaScriptSerializer = New JavaScriptSerializer()
-        oJavascriptSerializer.MaxJsonLength = Int32.MaxValue - 3
-        Dim lastDict As Dictionary(Of String, Object) = oJavascriptSerializer.DeserializeObject(answere)
-        Dim returnObj = Model.http.deserializeDictionary(GetType(System.IO.Stream), lastDict)
         RaiseEvent downloadFileDidFinish(returnObj)
         Return returnObj
     End Function
@@ -95,17 +91,13 @@ Public Class download
     Public Event downloadBulkDidFinish(value As System.IO.Stream)
 
     Public Function downloadBulk(token As String, deviceId As String, fileIdsSeparatedByComma As String, locale As String, Optional largeRequest As Boolean = False) As System.IO.Stream
-        ' File ids go in as one comma-separated string, with the same empty-reply handling as
+        ' File ids go in as one comma-separated string, with the same failure handling as
         ' downloadFile.
-        Dim answere As String = Model.http.callRESTfunction(Model.http.baseURL & "download/bulk/?token=" & token & "&deviceId=" & deviceId & "&fileIdsSeparatedByComma=" & fileIdsSeparatedByComma & "&locale=" & locale & "", "GET", "", Nothing, True, 0, largeRequest)
-        If answere = "" Then
+        Dim returnObj = Model.http.downloadStream(Model.http.baseURL & "download/bulk/?token=" & token & "&deviceId=" & deviceId & "&fileIdsSeparatedByComma=" & fileIdsSeparatedByComma & "&locale=" & locale & "")
+        If returnObj Is Nothing Then
             RaiseEvent downloadBulkDidFinish(Nothing)
             Return Nothing
         End If
-        Dim oJavascriptSerializer As JavaScriptSerializer = New JavaScriptSerializer()
-        oJavascriptSerializer.MaxJsonLength = Int32.MaxValue - 3
-        Dim lastDict As Dictionary(Of String, Object) = oJavascriptSerializer.DeserializeObject(answere)
-        Dim returnObj = Model.http.deserializeDictionary(GetType(System.IO.Stream), lastDict)
         RaiseEvent downloadBulkDidFinish(returnObj)
         Return returnObj
     End Function
@@ -119,15 +111,11 @@ Public Class download
     Public Function downloadPublicFile(fileId As String, linkId As String, jsoninfo As String, recipientMail As String, Optional largeRequest As Boolean = False) As System.IO.Stream
         ' Public downloads send linkId, jsoninfo and recipientMail in place of token, deviceId and
         ' locale.
-        Dim answere As String = Model.http.callRESTfunction(Model.http.baseURL & "download/publicFiles/" & fileId & "/?linkId=" & linkId & "&jsoninfo=" & jsoninfo & "&recipientMail=" & recipientMail & "", "GET", "", Nothing, True, 0, largeRequest)
-        If answere = "" Then
+        Dim returnObj = Model.http.downloadStream(Model.http.baseURL & "download/publicFiles/" & fileId & "/?linkId=" & linkId & "&jsoninfo=" & jsoninfo & "&recipientMail=" & recipientMail & "")
+        If returnObj Is Nothing Then
             RaiseEvent downloadPublicFileDidFinish(Nothing)
             Return Nothing
         End If
-        Dim oJavascriptSerializer As JavaScriptSerializer = New JavaScriptSerializer()
-        oJavascriptSerializer.MaxJsonLength = Int32.MaxValue - 3
-        Dim lastDict As Dictionary(Of String, Object) = oJavascriptSerializer.DeserializeObject(answere)
-        Dim returnObj = Model.http.deserializeDictionary(GetType(System.IO.Stream), lastDict)
         RaiseEvent downloadPublicFileDidFinish(returnObj)
         Return returnObj
     End Function
@@ -138,15 +126,11 @@ Public Class download
     End Sub
     Public Event downloadPublicBulkDidFinish(value As System.IO.Stream)
     Public Function downloadPublicBulk(fileIdsSeparatedByComma As String, linkId As String, jsoninfo As String, recipientMail As String, Optional largeRequest As Boolean = False) As System.IO.Stream
-        Dim answere As String = Model.http.callRESTfunction(Model.http.baseURL & "download/publicBulk/?fileIdsSeparatedByComma=" & fileIdsSeparatedByComma & "&linkId=" & linkId & "&jsoninfo=" & jsoninfo & "&recipientMail=" & recipientMail & "", "GET", "", Nothing, True, 0, largeRequest)
-        If answere = "" Then
+        Dim returnObj = Model.http.downloadStream(Model.http.baseURL & "download/publicBulk/?fileIdsSeparatedByComma=" & fileIdsSeparatedByComma & "&linkId=" & linkId & "&jsoninfo=" & jsoninfo & "&recipientMail=" & recipientMail & "")
+        If returnObj Is Nothing Then
             RaiseEvent downloadPublicBulkDidFinish(Nothing)
             Return Nothing
         End If
-        Dim oJavascriptSerializer As JavaScriptSerializer = New JavaScriptSerializer()
-        oJavascriptSerializer.MaxJsonLength = Int32.MaxValue - 3
-        Dim lastDict As Dictionary(Of String, Object) = oJavascriptSerializer.DeserializeObject(answere)
-        Dim returnObj = Model.http.deserializeDictionary(GetType(System.IO.Stream), lastDict)
         RaiseEvent downloadPublicBulkDidFinish(returnObj)
         Return returnObj
     End Function

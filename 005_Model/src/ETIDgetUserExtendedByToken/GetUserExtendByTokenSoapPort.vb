@@ -20,5 +20,26 @@ Namespace ETIDgetUserExtendedByToken
          System.ServiceModel.XmlSerializerFormatAttribute(SupportFaults:=true)>  _
         Function Execute(ByVal request As ExecuteRequest) As ExecuteResponse
     End Interface
+
+    ''' <summary>Client for the extended user lookup, built like the other services' clients.</summary>
+    <System.Diagnostics.DebuggerStepThroughAttribute(),  _
+     System.CodeDom.Compiler.GeneratedCodeAttribute("System.ServiceModel", "4.0.0.0")>  _
+    Public Class GetUserExtendByTokenSoapPortClient
+        Inherits System.ServiceModel.ClientBase(Of GetUserExtendByTokenSoapPort)
+        Implements GetUserExtendByTokenSoapPort
+
+        Public Sub New(ByVal binding As System.ServiceModel.Channels.Binding, ByVal remoteAddress As System.ServiceModel.EndpointAddress)
+            MyBase.New(binding, remoteAddress)
+        End Sub
+
+        <System.ComponentModel.EditorBrowsableAttribute(System.ComponentModel.EditorBrowsableState.Advanced)>  _
+        Public Function Execute(ByVal request As ExecuteRequest) As ExecuteResponse Implements GetUserExtendByTokenSoapPort.Execute
+            Return MyBase.Channel.Execute(request)
+        End Function
+
+        Public Function Execute(ByVal Token As String) As sdtUserExtend
+            Return CType(Me, GetUserExtendByTokenSoapPort).Execute(New ExecuteRequest(Token)).Userinfo
+        End Function
+    End Class
     
 End Namespace
