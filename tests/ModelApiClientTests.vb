@@ -52,9 +52,8 @@ Public Class ModelApiClientTests
     Sub ReadsTheCompanies()
         Dim users As New Model.API.users
         Assert.Equal(1, users.getCompaniesToWhichUserBelongs(token, device, "es").companies.Single.companyId)
-        Dim info = users.getCompanyInfo(token, device, "es", "1")
-        Assert.Equal("Empresa", info.company.name)
-        Assert.True(info.options.canEncrypt)
+        Assert.Equal("Empresa", users.getCompanyInfo(token, device, "es", "1").company.name)
+
     End Sub
 
     <Fact>

@@ -260,9 +260,8 @@ Partial Public Class ApiServer
                 Return reply("companies", companies.Where(Function(c) accounts.Exists(Function(a) a.companyId = c.Key AndAlso a.mail = me_.mail)).Select(Function(c) New With {.companyId = c.Key, .name = c.Value}).ToList)
             Case "users/companyInfo"
                 If Not companies.ContainsKey(companyId) Then Return fail("Empresa desconocida")
-                Dim info = reply("company", New With {.companyId = companyId, .name = companies(companyId), .administratorUserId = accounts.First(Function(a) a.companyId = companyId).idUser})
-                info("options") = New With {.canEncrypt = True}
-                Return info
+                Return reply("company", New With {.companyId = companyId, .name = companies(companyId), .administratorUserId = accounts.First(Function(a) a.companyId = companyId).idUser})
+
             Case "users/users"
                 If at(2) = "testMail" Then Return sendMail(at(3), "Correo de prueba de " & companies(companyId))
                 Return sendMail(at(3), "Alta en " & companies(companyId))
