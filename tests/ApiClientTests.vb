@@ -20,13 +20,6 @@ Public Class ApiClientTests
         upload.commitChunkedUpload(id, token, "-", name, tablet)
     End Sub
 
-    Private Shared Function bytes(ByVal stream As Stream) As Byte()
-        Using copy As New MemoryStream
-            stream.CopyTo(copy)
-            Return copy.ToArray
-        End Using
-    End Function
-
     Private Shared Function textOf(ByVal pdf As Byte()) As String
         Dim path As String = IO.Path.Combine(newFolder(), "doc.pdf")
         File.WriteAllBytes(path, pdf)
@@ -124,9 +117,9 @@ Public Class ApiClientTests
         Assert.Equal("contrato.pdf", tabletCalls.checkDocumentPendingSign(token, tablet).value)
         Dim metadata = tabletCalls.getPDFMetadata(token, "contrato.pdf", tablet)
         Assert.Equal({2, 595, 842}, {metadata.numPages, metadata.width, metadata.height})
-        Assert.Equal(original, bytes(tabletCalls.downloadDocument(token, "contrato.pdf", tablet)))
+        Assert.Equal(original, DocumentServerClientTests.bytes(tabletCalls.downloadDocument(token, "contrato.pdf", tablet)))
         Assert.True(tabletCalls.signDocument(token, "contrato.pdf", "100", "100", "2", "120", "60", tablet, "").success)
-        Assert.Contains("Firmado en " & tablet, textOf(bytes(tabletCalls.downloadSignedDocument(token, "contrato.pdf", tablet))))
+        Assert.Contains("Firmado en " & tablet, textOf(DocumentServerClientTests.bytes(tabletCalls.downloadSignedDocument(token, "contrato.pdf", tablet))))
         Assert.False(tabletCalls.checkDocumentPendingSign(token, tablet).success)
     End Sub
 
@@ -148,7 +141,7 @@ Public Class ApiClientTests
         Assert.Equal(1, tabletCalls.getFormPDFMetadata(company(1), tablet).numPages)
         Assert.Null(tabletCalls.downloadForm(company(1), tablet))
         Assert.True(tabletCalls.signForm(company(1), "1", "1", "10", "10", tablet, "").success)
-        Assert.Contains("¿Alergias?", textOf(bytes(tabletCalls.downloadForm(company(1), tablet))))
+        Assert.Contains("¿Alergias?", textOf(DocumentServerClientTests.bytes(tabletCalls.downloadForm(company(1), tablet))))
     End Sub
 
     <Fact>
@@ -159,7 +152,7 @@ Public Class ApiClientTests
         upload.uploadForm(company(1), "-", formField("¿Fuma?"))
         Assert.True(upload.updateForm(company(1), "-", formField("¿Bebe?")).success)
         Call New VelbeZo.API.pprivate().signForm(company(1), "1", "1", "10", "10", tablet, "")
-        Dim text As String = textOf(bytes(New VelbeZo.API.pprivate().downloadForm(company(1), tablet)))
+        Dim text As String = textOf(DocumentServerClientTests.bytes(New VelbeZo.API.pprivate().downloadForm(company(1), tablet)))
         Assert.Contains("¿Bebe?", text)
         Assert.DoesNotContain("¿Fuma?", text)
     End Sub
@@ -171,7 +164,7 @@ Public Class ApiClientTests
         File.WriteAllBytes(path, original)
         Dim url As String = Convert.ToBase64String(Text.Encoding.UTF8.GetBytes(New Uri(path).AbsoluteUri))
         Assert.True(New VelbeZo.API.upload().commitFromURL(url, "remoto.pdf", token, "-", tablet).success)
-        Assert.Equal(original, bytes(New VelbeZo.API.pprivate().downloadDocument(token, "remoto.pdf", tablet)))
+        Assert.Equal(original, DocumentServerClientTests.bytes(New VelbeZo.API.pprivate().downloadDocument(token, "remoto.pdf", tablet)))
     End Sub
 
     <Fact>

@@ -39,7 +39,7 @@ Public Class DocumentServerClientTests
         Return upload(token, unique("doc") & ".pdf", pdf(1))
     End Function
 
-    Private Function metadata(ByVal fileId As String) As IxneNix.API_GARRITO.gdFileInfo
+    Public Shared Function metadata(ByVal token As String, ByVal fileId As String) As IxneNix.API_GARRITO.gdFileInfo
         Return New IxneNix.API_GARRITO.metadata().getSpecificDocuments(fileId, token, device, "1", "es").metadata.SingleOrDefault
     End Function
 
@@ -53,7 +53,7 @@ Public Class DocumentServerClientTests
         Return {mail, token, company.companyId.ToString, New IxneNix.API_GARRITO.users().getUserByToken(token, device, "es").user.info.idUser.ToString}
     End Function
 
-    Private Shared Function bytes(ByVal stream As Stream) As Byte()
+    Public Shared Function bytes(ByVal stream As Stream) As Byte()
         Using copy As New MemoryStream
             stream.CopyTo(copy)
             Return copy.ToArray
@@ -162,13 +162,13 @@ Public Class DocumentServerClientTests
         Dim first As String = newFile(), second As String = newFile()
         Dim download As New IxneNix.API_GARRITO.download
         Using archive As New Compression.ZipArchive(download.downloadBulk(token, device, first & "," & second, "es"))
-            Assert.Equal({metadata(first).name, metadata(second).name}, archive.Entries.Select(Function(e) e.Name))
+            Assert.Equal({metadata(token, first).name, metadata(token, second).name}, archive.Entries.Select(Function(e) e.Name))
         End Using
         Dim link = New IxneNix.API_GARRITO.fileActions().addPublicLink(token, device, first, "", "", "Para ti", "1", "1", "es").value
         Assert.Equal(server.fileBytes(CInt(first)), bytes(download.downloadPublicFile(first, link.linkId, "", "x@ejemplo.com")))
         Assert.Null(download.downloadPublicFile(second, link.linkId, "", "x@ejemplo.com"))
         Using archive As New Compression.ZipArchive(download.downloadPublicBulk(first & "," & second, link.linkId, "", "x@ejemplo.com"))
-            Assert.Equal(metadata(first).name, archive.Entries.Single.Name)
+            Assert.Equal(metadata(token, first).name, archive.Entries.Single.Name)
         End Using
     End Sub
 
@@ -181,7 +181,7 @@ Public Class DocumentServerClientTests
 
     <Fact>
     Sub GivesThumbnails()
-        Dim sha As String = metadata(newFile()).SHA
+        Dim sha As String = metadata(token, newFile()).SHA
         Dim thumbnail = New IxneNix.API_GARRITO.download().getSmallThumbnails("1", token, device, "es", sha & ",otro").thumbnails.Single
         Assert.Equal(sha, thumbnail.fileSha)
         Using image = Drawing.Image.FromStream(New MemoryStream(Convert.FromBase64String(thumbnail.base64thumbnail)))
@@ -237,7 +237,7 @@ Public Class DocumentServerClientTests
     Sub DeletesAFileForGood()
         Dim id As String = newFile()
         Assert.True(New IxneNix.API_GARRITO.fileActions().removeFileDefinitive(token, device, id, "es", "1").success)
-        Assert.Null(metadata(id))
+        Assert.Null(metadata(token, id))
         Assert.False(New IxneNix.API_GARRITO.fileActions().removeFileDefinitive(token, device, id, "es", "1").success)
     End Sub
 
@@ -245,7 +245,7 @@ Public Class DocumentServerClientTests
     Sub RenamesAFile()
         Dim id As String = newFile()
         Assert.True(New IxneNix.API_GARRITO.fileActions().renameSingleFile(id, token, device, "es", "contrato.pdf", "1").success)
-        Assert.Equal("contrato.pdf", metadata(id).name)
+        Assert.Equal("contrato.pdf", metadata(token, id).name)
     End Sub
 
     <Fact>
@@ -253,8 +253,8 @@ Public Class DocumentServerClientTests
         Dim id As String = newFile()
         Dim actions As New IxneNix.API_GARRITO.fileActions
         Dim encrypted = actions.encryptFiles(token, device, "es", id, "secreta", "true", "false", "1").metadata.Single
-        Assert.Equal(metadata(id).name & ".crypt", encrypted.name)
-        Assert.True(metadata(id).inTrash)
+        Assert.Equal(metadata(token, id).name & ".crypt", encrypted.name)
+        Assert.True(metadata(token, id).inTrash)
         Assert.False(actions.decryptFiles(token, device, "es", encrypted.fileId.ToString, "otra", "1").success)
         Dim decrypted = actions.decryptFiles(token, device, "es", encrypted.fileId.ToString, "secreta", "1").metadata.Single
         Assert.Equal(server.fileBytes(CInt(id)), server.fileBytes(decrypted.fileId))
@@ -265,7 +265,7 @@ Public Class DocumentServerClientTests
         Dim id As String = newFile()
         Dim account = newAccount()
         Assert.True(New IxneNix.API_GARRITO.fileActions().changeFileOwner(token, device, "es", id, account(3), "1").success)
-        Assert.Equal(account(0), metadata(id).ownerMail)
+        Assert.Equal(account(0), metadata(token, id).ownerMail)
         Assert.False(New IxneNix.API_GARRITO.fileActions().changeFileOwner(token, device, "es", id, "0", "1").success)
     End Sub
 
@@ -275,9 +275,9 @@ Public Class DocumentServerClientTests
         Dim actions As New IxneNix.API_GARRITO.fileActions
         Assert.Equal("rojo", actions.tagFiles(token, device, "es", id, "rojo,azul", "1").metadata.Single.tag1)
         Assert.True(actions.untagMultipleFiles(token, device, "es", id, "rojo", "1").success)
-        Assert.Equal({"azul", ""}, {metadata(id).tag1, metadata(id).tag2})
+        Assert.Equal({"azul", ""}, {metadata(token, id).tag1, metadata(token, id).tag2})
         Assert.True(actions.removeAllTagsFromMultipleFiles(token, device, "es", id, "1").success)
-        Assert.Equal("", metadata(id).tag1)
+        Assert.Equal("", metadata(token, id).tag1)
 
     End Sub
 

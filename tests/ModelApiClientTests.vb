@@ -15,10 +15,6 @@ Public Class ModelApiClientTests
         Return DocumentServerClientTests.upload(token, DocumentServerClientTests.unique("m") & ".pdf", DocumentServerClientTests.pdf(1))
     End Function
 
-    Private Function file(ByVal id As String) As IxneNix.API_GARRITO.gdFileInfo
-        Return New IxneNix.API_GARRITO.metadata().getSpecificDocuments(id, token, device, "1", "es").metadata.Single
-    End Function
-
     <Fact>
     Sub LogsInAndChecksTheToken()
         Dim login As New Model.API.login
@@ -66,7 +62,7 @@ Public Class ModelApiClientTests
 
     <Fact>
     Sub GivesThumbnails()
-        Dim sha As String = file(newFile()).SHA
+        Dim sha As String = DocumentServerClientTests.metadata(token, newFile()).SHA
         Assert.Equal(sha, New Model.API.download().getSmallThumbnails(token, device, "es", sha).thumbnails.Single.fileSha)
     End Sub
 
@@ -74,12 +70,9 @@ Public Class ModelApiClientTests
     Sub DownloadsFiles()
         Dim id As String = newFile()
         Dim download As New Model.API.download
-        Using copy As New MemoryStream
-            download.downloadFile(id, token, device, "es").CopyTo(copy)
-            Assert.Equal(server.fileBytes(CInt(id)), copy.ToArray)
-        End Using
+        Assert.Equal(server.fileBytes(CInt(id)), DocumentServerClientTests.bytes(download.downloadFile(id, token, device, "es")))
         Using archive As New Compression.ZipArchive(download.downloadBulk(token, device, id, "es"))
-            Assert.Equal(file(id).name, archive.Entries.Single.Name)
+            Assert.Equal(DocumentServerClientTests.metadata(token, id).name, archive.Entries.Single.Name)
         End Using
     End Sub
 
@@ -88,30 +81,30 @@ Public Class ModelApiClientTests
         Dim id As String = newFile()
         Dim actions As New Model.API.fileActions
         Assert.True(actions.removeFile(token, device, id, "es", "1").success)
-        Assert.True(file(id).inTrash)
+        Assert.True(DocumentServerClientTests.metadata(token, id).inTrash)
         Assert.True(actions.restoreFile(token, device, id, "es").success)
-        Assert.False(file(id).inTrash)
+        Assert.False(DocumentServerClientTests.metadata(token, id).inTrash)
     End Sub
 
     <Fact>
     Sub RenamesAFile()
         Dim id As String = newFile()
         Assert.True(New Model.API.fileActions().renameSingleFile(id, token, device, "es", "factura.pdf", "1").success)
-        Assert.Equal("factura.pdf", file(id).name)
+        Assert.Equal("factura.pdf", DocumentServerClientTests.metadata(token, id).name)
     End Sub
 
     <Fact>
     Sub TagsFiles()
         Dim id As String = newFile()
         Assert.Equal("verde", New Model.API.fileActions().tagFiles(token, device, "es", id, "verde", "1").metadata.Single.tag1)
-        Assert.Equal("verde", file(id).tag1)
+        Assert.Equal("verde", DocumentServerClientTests.metadata(token, id).tag1)
     End Sub
 
     <Fact>
     Sub EncryptsAFile()
         Dim id As String = newFile()
         Dim encrypted = New Model.API.fileActions().encryptFiles(token, device, "es", id, "secreta", "false", "false", "1").metadata.Single
-        Assert.Equal(file(id).name & ".crypt", encrypted.name)
+        Assert.Equal(DocumentServerClientTests.metadata(token, id).name & ".crypt", encrypted.name)
         Assert.NotEqual(server.fileBytes(CInt(id)), server.fileBytes(encrypted.fileId))
         Assert.False(New Model.API.fileActions().decryptFiles(token, device, "es", encrypted.fileId.ToString, "otra", "1").success)
     End Sub
@@ -121,7 +114,7 @@ Public Class ModelApiClientTests
         Dim id As String = newFile()
         Dim account = DocumentServerClientTests.newAccount()
         Assert.True(New Model.API.fileActions().changeFileOwner(token, device, "es", id, account(3), "1").success)
-        Assert.Equal(account(0), file(id).ownerMail)
+        Assert.Equal(account(0), DocumentServerClientTests.metadata(token, id).ownerMail)
     End Sub
 
     <Fact>

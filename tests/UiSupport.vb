@@ -12,7 +12,6 @@ Public Module UiSupport
             standIn.addTablet("Tableta 1")
             standIn.Start()
             standIn.writeDocumentServerSession()
-
             Model.http.baseURL = standIn.apiBaseURL
             IxneNix.http.baseURL = standIn.documentServerBaseURL
         End If

@@ -235,7 +235,7 @@ Partial Public Class ApiServer
                 Return ok()
             Case "upload/updateForm"
                 If form Is Nothing Then Return fail("No hay formularios pendientes")
-                form.campos = CType(json.DeserializeObject(Web.HttpUtility.UrlDecode(body.Substring(body.IndexOf("=") + 1))), Object()).Cast(Of Dictionary(Of String, Object)).ToList
+                form.campos = CType(postedValue(body), Object()).Cast(Of Dictionary(Of String, Object)).ToList
                 Return ok()
         End Select
         Return Nothing

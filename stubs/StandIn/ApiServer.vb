@@ -1,4 +1,3 @@
-Imports System.Web
 Imports System.Web.Script.Serialization
 
 ''' <summary>
@@ -151,7 +150,6 @@ Partial Public Class ApiServer
             bytes = Text.Encoding.UTF8.GetBytes(result.ToString)
             context.Response.ContentType = "text/xml; charset=utf-8"
         ElseIf TypeOf result Is Byte() Then
-
             bytes = result
             context.Response.ContentType = "application/octet-stream"
         Else
@@ -228,7 +226,7 @@ Partial Public Class ApiServer
                 fixedCoordinates = query("x") & "," & query("y") & "," & query("page")
                 Return ok()
             Case "upload/formUpload"
-                forms(query("token")) = New storedForm With {.campos = CType(json.DeserializeObject(HttpUtility.UrlDecode(body.Substring(body.IndexOf("=") + 1))), Object()).Cast(Of Dictionary(Of String, Object)).ToList}
+                forms(query("token")) = New storedForm With {.campos = CType(postedValue(body), Object()).Cast(Of Dictionary(Of String, Object)).ToList}
                 Return ok()
             Case "pprivate/checkFormPendingSign"
                 Dim form As storedForm = Nothing

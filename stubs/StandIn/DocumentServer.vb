@@ -159,7 +159,8 @@ Partial Public Class ApiServer
         Return New Dictionary(Of String, Object) From {{"canView", flag("canView")}, {"canModify", flag("canModify")}, {"canDelete", flag("canDelete")}}
     End Function
 
-    Private Function body(ByVal posted As String) As Object
+    ''' <summary>The value posted as name=value, URL-encoded JSON.</summary>
+    Private Function postedValue(ByVal posted As String) As Object
         Return json.DeserializeObject(HttpUtility.UrlDecode(posted.Substring(posted.IndexOf("=") + 1)))
     End Function
 
@@ -363,7 +364,7 @@ Partial Public Class ApiServer
                 If filesIn(query("fileIdsSeparatedByComma")).Count = 0 Then Return fail("Archivo desconocido")
                 Dim added As New Dictionary(Of String, Object) From {{"linkId", Guid.NewGuid.ToString("N")}, {"fileIds", ids(query("fileIdsSeparatedByComma"))}, {"password", If(query("password"), "")}, {"message", query("message")}, {"fromUserId", CInt(Val(query("fromUserId")))}, {"fromCompanyId", CInt(Val(query("fromCompanyId")))}, {"attempts", 0}, {"creationDate", Now}}
                 table("links").Add(added)
-                Return reply("value", added.Where(Function(p) p.Key <> "password").ToDictionary(Function(p) p.Key, Function(p) p.Value))
+                Return reply("value", without(added, "password"))
             Case "fileActions/removeLinks"
                 Dim wanted = (If(query("linkIdsSeparatedByComma"), "")).Split(","c)
                 Return If(table("links").RemoveAll(Function(l) wanted.Contains(CStr(l("linkId")))) = 0, fail("Enlace no válido"), ok())
@@ -415,7 +416,7 @@ Partial Public Class ApiServer
                     Case ""
                         Return reply("value", table("libraries").Where(Function(l) CInt(l("fromCompanyId")) = companyId).ToList)
                     Case "add"
-                        addRow("libraries", "libraryItemId", New Dictionary(Of String, Object) From {{"fromCompanyId", companyId}, {"name", query("name")}, {"singularName", query("singularName")}, {"iconId", CInt(Val(query("iconId")))}, {"hideDefaultList", query("hideDefaultList") = "true"}, {"fields", body(posted)}})
+                        addRow("libraries", "libraryItemId", New Dictionary(Of String, Object) From {{"fromCompanyId", companyId}, {"name", query("name")}, {"singularName", query("singularName")}, {"iconId", CInt(Val(query("iconId")))}, {"hideDefaultList", query("hideDefaultList") = "true"}, {"fields", postedValue(posted)}})
                         Return ok()
                 End Select
                 If item Is Nothing Then Return fail("Biblioteca desconocida")
@@ -424,16 +425,16 @@ Partial Public Class ApiServer
                     Case "remove"
                         table("libraries").Remove(item)
                     Case "addRow"
-                        addRow("libraryRows", "rowId", New Dictionary(Of String, Object) From {{"library", item}, {"columns", body(posted)}, {"files", New List(Of Model.API.gdFileInfo)}})
+                        addRow("libraryRows", "rowId", New Dictionary(Of String, Object) From {{"library", item}, {"columns", postedValue(posted)}, {"files", New List(Of Model.API.gdFileInfo)}})
                     Case "getRows", "search"
                         Dim wanted As New List(Of Dictionary(Of String, Object))
-                        If at(2) = "search" Then wanted.AddRange(CType(body(posted), Object()).Cast(Of Dictionary(Of String, Object)))
+                        If at(2) = "search" Then wanted.AddRange(CType(postedValue(posted), Object()).Cast(Of Dictionary(Of String, Object)))
                         Dim matches = rows.Where(Function(r) r("library") Is item AndAlso wanted.All(Function(w) CType(r("columns"), Object()).Cast(Of Dictionary(Of String, Object)).Any(Function(c) CStr(c("name")) = CStr(w("name")) AndAlso CStr(c("value")).Contains(CStr(w("value"))))))
-                        Return reply("rows", page(matches, query).Select(Function(r) r.Where(Function(p) p.Key <> "library").ToDictionary(Function(p) p.Key, Function(p) p.Value)).ToList)
+                        Return reply("rows", page(matches, query).Select(Function(r) without(r, "library")).ToList)
                     Case Else
                         If row Is Nothing Then Return fail("Fila desconocida")
                         If at(2) = "removeRow" Then rows.Remove(row)
-                        If at(2) = "editRow" Then row("columns") = body(posted)
+                        If at(2) = "editRow" Then row("columns") = postedValue(posted)
                         If at(2) = "addFileToRow" Then CType(row("files"), List(Of Model.API.gdFileInfo)).AddRange(filesIn(query("fileId")))
                 End Select
                 Return ok()
@@ -451,7 +452,7 @@ Partial Public Class ApiServer
                 Return ok()
             Case "filePermissions/user", "filePermissions/group", "filePermissions/userDefault", "filePermissions/groupDefault"
                 Dim isDefault As Boolean = path(1).EndsWith("Default")
-                Dim kept = table(If(isDefault, "addDefaultTo", "addTo") & If(path(1).StartsWith("user"), "User", "Group")).Where(Function(p) CInt(p("companyId")) = CInt(path(2)) AndAlso If(isDefault, CStr(p("senderUserId")) = at(3), CInt(p("fileId")) = CInt(Val(at(3))))).Select(Function(p) p.Where(Function(k) k.Key <> "senderUserId" AndAlso Not (isDefault AndAlso k.Key = "fileId")).ToDictionary(Function(k) k.Key, Function(k) k.Value)).ToList
+                Dim kept = table(If(isDefault, "addDefaultTo", "addTo") & If(path(1).StartsWith("user"), "User", "Group")).Where(Function(p) CInt(p("companyId")) = CInt(path(2)) AndAlso If(isDefault, CStr(p("senderUserId")) = at(3), CInt(p("fileId")) = CInt(Val(at(3))))).Select(Function(p) without(p, "senderUserId", If(isDefault, "fileId", ""))).ToList
                 Return reply(If(isDefault, "defaultPermissions", "userPermissions"), kept)
             Case "filePermissions/removeFromAllUsers", "filePermissions/removeFromAllGroups"
                 Dim chosen = ids(query("fileIdsSeparatedByComma"))
@@ -464,7 +465,7 @@ Partial Public Class ApiServer
             Case "collections/standardcollections", "collections/allcollections", "collections/smartcollections"
                 Dim smart As Boolean = path(1) = "smartcollections"
                 Dim kind As String = If(smart, "smartCollections", "collections")
-                Dim chosen = table(kind).Find(Function(c) c("collectionId").ToString = If(query("collectionId"), If(path.Length > 3 AndAlso path(2) = "content", at(3), at(3))))
+                Dim chosen = table(kind).Find(Function(c) c("collectionId").ToString = If(query("collectionId"), at(3)))
                 Select Case at(2)
                     Case "add"
                         Dim added = addRow(kind, "collectionId", New Dictionary(Of String, Object) From {{"name", query("name")}, {"fromUserId", CInt(Val(query("userId")))}, {"fromCompanyId", CInt(Val(query("companyId")))}, {"parentId", CInt(Val(query("parentCollectionId")))}, {"files", New List(Of Integer)}})
@@ -486,20 +487,20 @@ Partial Public Class ApiServer
                         If chosen Is Nothing Then Return fail("Colección desconocida")
                         Return reply("metadata", page(files.Where(Function(f) CType(chosen("files"), List(Of Integer)).Contains(f.fileId)), query))
                     Case "search"
-                        Return reply("value", page(table("collections").Concat(table("smartCollections")).Where(Function(c) CStr(c("name")).ToLower.Contains((If(query("searchStr"), "")).ToLower)).Select(Function(c) collectionRow(c, False)), query))
+                        Return reply("value", page(table("collections").Concat(table("smartCollections")).Where(Function(c) CStr(c("name")).ToLower.Contains((If(query("searchStr"), "")).ToLower)).Select(Function(c) without(c, "files", "conditions")), query))
                 End Select
                 Dim rowsOf = Function(k As String) table(k).Where(Function(c) CInt(c("fromCompanyId")) = CInt(Val(at(2))) AndAlso CInt(c("fromUserId")) = CInt(Val(at(3))) AndAlso CInt(c("parentId")) = CInt(Val(query("parentCollectionId"))))
-                If path(1) = "allcollections" Then Return reply("value", page(rowsOf("collections").Concat(rowsOf("smartCollections")).Select(Function(c) collectionRow(c, False)), query))
-                Return reply("value", page(rowsOf(kind).Select(Function(c) collectionRow(c, smart)), query))
+                If path(1) = "allcollections" Then Return reply("value", page(rowsOf("collections").Concat(rowsOf("smartCollections")).Select(Function(c) without(c, "files", "conditions")), query))
+                Return reply("value", page(rowsOf(kind).Select(Function(c) without(c, "files", If(smart, "", "conditions"))), query))
             Case "chat/conversations", "chat/notifications", "chat/fastNotifications"
                 Dim user As Integer = CInt(Val(at(If(path.Length > 4 AndAlso path(2) = "messages", If(path(3) = "send", 4, 3), 2))))
                 Dim messages = table("messages")
+                Dim shown = Function(m As Dictionary(Of String, Object)) without(m, "seen")
                 If path(1).EndsWith("otifications") Then
                     Dim unseen = messages.Where(Function(m) CInt(m("toUserId")) = user AndAlso Not CBool(m("seen"))).ToList
                     unseen.ForEach(Sub(m) m("seen") = True)
-                    Return reply("messages", unseen.Select(Function(m) m.Where(Function(p) p.Key <> "seen").ToDictionary(Function(p) p.Key, Function(p) p.Value)).ToList)
+                    Return reply("messages", unseen.Select(shown).ToList)
                 End If
-                Dim shown = Function(m As Dictionary(Of String, Object)) m.Where(Function(p) p.Key <> "seen").ToDictionary(Function(p) p.Key, Function(p) p.Value)
                 If at(2) = "messages" AndAlso at(3) = "send" Then
                     Dim sent As Dictionary(Of String, Object) = Nothing
                     For Each recipient In ids(at(5))
@@ -520,8 +521,9 @@ Partial Public Class ApiServer
         Return Nothing
     End Function
 
-    Private Function collectionRow(ByVal c As Dictionary(Of String, Object), ByVal withConditions As Boolean) As Dictionary(Of String, Object)
-        Return c.Where(Function(p) p.Key <> "files" AndAlso (withConditions OrElse p.Key <> "conditions")).ToDictionary(Function(p) p.Key, Function(p) p.Value)
+    ''' <summary>The row without the keys that only the server keeps.</summary>
+    Private Function without(ByVal row As Dictionary(Of String, Object), ParamArray keys As String()) As Dictionary(Of String, Object)
+        Return row.Where(Function(p) Not keys.Contains(p.Key)).ToDictionary(Function(p) p.Key, Function(p) p.Value)
     End Function
 
 End Class
