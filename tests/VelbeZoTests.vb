@@ -8,7 +8,7 @@ Public Class VelbeZoTests
     End Sub
 
     <Fact>
-    Sub UsageWindowShowsTheArguments()
+    Sub UsageWindowShowsTheArgumentsAndAceptarEndsTheRun()
         Using usage As New intruccionesUso
             usage.Show()
             Dim text = control(Of TextBox)(usage, "TextBox1").Text
@@ -17,6 +17,17 @@ Public Class VelbeZoTests
                 Assert.Contains(argument, text)
             Next
         End Using
+
+        Dim folder = copyOfRunFolder()
+        setAppSetting(Path.Combine(folder, "ETFirma API.exe.config"), "apiBaseURL", server.apiBaseURL)
+        Try
+            Dim program = startProgram(folder, "ETFirma API.exe", "")
+            clickInWindow("Instrucciones", 0.5, 0.95)
+            Assert.True(program.WaitForExit(60000))
+            Assert.Equal(0, program.ExitCode)
+        Finally
+            killProgramsIn(folder)
+        End Try
     End Sub
 
     ''' <summary>False too while another program is still writing one of the files.</summary>
@@ -178,6 +189,7 @@ Public Class VelbeZoTests
             list.SelectedItem = "Tableta renombrada"
             control(Of Button)(manager, "btnEliminar").PerformClick()
             Assert.DoesNotContain("Tableta renombrada", server.tablets.Select(Function(t) t.tabletName))
+            Assert.Equal("", name.Text)
             Assert.Contains("Tableta 1", list.Items.Cast(Of String))
         End Using
     End Sub

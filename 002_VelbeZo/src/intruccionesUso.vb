@@ -10,7 +10,6 @@ Public Class intruccionesUso
     ''' threads remain.
     ''' </summary>
     Private Sub intruccionesUso_FormClosing(sender As Object, e As System.Windows.Forms.FormClosingEventArgs) Handles MyBase.FormClosing
-        Application.Exit()
         Environment.Exit(0)
     End Sub
 

@@ -36,6 +36,7 @@ Public Class manageTablets
         Dim ids = lstTablets.SelectedIndices.Cast(Of Integer).Select(Function(i) tablets(i).idTablet.ToString)
         Dim response As API.basicResponse = oapi.removeTablets(String.Join(",", ids), localSettings.token)
         If Not response.success Then MessageBox.Show(response.errorMessage, "Tabletas")
+        txtNombre.Text = ""
         refreshTablets()
     End Sub
 
