@@ -82,6 +82,18 @@ Public Class DalTests
         Assert.True(table.synchronize().success)
         Assert.Equal("ana2,berta2,carla,dora", names(table.list()))
 
+        ' A float column alone, then together with another row's update.
+        Dim named = Function(n As String) CType(table.list(New selectCondition("name", selectCondition.operatorEnum.equals, n)).Single, Row)
+        table.update({"score"}, {9.25}, New selectCondition("name", selectCondition.operatorEnum.equals, "ana2"))
+        Assert.True(table.synchronize().success)
+        Assert.Equal(9.25, named("ana2").score)
+        table.update({"score"}, {8.5}, New selectCondition("name", selectCondition.operatorEnum.equals, "ana2"))
+        table.update({"notes"}, {"tercera"}, New selectCondition("name", selectCondition.operatorEnum.equals, "berta2"))
+        Assert.True(table.synchronize().success)
+        Assert.Equal(8.5, named("ana2").score)
+        Assert.Equal("nota de ana", named("ana2").notes)
+        Assert.Equal("tercera", named("berta2").notes)
+
         table.remove(table.list(New selectCondition("name", selectCondition.operatorEnum.equals, "carla")).Single)
         table.remove(New selectCondition("name", selectCondition.operatorEnum.beginsWith, "do"))
         Assert.True(table.synchronize().success)

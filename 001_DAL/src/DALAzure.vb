@@ -526,6 +526,7 @@ Imports System.IO
                 command.CommandText = command.CommandText.Substring(0, command.CommandText.LastIndexOf(",")) & ") VALUES("
                 count = 0
                 For Each column As sqlColumnProperties In columns
+                    If column.autoIncrement Then count += 1 : Continue For
                     Select Case column.type
                         Case dbTypes.varchar
                             Dim val As String = itemsToAdd.Item(count)

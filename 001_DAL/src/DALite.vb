@@ -300,6 +300,8 @@ Public Class DALite
                                             comando.CommandText += String.Concat(col.name, " = ", formatDateToUNIXtimestamp(CDate(newValues(CInt(incrementor)))).ToString(), ", " & vbNewLine)
                                         Case dbTypes.encrypted
                                             comando.CommandText += col.name + " = '" + Encrypt.EncryptText(serializer.objectToString(newValues(CInt(incrementor)))).Replace("'", "''") + "', " & vbNewLine
+                                        Case dbTypes.float
+                                            comando.CommandText += col.name + " = " + newValues(CInt(incrementor)).ToString.Replace(",", ".") + ", " & vbNewLine
                                     End Select
 
                                     incrementor += 1
