@@ -83,9 +83,12 @@ Public Class IxneNixTests
             items("Buscar actualizaciones").PerformClick()
             pumpUntil(Function() isRunning("ETFirma API.exe showloginwindow=true") AndAlso isRunning("ETPrinterUpdaterUI.exe /feedback"), 20)
 
-            GetType(start).GetMethod("icon_click", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(tray, {tray.icon, New MouseEventArgs(MouseButtons.Left, 1, 0, 0, 0)})
-            pumpUntil(Function() tray.menu.Visible, 10)
-            tray.menu.Close()
+            ' A click on the icon, as Mono's NotifyIcon raises it: MouseUp, then Click with plain EventArgs, then MouseClick.
+            For Each button In {MouseButtons.Left, MouseButtons.Right}
+                GetType(NotifyIcon).GetMethod("OnMouseUp", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(tray.icon, {New MouseEventArgs(button, 1, 0, 0, 0)})
+                pumpUntil(Function() tray.menu.Visible, 10)
+                tray.menu.Close()
+            Next
         Finally
             tray.timerCheckPrinterDocuments.Dispose()
             tray.icon.Dispose()
@@ -100,24 +103,43 @@ Public Class IxneNixTests
         File.WriteAllText(IxneNix.localSettings.rutaCarpetaFormularios & "Consentimiento.xml",
                           "<formulario><titulo>Consentimiento de [NOMBRE]</titulo><parrafo>Fecha: [FECHA]</parrafo>" &
                           "<pregunta tipo=""texto""><texto>Observaciones</texto></pregunta></formulario>", Text.Encoding.Default)
-        Dim offered As String = Nothing
+        Dim dialog As alertViewForm = Nothing
         whenShown(Of alertViewForm)(Sub(f)
+                                        dialog = f
                                         f.textBoxes.Single(Function(t) t.Name = "NOMBRE").Text = "Ana"
-                                        meanwhile(Sub() clickInWindow("Seleccionar tableta", 0.53, 0.89))
-                                        control(Of Button)(f, "btnAccept").PerformClick()
-                                        f.Close()
+                                        Dim accept = control(Of Button)(f, "btnAccept")
+                                        Dim button = f.RectangleToClient(accept.RectangleToScreen(accept.ClientRectangle))
+                                        meanwhile(Sub()
+                                                      clickInWindow("Variables", (button.X + button.Width / 2) / f.ClientSize.Width, (button.Y + button.Height / 2) / f.ClientSize.Height)
+                                                      clickInWindow("Seleccionar tableta", 0.53, 0.89)
+                                                  End Sub)
                                     End Sub)
-        whenShown(Of saveSignedDocument)(Sub(f)
-                                             offered = f.signedPdfPath
-                                             f.Close()
-                                         End Sub)
+        ' Closes each offer to save the signed form; a dialog still open 30 s after the first offer stayed open.
+        Dim offers As New List(Of String)
+        Dim firstOffer As Date
+        Dim stayedOpen = False
+        Dim watch As New Windows.Forms.Timer With {.Interval = 200}
+        AddHandler watch.Tick, Sub()
+                                   For Each save In Application.OpenForms.OfType(Of saveSignedDocument).Where(Function(f) f.Visible).ToList
+                                       If offers.Count = 0 Then firstOffer = Now
+                                       offers.Add(save.signedPdfPath)
+                                       save.Close()
+                                   Next
+                                   If offers.Count > 0 AndAlso dialog.Visible AndAlso Now > firstOffer.AddSeconds(30) Then
+                                       stayedOpen = True
+                                       dialog.Close()
+                                   End If
+                               End Sub
+        watch.Start()
         Using forms As New formularios
             forms.Show()
             Dim tree = control(Of TreeView)(forms, "TreeView1")
             tree.SelectedNode = tree.Nodes.Cast(Of TreeNode).Single(Function(n) n.Text = "Consentimiento")
             control(Of Button)(forms, "btnGenerar").PerformClick()
-            pumpUntil(Function() offered IsNot Nothing, 120)
         End Using
+        watch.Stop()
+        Assert.False(stayedOpen, "The Variables dialog stayed open after one click on Aceptar.")
+        Dim offered = Assert.Single(offers)
         Dim created = IxneNix.localSettings.rutaCarpetaFormulariosCreados & "Formulario Ana.xml"
         Assert.Contains("Consentimiento de Ana", File.ReadAllText(created, Text.Encoding.Default))
         Assert.Contains(Now.ToShortDateString, File.ReadAllText(created, Text.Encoding.Default))

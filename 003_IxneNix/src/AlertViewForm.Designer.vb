@@ -31,7 +31,6 @@ Partial Class alertViewForm
         '
         'btnCancel
         '
-        Me.btnCancel.DialogResult = System.Windows.Forms.DialogResult.Cancel
         Me.btnCancel.Location = New System.Drawing.Point(214, 8)
         Me.btnCancel.Name = "btnCancel"
         Me.btnCancel.Size = New System.Drawing.Size(120, 23)
@@ -41,7 +40,6 @@ Partial Class alertViewForm
         '
         'btnAccept
         '
-        Me.btnAccept.DialogResult = System.Windows.Forms.DialogResult.Cancel
         Me.btnAccept.Location = New System.Drawing.Point(86, 8)
         Me.btnAccept.Name = "btnAccept"
         Me.btnAccept.Size = New System.Drawing.Size(122, 23)

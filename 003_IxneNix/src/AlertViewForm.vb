@@ -74,7 +74,7 @@ Public Class alertViewForm
             Dim spaceHeight As Integer = labelHeight + labelMarginTop + textBoxHeight + 20
             label = New Label()
             label.Text = textField
-            label.AutoSize = False
+            label.AutoSize = True
             label.Size = New Point(Me.Size.Width, labelHeight)
             label.Location = New Point(labelMarginLeft, counter * spaceHeight)
 
@@ -113,6 +113,7 @@ Public Class alertViewForm
         alreadyClosed = True
 
         Me.delegateObj.didAccept(Me.textBoxes, Me)
+        Me.Close()
 
     End Sub
 
@@ -124,6 +125,7 @@ Public Class alertViewForm
         alreadyClosed = True
 
         Me.delegateObj.didCancel(Me)
+        Me.Close()
 
     End Sub
 
@@ -137,7 +139,6 @@ Public Class alertViewForm
 
             alreadyClosed = True
 
-            e.Cancel = True
             Me.delegateObj.didCancel(Me)
         End If
     End Sub

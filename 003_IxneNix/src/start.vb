@@ -140,7 +140,7 @@ Public Class start
         menu.Items.Add("Salir", Nothing, AddressOf btnSalir_click)
         icon.ContextMenuStrip = menu
         icon.Text = "Impresora virtual de ET Firma"
-        AddHandler icon.Click, AddressOf icon_click
+        AddHandler icon.MouseClick, AddressOf icon_click
         menu.Show()
         menu.Close()
     End Sub
