@@ -75,7 +75,6 @@ Public Class alertViewForm
             label = New Label()
             label.Text = textField
             label.AutoSize = True
-            label.Size = New Point(Me.Size.Width, labelHeight)
             label.Location = New Point(labelMarginLeft, counter * spaceHeight)
 
             panel.Controls.Add(label)
