@@ -9,15 +9,7 @@ Public Class VelbeZoTests
 
     <Fact>
     Sub UsageWindowShowsTheArgumentsAndAceptarEndsTheRun()
-        Using usage As New intruccionesUso
-            usage.Show()
-            Dim text = control(Of TextBox)(usage, "TextBox1").Text
-            Assert.StartsWith("Versión: 1.0.0.0", text)
-            For Each argument In {"src=", "mode=free", "showloginwindow=true", "updatepath="}
-                Assert.Contains(argument, text)
-            Next
-        End Using
-
+        ' The program's window first: the window of a form shown here stays mapped, with the same title, after its disposal.
         Dim folder = copyOfRunFolder()
         setAppSetting(Path.Combine(folder, "ETFirma API.exe.config"), "apiBaseURL", server.apiBaseURL)
         Try
@@ -28,6 +20,15 @@ Public Class VelbeZoTests
         Finally
             killProgramsIn(folder)
         End Try
+
+        Using usage As New intruccionesUso
+            usage.Show()
+            Dim text = control(Of TextBox)(usage, "TextBox1").Text
+            Assert.StartsWith("Versión: 1.0.0.0", text)
+            For Each argument In {"src=", "mode=free", "showloginwindow=true", "updatepath="}
+                Assert.Contains(argument, text)
+            Next
+        End Using
     End Sub
 
     ''' <summary>False too while another program is still writing one of the files.</summary>
