@@ -59,6 +59,8 @@ Public Class DalTests
         Dim table As New Rows
         table.add(row("ana", True, 1, 1.5))
         table.add(row("berta", False, 2, 2.5))
+        ' Without its table the insert fails, and the rows stay queued for the next synchronize.
+        Assert.False(table.synchronize().success)
         Assert.True(table.synchronize(True).success)
         table.add(row("carla", True, 3, 3.5))
         table.add(row("dora", True, 4, 4.5))
@@ -75,6 +77,8 @@ Public Class DalTests
 
         Dim sorted = table.list(New sortResultsCondition(2, "score", sortResultsCondition.orderWay.desc, 1))
         Assert.Equal({"carla", "berta"}, sorted.Cast(Of Row).Select(Function(r) r.name).ToArray)
+        ' A count of zero means no limit.
+        Assert.Equal(4, table.list(New sortResultsCondition(0, "score", sortResultsCondition.orderWay.asc)).Count)
 
         ' Two updates in one synchronize.
         table.update({"name"}, {"ana2"}, New selectCondition("id", selectCondition.operatorEnum.equals, ana.id))
@@ -173,6 +177,12 @@ Public Class DalTests
         Assert.Equal("Server=tcp:127.0.0.1,1433;Initial Catalog=ventas;Persist Security Info=False;User ID=app;Password=p;MultipleActiveResultSets=False;Encrypt=True;TrustServerCertificate=False;Connection Timeout=30;", azure.defaultConnectionString)
         Assert.IsType(Of DALAzure)(DAL.DAL.defaultConnection("ventas", azureFolder))
         Assert.Equal("ventas", New RowsIn(azureFolder).databaseName)
+
+        ' Settings that cannot be written are an error, not a silent keep of the old ones.
+        Dim blocked = newFolder()
+        Directory.CreateDirectory(Path.Combine(blocked, "dalconfig.txt"))
+        Assert.ThrowsAny(Of UnauthorizedAccessException)(Sub() databaseSettings.saveConnectionSettings(databaseSettings.SQLType.Azure, "ventas", "", "127.0.0.1", "app", "p", "", "", "", blocked))
+        Assert.ThrowsAny(Of UnauthorizedAccessException)(Sub() databaseSettings.saveConnectionSettings("Server=127.0.0.1,1;Database=x", blocked))
     End Sub
 
     Private Class RowsIn
@@ -193,13 +203,17 @@ Public Class DalTests
         Dim db As New DALite(folder)
         db.testConnection(5)
         Assert.False(db.checkIfTableExists("Pares"))
-        Dim columns As New List(Of sqlColumnProperties) From {New sqlColumnProperties("id", dbTypes.int, True), New sqlColumnProperties("clave", dbTypes.varchar, False), New sqlColumnProperties("valor", dbTypes.int, False)}
+        Dim columns As New List(Of sqlColumnProperties) From {New sqlColumnProperties("id", dbTypes.int, True), New sqlColumnProperties("clave", dbTypes.varchar, False), New sqlColumnProperties("valor", dbTypes.int, False),
+            New sqlColumnProperties("etiquetas", dbTypes.serialized, False), New sqlColumnProperties("secreto", dbTypes.encrypted, False), New sqlColumnProperties("peso", dbTypes.float, False)}
         Assert.True(db.createTableIfNotExists("Pares", columns).success)
         Assert.True(db.checkIfTableExists("Pares"))
-        Assert.True(db.insertSingleRow("Pares", New List(Of Object) From {0, "uno", 1}, columns).success)
-        Dim table = db.rawSQL("SELECT clave, valor FROM Pares")
+        Assert.True(db.insertSingleRow("Pares", New List(Of Object) From {0, "uno", 1, New List(Of String) From {"a"}, "oculto", 2.5}, columns).success)
+        Dim table = db.rawSQL("SELECT clave, valor, etiquetas, secreto, peso FROM Pares")
         Assert.Equal("uno", table.Rows(0)("clave"))
         Assert.Equal(1L, table.Rows(0)("valor"))
+        Assert.Equal(New List(Of String) From {"a"}, settingsCS.serializer.stringToObject(table.Rows(0)("etiquetas")))
+        Assert.Equal("oculto", settingsCS.serializer.stringToObject(settingsCS.Encrypt.DecryptText(table.Rows(0)("secreto"))))
+        Assert.Equal(2.5, table.Rows(0)("peso"))
         Assert.Equal(0, db.rawSQL("SELECT * FROM NoExiste").Rows.Count)
     End Sub
 

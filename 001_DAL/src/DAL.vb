@@ -63,6 +63,19 @@ Public MustInherit Class DAL
         Return origin.AddSeconds(UNIXtimestamp)
     End Function
 
+    ''' <summary>
+    ''' Adds the value of a serialized, encrypted or float column to command as a parameter, stored
+    ''' as insert stores such a column, and returns the parameter's name for the SQL text.
+    ''' </summary>
+    Protected Shared Function columnValueParameter(ByVal command As Data.Common.DbCommand, ByVal index As Integer, ByVal value As Object, ByVal type As dbTypes) As String
+        Dim parameter As Data.Common.DbParameter = command.CreateParameter()
+        parameter.ParameterName = "@value" & index
+        parameter.Value = If(type = dbTypes.float, value, serializer.objectToString(value))
+        If type = dbTypes.encrypted Then parameter.Value = Encrypt.EncryptText(parameter.Value)
+        command.Parameters.Add(parameter)
+        Return parameter.ParameterName
+    End Function
+
 #End Region
 
 End Class

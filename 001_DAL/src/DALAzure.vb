@@ -499,6 +499,7 @@ Imports System.IO
 
             End Using
         Catch ex As Exception
+            log.Anotacion(ex)
             Return New DataTable
         End Try
 
@@ -551,6 +552,8 @@ Imports System.IO
                         Case dbTypes.datetime
                             Dim val As Date = itemsToAdd.Item(count)
                             command.CommandText += "'" & formatDateToUNIXtimestamp(val).ToString & "'," & vbCrLf
+                        Case dbTypes.serialized, dbTypes.encrypted, dbTypes.float
+                            command.CommandText += columnValueParameter(command, count, itemsToAdd.Item(count), column.type) & "," & vbCrLf
                     End Select
                     count += 1
                 Next
@@ -690,6 +693,7 @@ Imports System.IO
             End Using
 
         Catch ex As Exception
+            log.Anotacion(ex)
             Return New List(Of Object)
         End Try
 
@@ -725,7 +729,7 @@ Imports System.IO
                     Dim cmd As DbCommand = getSqlCommandObject(connection)
 
                     cmd.CommandText += "INSERT INTO FileDepot (fileId,SHA) values (@fileId,@sha);" & _
-                        "SELECT fileStream.PathName(), GET_FILESTREAM_TRANSACTION_CONTEXT(),SHA FROM FileDepot WHERE SHA=@sha;"
+                        "SELECT fileStream.PathName(), GET_FILESTREAM_TRANSACTION_CONTEXT(),SHA FROM FileDepot WHERE SHA=@sha AND fileId=@fileId;"
 
                     addParameter(cmd, "@fileId", fileId, SqlDbType.Int)
                     addParameter(cmd, "@sha", shaForThisFile, SqlDbType.VarChar)
@@ -856,7 +860,8 @@ Imports System.IO
                             DestinationStream.Flush()
                             Array.Clear(buffer, 0, buffer.Length)
                         Catch ex As Exception
-
+                            ' A chunk that is not stored fails the whole file.
+                            Throw
                         End Try
                     End While
                 End Using

@@ -585,7 +585,7 @@ Imports DAL.cryptoLib
 			End Using
 		Catch ex As Exception
 			log.Anotacion(ex)
-			log.Anotacion(command.CommandText)
+			If command IsNot Nothing Then log.Anotacion(command.CommandText)
 			Return New DALOperationResult(False, ex.Message, ex)
 		End Try
 	End Function
@@ -605,6 +605,7 @@ Imports DAL.cryptoLib
 
 			End Using
 		Catch ex As Exception
+			log.Anotacion(ex)
 			Return New DataTable
 		End Try
 	End Function
@@ -670,27 +671,27 @@ Imports DAL.cryptoLib
 							End If
 						Case dbTypes.int
 							Dim val As Integer = itemsToAdd(index)
-							If val = Nothing Then
+							If itemsToAdd(index) Is Nothing Then
 								Throw New Exception("El valor de " & col.name & " no puede ser nulo")
 							End If
 							command.CommandText &= val.ToString() & "," & vbCrLf
 						Case dbTypes.float
 							Dim val As Double = itemsToAdd(index)
-							If val = Nothing Then
+							If itemsToAdd(index) Is Nothing Then
 								Throw New Exception("El valor de " & col.name & " no puede ser nulo")
 							End If
 							command.CommandText &= val.ToString().Replace(",", ".") & "," & vbCrLf
 						Case dbTypes.long
 							Dim val As Long = itemsToAdd(index)
-							If val = Nothing Then
+							If itemsToAdd(index) Is Nothing Then
 								Throw New Exception("El valor de " & col.name & " no puede ser nulo")
 							End If
 							command.CommandText &= val.ToString() & "," & vbCrLf
-						Case dbTypes.serialized
+						Case dbTypes.serialized, dbTypes.encrypted
+							command.CommandText &= columnValueParameter(command, index, itemsToAdd(index), col.type) & "," & vbCrLf
 						Case dbTypes.datetime
 							Dim val As Date = itemsToAdd(index)
 							command.CommandText &= "'" & formatDateToUNIXtimestamp(val).ToString() & "'," & vbCrLf
-						Case dbTypes.encrypted
 					End Select
 					index += 1
 				Next
@@ -862,6 +863,7 @@ Imports DAL.cryptoLib
 				Return objects
 			End Using
 		Catch ex As Exception
+			log.Anotacion(ex)
 			Return New List(Of Object)
 		End Try
 
@@ -895,7 +897,7 @@ Imports DAL.cryptoLib
 
 					'CReate a record that represents an Image
 
-					command.CommandText &= "INSERT INTO FileDepot (fileId,SHA) values (@fileId,@sha);" & "SELECT fileStream.PathName(), GET_FILESTREAM_TRANSACTION_CONTEXT(),SHA " & "FROM FileDepot WHERE SHA=@sha;"
+					command.CommandText &= "INSERT INTO FileDepot (fileId,SHA) values (@fileId,@sha);" & "SELECT fileStream.PathName(), GET_FILESTREAM_TRANSACTION_CONTEXT(),SHA " & "FROM FileDepot WHERE SHA=@sha AND fileId=@fileId;"
 					addParameter(command, "@fileId", fileId, SqlDbType.Int)
 					addParameter(command, "@sha", sha, SqlDbType.VarChar)
 
@@ -1033,6 +1035,8 @@ Imports DAL.cryptoLib
 								sfs.Flush()
 								Array.Clear(buffer, 0, buffer.Length)
 							Catch ex As Exception
+								' A chunk that is not stored fails the whole file.
+								Throw
 							End Try
 						End If
 					Loop While fsCount > 0

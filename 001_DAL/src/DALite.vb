@@ -447,6 +447,7 @@ Public Class DALite
                 Return dt
             End Using
         Catch ex As Exception
+            log.Anotacion(ex)
             Return New DataTable
         End Try
     End Function
@@ -491,6 +492,8 @@ Public Class DALite
                         Case dbTypes.datetime
                             Dim tempDate As Date = CType(itemsToAdd.Item(i), Date)
                             comando.CommandText += formatDateToUNIXtimestamp(tempDate).ToString & "," & vbNewLine
+                        Case dbTypes.serialized, dbTypes.encrypted, dbTypes.float
+                            comando.CommandText += columnValueParameter(comando, i, itemsToAdd.Item(i), col.type) & "," & vbNewLine
                     End Select
                     i += 1
                 Next
@@ -677,6 +680,7 @@ Public Class DALite
             End Using
 
         Catch ex As Exception
+            log.Anotacion(ex)
             Return New List(Of Object)
         End Try
     End Function

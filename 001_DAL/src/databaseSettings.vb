@@ -45,13 +45,13 @@ Public Class databaseSettings
 
         Try
             ' The same payload goes to three files, written in this order. If a write throws, the
-            ' later copies are skipped and the exception is swallowed.
+            ' later copies are skipped and the exception reaches the caller.
             File.WriteAllText(location, MustSave)
             File.WriteAllText(location2, MustSave)
             File.WriteAllText(location3, MustSave)
             connectionSettingsDirectoryPath = location
         Catch ex As Exception
-
+            Throw
         End Try
 
     End Sub
@@ -105,7 +105,8 @@ Public Class databaseSettings
             File.WriteAllText(location3, MustSave)
             connectionSettingsDirectoryPath = location
         Catch ex As Exception
-
+            ' Settings that were not written are the caller's to know of.
+            Throw
         End Try
 
     End Sub

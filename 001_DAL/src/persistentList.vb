@@ -188,8 +188,9 @@ Public MustInherit Class persistentList
         ' Sends every queue in one call. The three update lists line up by index, so entry i of
         ' values, column names and conditions form one update.
         Dim res As DALOperationResult = connection.insert(name, listOfAdditions, listOfRemovals, listOfNewUpdateValues, listOfUpdateColumnNames, columnsPropertiesList, listOfUpdateConditions, listOfRemoveConditions)
-        ' Reached only if insert returns, and whatever res reports, all queues are emptied. If
-        ' insert throws, the queued changes remain for the next attempt.
+        ' The queues are emptied only once insert reports success. If it reports a failure, or
+        ' throws, the queued changes remain for the next attempt.
+        If Not res.success Then Return res
         Try
             listOfAdditions.Clear()
             listOfNewUpdateValues.Clear()

@@ -83,11 +83,11 @@ Public Class sortResultsCondition
                 Select Case dbtype
                     Case dbTypeEnum.SQLite
                         If sortOrder.Equals(orderWay.desc) Then
-                            ' SQLite takes LIMIT offset,count. A negative count such as the
-                            ' default -1 means no upper bound in SQLite.
-                            Return " ORDER BY " + fieldName + " DESC " + "LIMIT " + offset.ToString + "," + resultsAmount.ToString
+                            ' SQLite takes LIMIT offset,count. A count of zero or less means no
+                            ' limit, which SQLite writes as -1.
+                            Return " ORDER BY " + fieldName + " DESC " + "LIMIT " + offset.ToString + "," + If(resultsAmount > 0, resultsAmount, -1).ToString
                         ElseIf sortOrder.Equals(orderWay.asc) Then
-                            Return " ORDER BY " + fieldName + " ASC " + "LIMIT " + offset.ToString + "," + resultsAmount.ToString
+                            Return " ORDER BY " + fieldName + " ASC " + "LIMIT " + offset.ToString + "," + If(resultsAmount > 0, resultsAmount, -1).ToString
                         ElseIf sortOrder.Equals(orderWay.custom) Then
                             'not supported for sqlite
                             Return ""
@@ -97,15 +97,16 @@ Public Class sortResultsCondition
                     Case Else 'SQLSERVER, azure, etc.
                         If sortOrder.Equals(orderWay.desc) Then
                             ' Paging goes through OFFSET ... FETCH, which these servers accept
-                            ' only after an ORDER BY, so it is emitted together with the sort.
-                            Return " ORDER BY " + fieldName + " DESC " + "OFFSET " + offset.ToString + " ROWS FETCH NEXT " + CStr(resultsAmount) + " ROWS ONLY "
+                            ' only after an ORDER BY, so it is emitted together with the sort. A
+                            ' count of zero or less means no limit, so no FETCH is written.
+                            Return " ORDER BY " + fieldName + " DESC " + "OFFSET " + offset.ToString + " ROWS " + If(resultsAmount > 0, "FETCH NEXT " + CStr(resultsAmount) + " ROWS ONLY ", "")
                         ElseIf sortOrder.Equals(orderWay.asc) Then
-                            Return " ORDER BY " + fieldName + " ASC " + "OFFSET " + offset.ToString + " ROWS FETCH NEXT " + CStr(resultsAmount) + " ROWS ONLY "
+                            Return " ORDER BY " + fieldName + " ASC " + "OFFSET " + offset.ToString + " ROWS " + If(resultsAmount > 0, "FETCH NEXT " + CStr(resultsAmount) + " ROWS ONLY ", "")
                         ElseIf sortOrder.Equals(orderWay.custom) Then
                             ' Ranks each listed value by its position, and everything else sorts
                             ' last. Example: elements {"b","a"} give WHEN 'b' THEN 1, WHEN 'a'
                             ' THEN 2, ELSE 3 END. No paging is added here.
-                            Dim orderClause As String = "ORDER BY CASE " + fieldName + vbCrLf
+                            Dim orderClause As String = " ORDER BY CASE " + fieldName + vbCrLf
                             Dim count As Integer = 1
                             For Each element As Object In orderElements
                                 ' Doubling single quotes keeps each value inside its SQL string
