@@ -96,6 +96,7 @@ Public Class SettingsTests
         Dim values As New Dictionary(Of String, String) From {{"a", "1"}, {"b", "dos"}}
         Dim back As Dictionary(Of String, String) = serializer.stringToObject(serializer.objectToString(values))
         Assert.Equal(values, back)
+        Assert.Throws(Of Runtime.Serialization.SerializationException)(Function() serializer.objectToString(New Stopwatch))
     End Sub
 
     <Fact>
@@ -112,6 +113,7 @@ Public Class SettingsTests
     Sub CultureCodes()
         Assert.Equal("af-ZA", uicultures.Afrikaans_South_Africa)
         Assert.Equal("ar-SA", uicultures.Arabic_Saudi_Arabia)
+        Assert.Equal("ps-AF", uicultures.Pashto_Afghanistan)
     End Sub
 
 End Class

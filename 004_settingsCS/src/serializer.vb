@@ -14,7 +14,8 @@ Public Class serializer
                 Return Convert.ToBase64String(ms.ToArray())
             End Using
         Catch ex As System.Exception
-
+            ' A value that cannot be serialized is the caller's error, not an empty value.
+            Throw
         End Try
     End Function
 

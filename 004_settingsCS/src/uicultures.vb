@@ -189,7 +189,7 @@ Public Class uicultures
     Public Shared Property Polish As String = "pl"
     Public Shared Property Polish_Poland As String = "pl-PL"
     Public Shared Property Pashto As String = "ps"
-    Public Shared Property Pashto_Afghanistan As String = "ps-AR"
+    Public Shared Property Pashto_Afghanistan As String = "ps-AF"
     Public Shared Property Portuguese As String = "pt"
     Public Shared Property Portuguese_Brazil As String = "pt-BR"
     Public Shared Property Portuguese_Portugal As String = "pt-PT"
