@@ -84,12 +84,15 @@ Public Class ApiClientTests
         Dim reseller As String = distributorToken()
         Dim distributors As New VelbeZo.API.Distributors
         Dim mail As String = DocumentServerClientTests.unique("r") & "@ejemplo.com"
-        Assert.True(distributors.addDistributor(reseller, "Zona Norte", mail, "", "B4", "clave", "1", "").success)
+        ' Base64 and names hold "+", "/", "=" and "&", which reach the server unchanged.
+        Assert.True(distributors.addDistributor(reseller, "Norte & Sur", mail, "", "B4", "cla&ve", "1", "iVB+/w==").success)
         Dim child = distributors.getDistributors(reseller).distributors.Single(Function(d) d.mail = mail)
-        Assert.Equal(1, child.parentDistributor)
-        Assert.Equal(mail, distributors.searchDistributors(reseller, "zona norte", mail, "", "", "", "", "", "").distributors.Single.mail)
-        Assert.False(distributors.updateDistributor(child.idDistributor.ToString, reseller, "Zona Norte", "B4", mail, "", "", "1", "", "false").distributor.enabled)
-        Assert.False(New VelbeZo.API.Login().requestDistributorToken(mail, "clave").success)
+        Assert.Equal({"1", "Norte & Sur", "iVB+/w=="}, {child.parentDistributor.ToString, child.name, child.logoBase64})
+        Assert.True(New VelbeZo.API.Login().requestDistributorToken(mail, "cla&ve").success)
+        Assert.Equal(mail, distributors.searchDistributors(reseller, "norte & sur", mail, "", "", "", "", "", "").distributors.Single.mail)
+        Dim disabled = distributors.updateDistributor(child.idDistributor.ToString, reseller, "Norte & Sur", "B4", mail, "", "", "1", "R0l+/w==", "false").distributor
+        Assert.Equal({"False", "R0l+/w=="}, {disabled.enabled.ToString, disabled.logoBase64})
+        Assert.False(New VelbeZo.API.Login().requestDistributorToken(mail, "cla&ve").success)
         Assert.True(distributors.removeDistributors(child.idDistributor.ToString, reseller).success)
         Assert.DoesNotContain(distributors.getDistributors(reseller).distributors, Function(d) d.mail = mail)
     End Sub
@@ -112,14 +115,16 @@ Public Class ApiClientTests
     <Fact>
     Sub TheTabletSignsAPendingDocument()
         Dim original = DocumentServerClientTests.pdf(2)
-        sendToTablet(token, tablet, "contrato.pdf", original)
+        ' A name with "&", "+" and "#" stays one name on the way to the server.
+        Dim name As String = "contrato & anexo+1 #2.pdf"
+        sendToTablet(token, tablet, name, original)
         Dim tabletCalls As New VelbeZo.API.pprivate
-        Assert.Equal("contrato.pdf", tabletCalls.checkDocumentPendingSign(token, tablet).value)
-        Dim metadata = tabletCalls.getPDFMetadata(token, "contrato.pdf", tablet)
+        Assert.Equal(name, tabletCalls.checkDocumentPendingSign(token, tablet).value)
+        Dim metadata = tabletCalls.getPDFMetadata(token, name, tablet)
         Assert.Equal({2, 595, 842}, {metadata.numPages, metadata.width, metadata.height})
-        Assert.Equal(original, DocumentServerClientTests.bytes(tabletCalls.downloadDocument(token, "contrato.pdf", tablet)))
-        Assert.True(tabletCalls.signDocument(token, "contrato.pdf", "100", "100", "2", "120", "60", tablet, "").success)
-        Assert.Contains("Firmado en " & tablet, textOf(DocumentServerClientTests.bytes(tabletCalls.downloadSignedDocument(token, "contrato.pdf", tablet))))
+        Assert.Equal(original, DocumentServerClientTests.bytes(tabletCalls.downloadDocument(token, name, tablet)))
+        Assert.True(tabletCalls.signDocument(token, name, "100", "100", "2", "120", "60", tablet, "").success)
+        Assert.Contains("Firmado en " & tablet, textOf(DocumentServerClientTests.bytes(tabletCalls.downloadSignedDocument(token, name, tablet))))
         Assert.False(tabletCalls.checkDocumentPendingSign(token, tablet).success)
     End Sub
 
@@ -160,9 +165,10 @@ Public Class ApiClientTests
     <Fact>
     Sub UploadsADocumentFromAURL()
         Dim original = DocumentServerClientTests.pdf(1)
-        Dim path As String = IO.Path.Combine(newFolder(), "remoto.pdf")
+        Dim path As String = IO.Path.Combine(newFolder(), "remoto~~.pdf")
         File.WriteAllBytes(path, original)
         Dim url As String = Convert.ToBase64String(Text.Encoding.UTF8.GetBytes(New Uri(path).AbsoluteUri))
+        Assert.Contains("+", url)
         Assert.True(New VelbeZo.API.upload().commitFromURL(url, "remoto.pdf", token, "-", tablet).success)
         Assert.Equal(original, DocumentServerClientTests.bytes(New VelbeZo.API.pprivate().downloadDocument(token, "remoto.pdf", tablet)))
     End Sub

@@ -93,19 +93,25 @@ Public Class DocumentServerClientTests
         Dim account = newAccount()
         Dim users As New IxneNix.API_GARRITO.users
         Assert.Equal(account(0), users.getUserByToken(account(1), device, "es").user.info.mail)
-        Assert.True(users.updateUser(account(3), account(1), device, account(2), "Ana", "600", "ani", "true", "true", "true", "true", "true", "es", "").success)
+        Assert.True(users.updateUser(account(3), account(1), device, account(2), "Ana & Luis", "+34 600", "ani#1", "true", "true", "true", "true", "true", "es", "").success)
         Dim listed = users.getUsersFromCompany(account(1), device, account(2), "es", "false").users.Single
-        Assert.Equal("Ana", listed.info.name)
-        Assert.Equal("ani", listed.options.nickname)
+        Assert.Equal("Ana & Luis", listed.info.name)
+        Assert.Equal("ani#1", listed.options.nickname)
+
+        ' A key the client does not know, inside the reply's user, leaves the user's other keys read.
+        Dim reply As New Dictionary(Of String, Object) From {{"user", New Dictionary(Of String, Object) From {
+            {"desconocida", 1}, {"info", New Dictionary(Of String, Object) From {{"mail", account(0)}}}}}}
+        Dim read As IxneNix.API_GARRITO.userResponse = IxneNix.http.deserializeDictionary(GetType(IxneNix.API_GARRITO.userResponse), reply)
+        Assert.Equal(account(0), read.user.info.mail)
     End Sub
 
     <Fact>
     Sub ManagesContacts()
         Dim users As New IxneNix.API_GARRITO.users
-        Dim mail As String = unique("c") & "@ejemplo.com"
+        Dim mail As String = unique("c+") & "@ejemplo.com"
         Assert.True(users.addContactToUser("1", token, device, "1", "Carla", mail, "es").success)
-        Assert.True(users.updateContactFromUser("1", token, device, "1", mail, "Carla Ruiz", "2" & mail, "es").success)
-        Assert.Equal("Carla Ruiz", users.getContacts("1", token, device, "1", "es").contacts.Single(Function(c) c.email = "2" & mail).name)
+        Assert.True(users.updateContactFromUser("1", token, device, "1", mail, "Carla & Luis", "2" & mail, "es").success)
+        Assert.Equal("Carla & Luis", users.getContacts("1", token, device, "1", "es").contacts.Single(Function(c) c.email = "2" & mail).name)
         Assert.True(users.removeContactFromUser("1", token, device, "1", "2" & mail, "es").success)
         Assert.DoesNotContain(users.getContacts("1", token, device, "1", "es").contacts, Function(c) c.email = "2" & mail)
     End Sub
@@ -132,9 +138,10 @@ Public Class DocumentServerClientTests
     <Fact>
     Sub ManagesGroups()
         Dim groups As New IxneNix.API_GARRITO.groups
-        Dim name As String = unique("g")
+        Dim name As String = unique("I+D & ")
         Assert.True(groups.addGroupToCompany("1", token, device, "es", name, "Contabilidad").success)
         Dim group = groups.getGroupsFromCompany("1", token, device, "es").groups.Single(Function(g) g.name = name)
+        name = unique("Cuentas & ")
         Assert.True(groups.updateGroup("1", group.idGroup.ToString, token, device, "es", name, "Cuentas", "1,2").success)
         group = groups.getGroupsFromCompany("1", token, device, "es").groups.Single(Function(g) g.name = name)
         Assert.Equal({1, 2}, group.memberIds)
@@ -285,7 +292,7 @@ Public Class DocumentServerClientTests
     Sub ManagesCollections()
         Dim id As String = newFile()
         Dim collections As New IxneNix.API_GARRITO.collections
-        Dim name As String = unique("col")
+        Dim name As String = unique("col & ")
         Assert.True(collections.addCollection(token, device, "es", name, "1", "1", "").success)
         Dim collection = collections.getUserCollections("1", "1", token, device, "es", "1000", "0", "").value.Single(Function(c) c.name = name)
         Assert.True(collections.addFilesToCollection(collection.collectionId.ToString, token, device, "es", "1", "1", id).success)
@@ -397,8 +404,8 @@ Public Class DocumentServerClientTests
     <Fact>
     Sub SendsAChatMessage()
         Dim other As String = newAccount()(3)
-        Dim sent = New IxneNix.API_GARRITO.chat().sendMessageToUsers("1", other, "1", token, device, "es", "", "Hola").message
-        Assert.Equal({"Hola", other}, {sent.message, sent.toUserId.ToString})
+        Dim sent = New IxneNix.API_GARRITO.chat().sendMessageToUsers("1", other, "1", token, device, "es", "", "Hola & adiós #1").message
+        Assert.Equal({"Hola & adiós #1", other}, {sent.message, sent.toUserId.ToString})
     End Sub
 
     <Fact>

@@ -39,9 +39,10 @@ Public Class ModelApiClientTests
     <Fact>
     Sub AddsAndListsContacts()
         Dim users As New Model.API.users
-        Dim mail As String = DocumentServerClientTests.unique("mc") & "@ejemplo.com"
-        Assert.True(users.addContactToUser("1", token, device, "1", "Luis", mail, "es").success)
-        Assert.Equal("Luis", users.getContacts("1", token, device, "1", "es").contacts.Single(Function(c) c.email = mail).name)
+        ' "&" in the name and "+" in the mail reach the server unchanged.
+        Dim mail As String = DocumentServerClientTests.unique("m+c") & "@ejemplo.com"
+        Assert.True(users.addContactToUser("1", token, device, "1", "Luis & Ana", mail, "es").success)
+        Assert.Equal("Luis & Ana", users.getContacts("1", token, device, "1", "es").contacts.Single(Function(c) c.email = mail).name)
     End Sub
 
     <Fact>

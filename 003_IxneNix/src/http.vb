@@ -8,8 +8,8 @@ Public Class http
     ''' <summary>
     ''' Builds an instance of resultType and fills its properties from dict, matching each key to a
     ''' property name. Arrays become list properties and nested dictionaries become nested objects,
-    ''' written out level by level. A key that cannot be set is skipped, because the outer Try
-    ''' catches every per-key failure.
+    ''' written out level by level. A key that cannot be set is skipped, at whatever level it is
+    ''' nested, because each level's loop catches its own per-key failures.
     ''' </summary>
     Public Shared Function deserializeDictionary(ByVal resultType As Type, dict As Dictionary(Of String, Object)) As Object
 
@@ -65,122 +65,137 @@ Public Class http
                         Dim objectDictionary As Dictionary(Of String, Object) = dict(key)
 
                         For Each objectKey As String In objectDictionary.Keys
+                            Try
 
-                            If objectDictionary(objectKey) IsNot Nothing Then
+                                If objectDictionary(objectKey) IsNot Nothing Then
 
-                                If objectDictionary(objectKey).GetType = GetType(Object()) Then
+                                    If objectDictionary(objectKey).GetType = GetType(Object()) Then
 
-                                    'call list function
+                                        'call list function
 
-                                    CallByName(toAddObject, objectKey, CallType.Set, objToList(objectDictionary(objectKey), toAddObject.GetType, objectKey))
+                                        CallByName(toAddObject, objectKey, CallType.Set, objToList(objectDictionary(objectKey), toAddObject.GetType, objectKey))
 
-                                ElseIf objectDictionary(objectKey).GetType = GetType(Dictionary(Of String, Object)) Then
+                                    ElseIf objectDictionary(objectKey).GetType = GetType(Dictionary(Of String, Object)) Then
 
-                                    Dim toAddObject2 As Object = Activator.CreateInstance(toAddObject.GetType().GetProperty(objectKey).PropertyType, True)
-                                    Dim objectDictionary2 As Dictionary(Of String, Object) = objectDictionary(objectKey)
+                                        Dim toAddObject2 As Object = Activator.CreateInstance(toAddObject.GetType().GetProperty(objectKey).PropertyType, True)
+                                        Dim objectDictionary2 As Dictionary(Of String, Object) = objectDictionary(objectKey)
 
-                                    For Each objectKey2 As String In objectDictionary2.Keys
+                                        For Each objectKey2 As String In objectDictionary2.Keys
+                                        Try
 
-                                        If objectDictionary2(objectKey2) IsNot Nothing Then
+                                                If objectDictionary2(objectKey2) IsNot Nothing Then
 
-                                            If objectDictionary2(objectKey2).GetType = GetType(Object()) Then
+                                                    If objectDictionary2(objectKey2).GetType = GetType(Object()) Then
 
-                                                'call list function
+                                                        'call list function
 
-                                                CallByName(toAddObject2, objectKey2, CallType.Set, objToList(objectDictionary2(objectKey2), toAddObject2.GetType, objectKey2))
+                                                        CallByName(toAddObject2, objectKey2, CallType.Set, objToList(objectDictionary2(objectKey2), toAddObject2.GetType, objectKey2))
 
-                                            ElseIf objectDictionary2(objectKey2).GetType = GetType(Dictionary(Of String, Object)) Then
+                                                    ElseIf objectDictionary2(objectKey2).GetType = GetType(Dictionary(Of String, Object)) Then
 
-                                                Dim toAddObject3 As Object = Activator.CreateInstance(toAddObject2.GetType().GetProperty(objectKey2).PropertyType, True)
-                                                Dim objectDictionary3 As Dictionary(Of String, Object) = objectDictionary2(objectKey2)
+                                                        Dim toAddObject3 As Object = Activator.CreateInstance(toAddObject2.GetType().GetProperty(objectKey2).PropertyType, True)
+                                                        Dim objectDictionary3 As Dictionary(Of String, Object) = objectDictionary2(objectKey2)
 
-                                                For Each objectKey3 As String In objectDictionary3.Keys
+                                                        For Each objectKey3 As String In objectDictionary3.Keys
+                                                    Try
 
-                                                    If objectDictionary3(objectKey3) IsNot Nothing Then
+                                                                If objectDictionary3(objectKey3) IsNot Nothing Then
 
-                                                        If objectDictionary3(objectKey3).GetType = GetType(Object()) Then
-
-                                                            'call list function
-
-                                                            CallByName(toAddObject3, objectKey3, CallType.Set, objToList(objectDictionary3(objectKey3), toAddObject3.GetType, objectKey3))
-
-                                                        ElseIf objectDictionary3(objectKey3).GetType = GetType(Dictionary(Of String, Object)) Then
-
-                                                            Dim toAddObject4 As Object = Activator.CreateInstance(toAddObject3.GetType().GetProperty(objectKey3).PropertyType, True)
-                                                            Dim objectDictionary4 As Dictionary(Of String, Object) = objectDictionary3(objectKey3)
-
-                                                            For Each objectKey4 As String In objectDictionary4.Keys
-
-                                                                If objectDictionary4(objectKey4) IsNot Nothing Then
-
-                                                                    If objectDictionary4(objectKey4).GetType = GetType(Object()) Then
+                                                                    If objectDictionary3(objectKey3).GetType = GetType(Object()) Then
 
                                                                         'call list function
 
-                                                                        CallByName(toAddObject4, objectKey4, CallType.Set, objToList(objectDictionary4(objectKey4), toAddObject4.GetType, objectKey4))
+                                                                        CallByName(toAddObject3, objectKey3, CallType.Set, objToList(objectDictionary3(objectKey3), toAddObject3.GetType, objectKey3))
 
-                                                                    ElseIf objectDictionary4(objectKey4).GetType = GetType(Dictionary(Of String, Object)) Then
+                                                                    ElseIf objectDictionary3(objectKey3).GetType = GetType(Dictionary(Of String, Object)) Then
 
-                                                                        Dim toAddObject5 As Object = Activator.CreateInstance(toAddObject4.GetType().GetProperty(objectKey4).PropertyType, True)
-                                                                        Dim objectDictionary5 As Dictionary(Of String, Object) = objectDictionary4(objectKey4)
+                                                                        Dim toAddObject4 As Object = Activator.CreateInstance(toAddObject3.GetType().GetProperty(objectKey3).PropertyType, True)
+                                                                        Dim objectDictionary4 As Dictionary(Of String, Object) = objectDictionary3(objectKey3)
 
-                                                                        For Each objectKey5 As String In objectDictionary5.Keys
+                                                                        For Each objectKey4 As String In objectDictionary4.Keys
+                                                                Try
 
-                                                                            If objectDictionary5(objectKey5) IsNot Nothing Then
+                                                                                If objectDictionary4(objectKey4) IsNot Nothing Then
 
-                                                                                If objectDictionary5(objectKey5).GetType = GetType(Object()) Then
+                                                                                    If objectDictionary4(objectKey4).GetType = GetType(Object()) Then
 
-                                                                                    'call list function
+                                                                                        'call list function
 
-                                                                                    CallByName(toAddObject5, objectKey5, CallType.Set, objToList(objectDictionary5(objectKey5), toAddObject5.GetType, objectKey5))
+                                                                                        CallByName(toAddObject4, objectKey4, CallType.Set, objToList(objectDictionary4(objectKey4), toAddObject4.GetType, objectKey4))
 
-                                                                                ElseIf objectDictionary5(objectKey5).GetType = GetType(Dictionary(Of String, Object)) Then
-                                                                                Else
-                                                                                    CallByName(toAddObject5, objectKey5, CallType.Set, objectDictionary5(objectKey5))
+                                                                                    ElseIf objectDictionary4(objectKey4).GetType = GetType(Dictionary(Of String, Object)) Then
+
+                                                                                        Dim toAddObject5 As Object = Activator.CreateInstance(toAddObject4.GetType().GetProperty(objectKey4).PropertyType, True)
+                                                                                        Dim objectDictionary5 As Dictionary(Of String, Object) = objectDictionary4(objectKey4)
+
+                                                                                        For Each objectKey5 As String In objectDictionary5.Keys
+                                                                            Try
+
+                                                                                                If objectDictionary5(objectKey5) IsNot Nothing Then
+
+                                                                                                    If objectDictionary5(objectKey5).GetType = GetType(Object()) Then
+
+                                                                                                        'call list function
+
+                                                                                                        CallByName(toAddObject5, objectKey5, CallType.Set, objToList(objectDictionary5(objectKey5), toAddObject5.GetType, objectKey5))
+
+                                                                                                    ElseIf objectDictionary5(objectKey5).GetType = GetType(Dictionary(Of String, Object)) Then
+                                                                                                    Else
+                                                                                                        CallByName(toAddObject5, objectKey5, CallType.Set, objectDictionary5(objectKey5))
+                                                                                                    End If
+
+                                                                                                End If
+
+                                                                            Catch ex As Exception
+                                                                            End Try
+                                                                                        Next
+
+                                                                                        CallByName(toAddObject4, objectKey4, CallType.Set, toAddObject5)
+
+                                                                                    Else
+                                                                                        CallByName(toAddObject4, objectKey4, CallType.Set, objectDictionary4(objectKey4))
+                                                                                    End If
+
                                                                                 End If
 
-                                                                            End If
-
+                                                                Catch ex As Exception
+                                                                End Try
                                                                         Next
 
-                                                                        CallByName(toAddObject4, objectKey4, CallType.Set, toAddObject5)
+                                                                        CallByName(toAddObject3, objectKey3, CallType.Set, toAddObject4)
 
                                                                     Else
-                                                                        CallByName(toAddObject4, objectKey4, CallType.Set, objectDictionary4(objectKey4))
+                                                                        CallByName(toAddObject3, objectKey3, CallType.Set, objectDictionary3(objectKey3))
                                                                     End If
 
                                                                 End If
 
-                                                            Next
+                                                    Catch ex As Exception
+                                                    End Try
+                                                        Next
 
-                                                            CallByName(toAddObject3, objectKey3, CallType.Set, toAddObject4)
+                                                        CallByName(toAddObject2, objectKey2, CallType.Set, toAddObject3)
 
-                                                        Else
-                                                            CallByName(toAddObject3, objectKey3, CallType.Set, objectDictionary3(objectKey3))
-                                                        End If
-
+                                                    Else
+                                                        CallByName(toAddObject2, objectKey2, CallType.Set, objectDictionary2(objectKey2))
                                                     End If
 
-                                                Next
+                                                End If
 
-                                                CallByName(toAddObject2, objectKey2, CallType.Set, toAddObject3)
+                                        Catch ex As Exception
+                                        End Try
+                                        Next
 
-                                            Else
-                                                CallByName(toAddObject2, objectKey2, CallType.Set, objectDictionary2(objectKey2))
-                                            End If
+                                        CallByName(toAddObject, objectKey, CallType.Set, toAddObject2)
 
-                                        End If
+                                    Else
+                                        CallByName(toAddObject, objectKey, CallType.Set, objectDictionary(objectKey))
+                                    End If
 
-                                    Next
-
-                                    CallByName(toAddObject, objectKey, CallType.Set, toAddObject2)
-
-                                Else
-                                    CallByName(toAddObject, objectKey, CallType.Set, objectDictionary(objectKey))
                                 End If
 
-                            End If
-
+                            Catch ex As Exception
+                            End Try
                         Next
 
                         CallByName(ob, key, CallType.Set, toAddObject)
@@ -320,13 +335,16 @@ Public Class http
                 responseStream = request.GetResponse().GetResponseStream()
             Catch ex As Exception
                 Console.Write(ex.Message)
+                ' An error status comes with a response of its own, which holds the connection
+                ' until it is closed.
+                TryCast(ex, WebException)?.Response?.Close()
                 ' Only one retry is made. The retry passes tryNumber 1, so a second failure
                 ' returns "".
                 If tryNumber > 0 Then
                     Return ""
                 End If
                 ' Passing False keeps the shared counter running instead of resetting it.
-                Return callRESTfunction(restPath, verb, postString, headerData, False, tryNumber + 1, False)
+                Return callRESTfunction(restPath, verb, postString, headerData, False, tryNumber + 1, largeRequest)
 
             End Try
 
@@ -337,16 +355,18 @@ Public Class http
 
             ' ReadLine drops line terminators, so the lines are joined with no newlines between
             ' them. That is harmless for JSON but changes multi-line text.
-            While (jsonstring IsNot Nothing)
-                s = s + 1
-                jsonstring = reader.ReadLine
-                If jsonstring IsNot Nothing Then
-                    result = result & jsonstring
-                End If
-            End While
-
-            reader.Close()
-            responseStream.Close()
+            Try
+                While (jsonstring IsNot Nothing)
+                    s = s + 1
+                    jsonstring = reader.ReadLine
+                    If jsonstring IsNot Nothing Then
+                        result = result & jsonstring
+                    End If
+                End While
+            Finally
+                reader.Close()
+                responseStream.Close()
+            End Try
 
             Return result
         Catch ex As Exception

@@ -191,16 +191,38 @@ Public Class http
         Next
         Return results
     End Function
-    ''' <summary>The bytes that url answers with, as a stream; Nothing when the request fails.</summary>
-    Public Shared Function downloadStream(ByVal url As String) As Stream
+    ''' <summary>
+    ''' The bytes that url answers with, as a stream; Nothing when the request fails. A large request
+    ''' waits for the answer as long as callRESTfunction's does.
+    ''' </summary>
+    Public Shared Function downloadStream(ByVal url As String, Optional largeRequest As Boolean = False) As Stream
         Try
-            Using client As New WebClient
-                Return New MemoryStream(client.DownloadData(url))
+            Dim request As WebRequest = WebRequest.Create(url)
+            If largeRequest Then request.Timeout = Integer.MaxValue - 3
+            Using response = request.GetResponse(), body = response.GetResponseStream()
+                Dim bytes As New MemoryStream
+                body.CopyTo(bytes)
+                bytes.Position = 0
+                Return bytes
             End Using
         Catch ex As Exception
+            TryCast(ex, WebException)?.Response?.Close()
             Return Nothing
         End Try
     End Function
+
+    ''' <summary>
+    ''' Runs an _async sub's call on its worker thread. Nothing above a worker thread catches what the
+    ''' call throws (a reply that is not a JSON object), so failed runs instead: it raises the call's
+    ''' DidFinish event with Nothing, as an empty reply does.
+    ''' </summary>
+    Public Shared Sub runAsyncCall(ByVal serviceCall As Action, ByVal failed As Action)
+        Try
+            serviceCall()
+        Catch ex As Exception
+            failed()
+        End Try
+    End Sub
 
     Public Shared Property callRestFunctionIterations As Integer = 0
 
@@ -244,22 +266,25 @@ Public Class http
                 requestStream = request.GetResponse.GetResponseStream
             Catch ex As Exception
                 Console.Write(ex.Message)
+                TryCast(ex, WebException)?.Response?.Close()
                 If tryNumber > 0 Then Return ""
-                Return callRESTfunction(restPath, verb, postString, headerData, False, tryNumber + 1, False)
+                Return callRESTfunction(restPath, verb, postString, headerData, False, tryNumber + 1, largeRequest)
             End Try
 
             Dim readStream As New StreamReader(requestStream)
             Dim response As String = ""
             Dim lineCount As Integer = 0
             Dim rtn As String = ""
-            Do Until response Is Nothing
-                lineCount += 1
-                response = readStream.ReadLine
-                If Not response Is Nothing Then rtn = rtn & response
-            Loop
-
-            readStream.Close()
-            requestStream.Close()
+            Try
+                Do Until response Is Nothing
+                    lineCount += 1
+                    response = readStream.ReadLine
+                    If Not response Is Nothing Then rtn = rtn & response
+                Loop
+            Finally
+                readStream.Close()
+                requestStream.Close()
+            End Try
 
             Return rtn
         Catch ex As Exception

@@ -55,9 +55,9 @@ Namespace API
 
         Sub getCompany_async(token As String, Optional largeRequest As Boolean = False)
             ' This is a foreground thread, so it keeps the process alive until the request ends.
-            ' Nothing here catches exceptions from the call, so one thrown on this thread goes
-            ' unhandled.
-            Dim h As New Thread(Sub() getCompany(token))
+            ' An exception from the call is caught by http.runAsyncCall, which raises the event
+            ' with Nothing.
+            Dim h As New Thread(Sub() http.runAsyncCall(Sub() getCompany(token, largeRequest), Sub() RaiseEvent getCompanyDidFinish(Nothing)))
             h.Start()
         End Sub
 
@@ -78,7 +78,7 @@ Namespace API
         End Function
 
         Sub getCompanyAsDistributor_async(idCompany As String, token As String, Optional largeRequest As Boolean = False)
-            Dim h As New Thread(Sub() getCompanyAsDistributor(idCompany, token))
+            Dim h As New Thread(Sub() http.runAsyncCall(Sub() getCompanyAsDistributor(idCompany, token, largeRequest), Sub() RaiseEvent getCompanyAsDistributorDidFinish(Nothing)))
             h.Start()
         End Sub
 
@@ -98,7 +98,7 @@ Namespace API
         End Function
 
         Sub addCompany_async(token As String, name As String, mail As String, contactMails As String, CIF As String, idDistributor As String, password As String, licenceMode As String, licenceTabletLimit As String, licenceSignatureLimitPerMonth As String, Optional largeRequest As Boolean = False)
-            Dim h As New Thread(Sub() addCompany(token, name, mail, contactMails, CIF, idDistributor, password, licenceMode, licenceTabletLimit, licenceSignatureLimitPerMonth))
+            Dim h As New Thread(Sub() http.runAsyncCall(Sub() addCompany(token, name, mail, contactMails, CIF, idDistributor, password, licenceMode, licenceTabletLimit, licenceSignatureLimitPerMonth, largeRequest), Sub() RaiseEvent addCompanyDidFinish(Nothing)))
             h.Start()
         End Sub
 
@@ -118,7 +118,7 @@ Namespace API
         End Function
 
         Sub addDemoCompany_async(name As String, mail As String, password As String, optionalDistributorId As String, Optional largeRequest As Boolean = False)
-            Dim h As New Thread(Sub() addDemoCompany(name, mail, password, optionalDistributorId))
+            Dim h As New Thread(Sub() http.runAsyncCall(Sub() addDemoCompany(name, mail, password, optionalDistributorId, largeRequest), Sub() RaiseEvent addDemoCompanyDidFinish(Nothing)))
             h.Start()
         End Sub
 
@@ -138,7 +138,7 @@ Namespace API
         End Function
 
         Sub updateCompany_async(idCompany As String, token As String, name As String, mail As String, contactMails As String, CIF As String, password As String, licenceMode As String, licenceTabletLimit As String, licenceSignatureLimitPerMonth As String, Optional largeRequest As Boolean = False)
-            Dim h As New Thread(Sub() updateCompany(idCompany, token, name, mail, contactMails, CIF, password, licenceMode, licenceTabletLimit, licenceSignatureLimitPerMonth))
+            Dim h As New Thread(Sub() http.runAsyncCall(Sub() updateCompany(idCompany, token, name, mail, contactMails, CIF, password, licenceMode, licenceTabletLimit, licenceSignatureLimitPerMonth, largeRequest), Sub() RaiseEvent updateCompanyDidFinish(Nothing)))
             h.Start()
         End Sub
 
@@ -158,7 +158,7 @@ Namespace API
         End Function
 
         Sub removeCompanies_async(idCompany As String, token As String, Optional largeRequest As Boolean = False)
-            Dim h As New Thread(Sub() removeCompanies(idCompany, token))
+            Dim h As New Thread(Sub() http.runAsyncCall(Sub() removeCompanies(idCompany, token, largeRequest), Sub() RaiseEvent removeCompaniesDidFinish(Nothing)))
             h.Start()
         End Sub
 
@@ -178,7 +178,7 @@ Namespace API
         End Function
 
         Sub checkEmailAvailability_async(token As String, email As String, Optional largeRequest As Boolean = False)
-            Dim h As New Thread(Sub() checkEmailAvailability(token, email))
+            Dim h As New Thread(Sub() http.runAsyncCall(Sub() checkEmailAvailability(token, email, largeRequest), Sub() RaiseEvent checkEmailAvailabilityDidFinish(Nothing)))
             h.Start()
         End Sub
 
@@ -200,7 +200,7 @@ Namespace API
         End Function
 
         Sub getCurrentMonthSignatureCount_async(idCompany As String, token As String, Optional largeRequest As Boolean = False)
-            Dim h As New Thread(Sub() getCurrentMonthSignatureCount(idCompany, token))
+            Dim h As New Thread(Sub() http.runAsyncCall(Sub() getCurrentMonthSignatureCount(idCompany, token, largeRequest), Sub() RaiseEvent getCurrentMonthSignatureCountDidFinish(Nothing)))
             h.Start()
         End Sub
 
@@ -218,7 +218,7 @@ Namespace API
         End Function
 
         Sub getTotalSignatureCount_async(idCompany As String, token As String, Optional largeRequest As Boolean = False)
-            Dim h As New Thread(Sub() getTotalSignatureCount(idCompany, token))
+            Dim h As New Thread(Sub() http.runAsyncCall(Sub() getTotalSignatureCount(idCompany, token, largeRequest), Sub() RaiseEvent getTotalSignatureCountDidFinish(Nothing)))
             h.Start()
         End Sub
 
@@ -239,7 +239,7 @@ Namespace API
         Sub getYearlySignatureCount_async(idCompany As String, token As String, year As String, Optional largeRequest As Boolean = False)
             ' As with the other _async variants, the outcome is only observable through
             ' getYearlySignatureCountDidFinish, raised on this new thread.
-            Dim h As New Thread(Sub() getYearlySignatureCount(idCompany, token, year))
+            Dim h As New Thread(Sub() http.runAsyncCall(Sub() getYearlySignatureCount(idCompany, token, year, largeRequest), Sub() RaiseEvent getYearlySignatureCountDidFinish(Nothing)))
             h.Start()
         End Sub
 

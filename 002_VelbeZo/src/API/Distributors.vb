@@ -13,7 +13,7 @@ Public Class Distributors
     ''' Insert new distributor.
     ''' </summary>
     Public Function addDistributor(ByVal token As String, ByVal name As String, ByVal mail As String, ByVal contactMails As String, ByVal CIF As String, ByVal password As String, ByVal parentDistributorId As String, ByVal logoBase64 As String, Optional ByVal largeRequest As Boolean = False) As basicResponse
-        Dim resp = callRESTfunction(baseURL & "Distributors/add/?token=" & token & "&name=" & name & "&mail=" & mail & "&contactMails=" & contactMails & "&CIF=" & CIF & "&password=" & password & "&parentDistributorId=" & parentDistributorId & "&logoBase64=" & logoBase64 & "", "POST", "", Nothing, True, 0, largeRequest)
+        Dim resp = callRESTfunction(baseURL & "Distributors/add/?token=" & Uri.EscapeDataString(If(token, "")) & "&name=" & Uri.EscapeDataString(If(name, "")) & "&mail=" & Uri.EscapeDataString(If(mail, "")) & "&contactMails=" & Uri.EscapeDataString(If(contactMails, "")) & "&CIF=" & Uri.EscapeDataString(If(CIF, "")) & "&password=" & Uri.EscapeDataString(If(password, "")) & "&parentDistributorId=" & Uri.EscapeDataString(If(parentDistributorId, "")) & "&logoBase64=" & Uri.EscapeDataString(If(logoBase64, "")) & "", "POST", "", Nothing, True, 0, largeRequest)
 
         ' An empty reply sends Nothing to event handlers but returns a new, empty basicResponse.
         ' Synchronous callers therefore never receive Nothing, while handlers must check for it.
@@ -48,9 +48,9 @@ Public Class Distributors
         ' Each call starts its own thread and discards the return value, so the result reaches the
         ' caller only through addDistributorDidFinish, raised on this new thread; UI handlers must
         ' marshal back themselves. The thread is a foreground thread, so the process keeps running
-        ' until the request ends. Nothing here catches an exception from the request or from
-        ' parsing, and an unhandled exception on such a thread ends the process.
-        Dim th As System.Threading.Thread = New System.Threading.Thread(Sub() addDistributor(token, name, mail, contactMails, CIF, password, parentDistributorId, logoBase64, largeRequest))
+        ' until the request ends. An exception from the request or from parsing is caught by
+        ' http.runAsyncCall, which raises addDistributorDidFinish with Nothing.
+        Dim th As System.Threading.Thread = New System.Threading.Thread(Sub() http.runAsyncCall(Sub() addDistributor(token, name, mail, contactMails, CIF, password, parentDistributorId, logoBase64, largeRequest), Sub() RaiseEvent addDistributorDidFinish(Nothing)))
         th.Start()
     End Sub
 #End Region
@@ -60,7 +60,7 @@ Public Class Distributors
     ''' </summary>
     Public Function updateDistributor(ByVal idDistributor As String, ByVal token As String, ByVal name As String, ByVal CIF As String, ByVal mail As String, ByVal contactMails As String, ByVal password As String, ByVal parentDistributorId As String, ByVal logoBase64 As String, ByVal enabled As String, Optional ByVal largeRequest As Boolean = False) As DistributorResponse
         ' idDistributor goes into the path rather than the query string, ahead of the token.
-        Dim resp = callRESTfunction(baseURL & "Distributors/update/" & idDistributor & "/?token=" & token & "&name=" & name & "&CIF=" & CIF & "&mail=" & mail & "&contactMails=" & contactMails & "&password=" & password & "&parentDistributorId=" & parentDistributorId & "&logoBase64=" & logoBase64 & "&enabled=" & enabled & "", "POST", "", Nothing, True, 0, largeRequest)
+        Dim resp = callRESTfunction(baseURL & "Distributors/update/" & idDistributor & "/?token=" & Uri.EscapeDataString(If(token, "")) & "&name=" & Uri.EscapeDataString(If(name, "")) & "&CIF=" & Uri.EscapeDataString(If(CIF, "")) & "&mail=" & Uri.EscapeDataString(If(mail, "")) & "&contactMails=" & Uri.EscapeDataString(If(contactMails, "")) & "&password=" & Uri.EscapeDataString(If(password, "")) & "&parentDistributorId=" & Uri.EscapeDataString(If(parentDistributorId, "")) & "&logoBase64=" & Uri.EscapeDataString(If(logoBase64, "")) & "&enabled=" & Uri.EscapeDataString(If(enabled, "")) & "", "POST", "", Nothing, True, 0, largeRequest)
 
         If resp = "" Then
             RaiseEvent updateDistributorDidFinish(Nothing)
@@ -78,7 +78,7 @@ Public Class Distributors
     Public Event updateDistributorDidFinish(ByVal value As DistributorResponse)
 
     Public Sub updateDistributor_async(ByVal idDistributor As String, ByVal token As String, ByVal name As String, ByVal CIF As String, ByVal mail As String, ByVal contactMails As String, ByVal password As String, ByVal parentDistributorId As String, ByVal logoBase64 As String, ByVal enabled As String, Optional ByVal largeRequest As Boolean = False)
-        Dim th As System.Threading.Thread = New System.Threading.Thread(Sub() updateDistributor(idDistributor, token, name, CIF, mail, contactMails, password, parentDistributorId, logoBase64, enabled, largeRequest))
+        Dim th As System.Threading.Thread = New System.Threading.Thread(Sub() http.runAsyncCall(Sub() updateDistributor(idDistributor, token, name, CIF, mail, contactMails, password, parentDistributorId, logoBase64, enabled, largeRequest), Sub() RaiseEvent updateDistributorDidFinish(Nothing)))
         th.Start()
     End Sub
 #End Region
@@ -87,7 +87,7 @@ Public Class Distributors
     '''  Retrieve the child distributors.
     ''' </summary>
     Public Function getDistributors(ByVal token As String, Optional ByVal largeRequest As Boolean = False) As DistributorsResponse
-        Dim resp = callRESTfunction(baseURL & "Distributors/getchild/?token=" & token & "", "GET", "", Nothing, True, 0, largeRequest)
+        Dim resp = callRESTfunction(baseURL & "Distributors/getchild/?token=" & Uri.EscapeDataString(If(token, "")) & "", "GET", "", Nothing, True, 0, largeRequest)
 
         If resp = "" Then
             RaiseEvent getDistributorsDidFinish(Nothing)
@@ -105,7 +105,7 @@ Public Class Distributors
     Public Event getDistributorsDidFinish(ByVal value As DistributorsResponse)
 
     Public Sub getDistributors_async(ByVal token As String, Optional ByVal largeRequest As Boolean = False)
-        Dim th As System.Threading.Thread = New System.Threading.Thread(Sub() getDistributors(token, largeRequest))
+        Dim th As System.Threading.Thread = New System.Threading.Thread(Sub() http.runAsyncCall(Sub() getDistributors(token, largeRequest), Sub() RaiseEvent getDistributorsDidFinish(Nothing)))
         th.Start()
     End Sub
 #End Region
@@ -115,7 +115,7 @@ Public Class Distributors
     ''' </summary>
     ''' <returns>A distributor</returns>
     Public Function getDistributor(ByVal token As String, Optional ByVal largeRequest As Boolean = False) As DistributorResponse
-        Dim resp = callRESTfunction(baseURL & "Distributors/distributor/?token=" & token & "", "GET", "", Nothing, True, 0, largeRequest)
+        Dim resp = callRESTfunction(baseURL & "Distributors/distributor/?token=" & Uri.EscapeDataString(If(token, "")) & "", "GET", "", Nothing, True, 0, largeRequest)
 
         If resp = "" Then
             RaiseEvent getDistributorDidFinish(Nothing)
@@ -133,7 +133,7 @@ Public Class Distributors
     Public Event getDistributorDidFinish(ByVal value As DistributorResponse)
 
     Public Sub getDistributor_async(ByVal token As String, Optional ByVal largeRequest As Boolean = False)
-        Dim th As System.Threading.Thread = New System.Threading.Thread(Sub() getDistributor(token, largeRequest))
+        Dim th As System.Threading.Thread = New System.Threading.Thread(Sub() http.runAsyncCall(Sub() getDistributor(token, largeRequest), Sub() RaiseEvent getDistributorDidFinish(Nothing)))
         th.Start()
     End Sub
 #End Region
@@ -142,7 +142,7 @@ Public Class Distributors
     ''' Search distributors with field equal to value
     ''' </summary>
     Public Function searchDistributors(ByVal token As String, ByVal name As String, ByVal mail As String, ByVal parentDistributor As String, ByVal passwordHash As String, ByVal passwordSalt As String, ByVal logoBase64 As String, ByVal enabled As String, ByVal other As String, Optional ByVal largeRequest As Boolean = False) As DistributorsResponse
-        Dim resp = callRESTfunction(baseURL & "Distributors/search/?token=" & token & "&name=" & name & "&mail=" & mail & "&parentDistributor=" & parentDistributor & "&passwordHash=" & passwordHash & "&passwordSalt=" & passwordSalt & "&logoBase64=" & logoBase64 & "&enabled=" & enabled & "&other=" & other & "", "GET", "", Nothing, True, 0, largeRequest)
+        Dim resp = callRESTfunction(baseURL & "Distributors/search/?token=" & Uri.EscapeDataString(If(token, "")) & "&name=" & Uri.EscapeDataString(If(name, "")) & "&mail=" & Uri.EscapeDataString(If(mail, "")) & "&parentDistributor=" & Uri.EscapeDataString(If(parentDistributor, "")) & "&passwordHash=" & Uri.EscapeDataString(If(passwordHash, "")) & "&passwordSalt=" & Uri.EscapeDataString(If(passwordSalt, "")) & "&logoBase64=" & Uri.EscapeDataString(If(logoBase64, "")) & "&enabled=" & Uri.EscapeDataString(If(enabled, "")) & "&other=" & Uri.EscapeDataString(If(other, "")) & "", "GET", "", Nothing, True, 0, largeRequest)
 
         If resp = "" Then
             RaiseEvent searchDistributorsDidFinish(Nothing)
@@ -160,7 +160,7 @@ Public Class Distributors
     Public Event searchDistributorsDidFinish(ByVal value As DistributorsResponse)
 
     Public Sub searchDistributors_async(ByVal token As String, ByVal name As String, ByVal mail As String, ByVal parentDistributor As String, ByVal passwordHash As String, ByVal passwordSalt As String, ByVal logoBase64 As String, ByVal enabled As String, ByVal other As String, Optional ByVal largeRequest As Boolean = False)
-        Dim th As System.Threading.Thread = New System.Threading.Thread(Sub() searchDistributors(token, name, mail, parentDistributor, passwordHash, passwordSalt, logoBase64, enabled, other, largeRequest))
+        Dim th As System.Threading.Thread = New System.Threading.Thread(Sub() http.runAsyncCall(Sub() searchDistributors(token, name, mail, parentDistributor, passwordHash, passwordSalt, logoBase64, enabled, other, largeRequest), Sub() RaiseEvent searchDistributorsDidFinish(Nothing)))
         th.Start()
     End Sub
 #End Region
@@ -170,7 +170,7 @@ Public Class Distributors
     ''' </summary>
     Public Function removeDistributors(ByVal idDistributorSeparatedByComma As String, ByVal token As String, Optional ByVal largeRequest As Boolean = False) As basicResponse
         ' Several ids go in one path segment, joined by commas, for example "12,15,20".
-        Dim resp = callRESTfunction(baseURL & "Distributors/remove/" & idDistributorSeparatedByComma & "/?token=" & token & "", "POST", "", Nothing, True, 0, largeRequest)
+        Dim resp = callRESTfunction(baseURL & "Distributors/remove/" & idDistributorSeparatedByComma & "/?token=" & Uri.EscapeDataString(If(token, "")) & "", "POST", "", Nothing, True, 0, largeRequest)
 
         If resp = "" Then
             RaiseEvent removeDistributorsDidFinish(Nothing)
@@ -188,7 +188,7 @@ Public Class Distributors
     Public Event removeDistributorsDidFinish(ByVal value As basicResponse)
 
     Public Sub removeDistributors_async(ByVal idDistributorSeparatedByComma As String, ByVal token As String, Optional ByVal largeRequest As Boolean = False)
-        Dim th As System.Threading.Thread = New System.Threading.Thread(Sub() removeDistributors(idDistributorSeparatedByComma, token, largeRequest))
+        Dim th As System.Threading.Thread = New System.Threading.Thread(Sub() http.runAsyncCall(Sub() removeDistributors(idDistributorSeparatedByComma, token, largeRequest), Sub() RaiseEvent removeDistributorsDidFinish(Nothing)))
         th.Start()
     End Sub
 #End Region
@@ -198,7 +198,7 @@ Public Class Distributors
     ''' </summary>
     Public Function getYearlySignatureCount(ByVal idDistributor As String, ByVal token As String, ByVal year As String, Optional ByVal largeRequest As Boolean = False) As ListOfIntegerResponse
         ' year is sent as text, exactly as given; nothing here checks that it is a number.
-        Dim resp = callRESTfunction(baseURL & "Distributors/yearlySignatureCount/" & idDistributor & "/?token=" & token & "&year=" & year & "", "GET", "", Nothing, True, 0, largeRequest)
+        Dim resp = callRESTfunction(baseURL & "Distributors/yearlySignatureCount/" & idDistributor & "/?token=" & Uri.EscapeDataString(If(token, "")) & "&year=" & Uri.EscapeDataString(If(year, "")) & "", "GET", "", Nothing, True, 0, largeRequest)
 
         If resp = "" Then
             RaiseEvent getYearlySignatureCountDidFinish(Nothing)
@@ -218,7 +218,7 @@ Public Class Distributors
     Public Event getYearlySignatureCountDidFinish(ByVal value As ListOfIntegerResponse)
 
     Public Sub getYearlySignatureCount_async(ByVal idDistributor As String, ByVal token As String, ByVal year As String, Optional ByVal largeRequest As Boolean = False)
-        Dim th As System.Threading.Thread = New System.Threading.Thread(Sub() getYearlySignatureCount(idDistributor, token, year, largeRequest))
+        Dim th As System.Threading.Thread = New System.Threading.Thread(Sub() http.runAsyncCall(Sub() getYearlySignatureCount(idDistributor, token, year, largeRequest), Sub() RaiseEvent getYearlySignatureCountDidFinish(Nothing)))
         th.Start()
     End Sub
 #End Region
@@ -227,7 +227,7 @@ Public Class Distributors
     ''' Get total number of signatures of a distributor.
     ''' </summary>
     Public Function getTotalSignatureCount(ByVal idDistributor As String, ByVal token As String, Optional ByVal largeRequest As Boolean = False) As integerResponse
-        Dim resp = callRESTfunction(baseURL & "Distributors/totalSignatureCount/" & idDistributor & "/?token=" & token & "", "GET", "", Nothing, True, 0, largeRequest)
+        Dim resp = callRESTfunction(baseURL & "Distributors/totalSignatureCount/" & idDistributor & "/?token=" & Uri.EscapeDataString(If(token, "")) & "", "GET", "", Nothing, True, 0, largeRequest)
 
         If resp = "" Then
             RaiseEvent getTotalSignatureCountDidFinish(Nothing)
@@ -245,7 +245,7 @@ Public Class Distributors
     Public Event getTotalSignatureCountDidFinish(ByVal value As integerResponse)
 
     Public Sub getTotalSignatureCount_async(ByVal idDistributor As String, ByVal token As String, Optional ByVal largeRequest As Boolean = False)
-        Dim th As System.Threading.Thread = New System.Threading.Thread(Sub() getTotalSignatureCount(idDistributor, token, largeRequest))
+        Dim th As System.Threading.Thread = New System.Threading.Thread(Sub() http.runAsyncCall(Sub() getTotalSignatureCount(idDistributor, token, largeRequest), Sub() RaiseEvent getTotalSignatureCountDidFinish(Nothing)))
         th.Start()
     End Sub
 #End Region

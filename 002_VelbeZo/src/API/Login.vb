@@ -28,7 +28,7 @@ Namespace API
         End Function
         Public Sub tokenIsValid_async(ByVal token As String, Optional largeRequest As Boolean = False)
 
-            Dim t As New Threading.Thread(Sub() tokenIsValid(token))
+            Dim t As New Threading.Thread(Sub() http.runAsyncCall(Sub() tokenIsValid(token, largeRequest), Sub() RaiseEvent tokenIsValidDidFinish(Nothing)))
             t.Start()
 
         End Sub
@@ -58,7 +58,7 @@ Namespace API
         End Function
         Public Sub requestToken_async(ByVal mail As String, ByVal password As String, Optional largeRequest As Boolean = False)
 
-            Dim t As New Threading.Thread(Sub() requestToken(mail, password))
+            Dim t As New Threading.Thread(Sub() http.runAsyncCall(Sub() requestToken(mail, password, largeRequest), Sub() RaiseEvent requestTokenDidFinish(Nothing)))
             t.Start()
 
         End Sub
@@ -89,7 +89,7 @@ Namespace API
         End Function
         Public Sub requestDistributorToken_async(ByVal mail As String, ByVal password As String, Optional largeRequest As Boolean = False)
 
-            Dim t As New Threading.Thread(Sub() requestDistributorToken(mail, password))
+            Dim t As New Threading.Thread(Sub() http.runAsyncCall(Sub() requestDistributorToken(mail, password, largeRequest), Sub() RaiseEvent requestDistributorTokenDidFinish(Nothing)))
             t.Start()
 
         End Sub
@@ -120,7 +120,7 @@ Namespace API
         End Function
         Public Sub recoverPassword_async(ByVal mail As String, Optional largeRequest As Boolean = False)
 
-            Dim t As New Threading.Thread(Sub() recoverPassword(mail))
+            Dim t As New Threading.Thread(Sub() http.runAsyncCall(Sub() recoverPassword(mail, largeRequest), Sub() RaiseEvent recoverPasswordDidFinish(Nothing)))
             t.Start()
 
         End Sub
@@ -151,7 +151,7 @@ Namespace API
         End Function
         Public Sub fooDummy3_async(ByVal foo As String, Optional largeRequest As Boolean = False)
 
-            Dim t As New Threading.Thread(Sub() fooDummy3(foo))
+            Dim t As New Threading.Thread(Sub() http.runAsyncCall(Sub() fooDummy3(foo, largeRequest), Sub() RaiseEvent fooDummy3DidFinish(Nothing)))
             t.Start()
 
         End Sub
@@ -182,7 +182,7 @@ Namespace API
         End Function
         Public Sub fooDummy4_async(ByVal foo As String, Optional largeRequest As Boolean = False)
 
-            Dim t As New Threading.Thread(Sub() fooDummy4(foo))
+            Dim t As New Threading.Thread(Sub() http.runAsyncCall(Sub() fooDummy4(foo, largeRequest), Sub() RaiseEvent fooDummy4DidFinish(Nothing)))
             t.Start()
 
         End Sub
@@ -213,7 +213,7 @@ Namespace API
         End Function
         Public Sub fooDummy5_async(ByVal foo As String, Optional largeRequest As Boolean = False)
 
-            Dim t As New Threading.Thread(Sub() fooDummy5(foo))
+            Dim t As New Threading.Thread(Sub() http.runAsyncCall(Sub() fooDummy5(foo, largeRequest), Sub() RaiseEvent fooDummy5DidFinish(Nothing)))
             t.Start()
 
         End Sub
@@ -243,7 +243,7 @@ Namespace API
         End Function
         Public Sub fooDummy6_async(ByVal foo As String, Optional largeRequest As Boolean = False)
 
-            Dim t As New Threading.Thread(Sub() fooDummy6(foo))
+            Dim t As New Threading.Thread(Sub() http.runAsyncCall(Sub() fooDummy6(foo, largeRequest), Sub() RaiseEvent fooDummy6DidFinish(Nothing)))
             t.Start()
 
         End Sub
@@ -273,7 +273,7 @@ Namespace API
         End Function
         Public Sub fooDummy7_async(ByVal foo As String, Optional largeRequest As Boolean = False)
 
-            Dim t As New Threading.Thread(Sub() fooDummy7(foo))
+            Dim t As New Threading.Thread(Sub() http.runAsyncCall(Sub() fooDummy7(foo, largeRequest), Sub() RaiseEvent fooDummy7DidFinish(Nothing)))
             t.Start()
 
         End Sub
@@ -303,7 +303,7 @@ Namespace API
         End Function
         Public Sub fooDummy8_async(ByVal foo As String, Optional largeRequest As Boolean = False)
 
-            Dim t As New Threading.Thread(Sub() fooDummy8(foo))
+            Dim t As New Threading.Thread(Sub() http.runAsyncCall(Sub() fooDummy8(foo, largeRequest), Sub() RaiseEvent fooDummy8DidFinish(Nothing)))
             t.Start()
 
         End Sub
@@ -333,7 +333,7 @@ Namespace API
         End Function
         Public Sub fooDummy9_async(ByVal foo As String, Optional largeRequest As Boolean = False)
 
-            Dim t As New Threading.Thread(Sub() fooDummy9(foo))
+            Dim t As New Threading.Thread(Sub() http.runAsyncCall(Sub() fooDummy9(foo, largeRequest), Sub() RaiseEvent fooDummy9DidFinish(Nothing)))
             t.Start()
 
         End Sub
@@ -363,7 +363,7 @@ Namespace API
         End Function
         Public Sub fooDummy10_async(ByVal foo As String, Optional largeRequest As Boolean = False)
 
-            Dim t As New Threading.Thread(Sub() fooDummy10(foo))
+            Dim t As New Threading.Thread(Sub() http.runAsyncCall(Sub() fooDummy10(foo, largeRequest), Sub() RaiseEvent fooDummy10DidFinish(Nothing)))
             t.Start()
 
         End Sub

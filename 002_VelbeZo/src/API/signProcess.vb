@@ -13,12 +13,12 @@ Public Class signProcess
     ''' The event is raised on that thread, so Windows Forms handlers must marshal to the UI thread.
     ''' </summary>
     Public Sub documentReceived_async(token As String, documentName As String, tabletName As String, Optional largeRequest As Boolean = False)
-        Dim task As New System.Threading.Thread(Sub() documentReceived(token, documentName, tabletName, largeRequest:=largeRequest))
+        Dim task As New System.Threading.Thread(Sub() http.runAsyncCall(Sub() documentReceived(token, documentName, tabletName, largeRequest:=largeRequest), Sub() RaiseEvent documentReceivedDidFinish(Nothing)))
         task.Start()
     End Sub
     Public Event documentSignedDidFinish(ByVal value As basicResponse)
     Public Sub documentSigned_async(token As String, documentName As String, tabletName As String, Optional largeRequest As Boolean = False)
-        Dim task As New System.Threading.Thread(Sub() documentSigned(token, documentName, tabletName, largeRequest:=largeRequest))
+        Dim task As New System.Threading.Thread(Sub() http.runAsyncCall(Sub() documentSigned(token, documentName, tabletName, largeRequest:=largeRequest), Sub() RaiseEvent documentSignedDidFinish(Nothing)))
         task.Start()
     End Sub
 
@@ -26,7 +26,7 @@ Public Class signProcess
     '' IMPLEMENTACION DE FUNCIONES, PROPIEDADES Y EVENTOS 
 
     Public Function documentReceived(token As String, documentName As String, tabletName As String, Optional largeRequest As Boolean = False) As basicResponse
-        Dim response As String = http.callRESTfunction(http.baseURL & "signProcess/documentReceived/?token=" & token & "&documentName=" & documentName & "&tabletName=" & tabletName & "", "GET",, , True, , largeRequest)
+        Dim response As String = http.callRESTfunction(http.baseURL & "signProcess/documentReceived/?token=" & Uri.EscapeDataString(If(token, "")) & "&documentName=" & Uri.EscapeDataString(If(documentName, "")) & "&tabletName=" & Uri.EscapeDataString(If(tabletName, "")) & "", "GET",, , True, , largeRequest)
         ' On an empty response, handlers receive Nothing while direct callers get a new, empty
         ' basicResponse.
         If response = "" Then
@@ -40,7 +40,7 @@ Public Class signProcess
         End If
     End Function
     Public Function documentSigned(token As String, documentName As String, tabletName As String, Optional largeRequest As Boolean = False) As basicResponse
-        Dim response As String = http.callRESTfunction(http.baseURL & "signProcess/documentSigned/?token=" & token & "&documentName=" & documentName & "&tabletName=" & tabletName & "", "GET",, , True, , largeRequest)
+        Dim response As String = http.callRESTfunction(http.baseURL & "signProcess/documentSigned/?token=" & Uri.EscapeDataString(If(token, "")) & "&documentName=" & Uri.EscapeDataString(If(documentName, "")) & "&tabletName=" & Uri.EscapeDataString(If(tabletName, "")) & "", "GET",, , True, , largeRequest)
         If response = "" Then
             RaiseEvent documentSignedDidFinish(Nothing)
             Return New basicResponse()

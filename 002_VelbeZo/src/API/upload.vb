@@ -9,12 +9,12 @@ Public Class upload
     '' DECLARACION DE FUNCIONES, PROPIEDADES Y EVENTOS
     Public Event commitChunkedUploadDidFinish(ByVal value As basicResponse)
     Public Sub commitChunkedUpload_async(upload_id As String, token As String, deviceId As String, name As String, tabletName As String, Optional largeRequest As Boolean = False)
-        Dim task As New System.Threading.Thread(Sub() commitChunkedUpload(upload_id, token, deviceId, name, tabletName, largeRequest:=largeRequest))
+        Dim task As New System.Threading.Thread(Sub() http.runAsyncCall(Sub() commitChunkedUpload(upload_id, token, deviceId, name, tabletName, largeRequest:=largeRequest), Sub() RaiseEvent commitChunkedUploadDidFinish(Nothing)))
         task.Start()
     End Sub
     Public Event commitFromURLDidFinish(ByVal value As basicResponse)
     Public Sub commitFromURL_async(b64_url As String, name As String, token As String, deviceId As String, tabletName As String, Optional largeRequest As Boolean = False)
-        Dim task As New System.Threading.Thread(Sub() commitFromURL(b64_url, name, token, deviceId, tabletName, largeRequest:=largeRequest))
+        Dim task As New System.Threading.Thread(Sub() http.runAsyncCall(Sub() commitFromURL(b64_url, name, token, deviceId, tabletName, largeRequest:=largeRequest), Sub() RaiseEvent commitFromURLDidFinish(Nothing)))
         task.Start()
     End Sub
     Public Event uploadChunkDidFinish(ByVal value As chunkUploadResponse)
@@ -23,17 +23,17 @@ Public Class upload
     ''' the server in any order, and their events may arrive in any order.
     ''' </summary>
     Public Sub uploadChunk_async(upload_id As String, token As String, deviceId As String, postStream As String, Optional largeRequest As Boolean = False)
-        Dim task As New System.Threading.Thread(Sub() uploadChunk(upload_id, token, deviceId, postStream, largeRequest:=largeRequest))
+        Dim task As New System.Threading.Thread(Sub() http.runAsyncCall(Sub() uploadChunk(upload_id, token, deviceId, postStream, largeRequest:=largeRequest), Sub() RaiseEvent uploadChunkDidFinish(Nothing)))
         task.Start()
     End Sub
     Public Event uploadFormDidFinish(ByVal value As basicResponse)
     Public Sub uploadForm_async(token As String, deviceId As String, postStream As String, Optional largeRequest As Boolean = False)
-        Dim task As New System.Threading.Thread(Sub() uploadForm(token, deviceId, postStream, largeRequest:=largeRequest))
+        Dim task As New System.Threading.Thread(Sub() http.runAsyncCall(Sub() uploadForm(token, deviceId, postStream, largeRequest:=largeRequest), Sub() RaiseEvent uploadFormDidFinish(Nothing)))
         task.Start()
     End Sub
     Public Event updateFormDidFinish(ByVal value As basicResponse)
     Public Sub updateForm_async(token As String, deviceId As String, postStream As String, Optional largeRequest As Boolean = False)
-        Dim task As New System.Threading.Thread(Sub() updateForm(token, deviceId, postStream, largeRequest:=largeRequest))
+        Dim task As New System.Threading.Thread(Sub() http.runAsyncCall(Sub() updateForm(token, deviceId, postStream, largeRequest:=largeRequest), Sub() RaiseEvent updateFormDidFinish(Nothing)))
         task.Start()
     End Sub
 
@@ -43,7 +43,7 @@ Public Class upload
     Public Function commitChunkedUpload(upload_id As String, token As String, deviceId As String, name As String, tabletName As String, Optional largeRequest As Boolean = False) As basicResponse
         ' Commits the chunks sent earlier with uploadChunk under the same upload_id. Every value
         ' goes in the query string, and no body is posted.
-        Dim response As String = http.callRESTfunction(http.baseURL & "upload/commitChunkedUpload/?upload_id=" & upload_id & "&token=" & token & "&deviceId=" & deviceId & "&name=" & name & "&tabletName=" & tabletName & "", "POST",, , True, , largeRequest)
+        Dim response As String = http.callRESTfunction(http.baseURL & "upload/commitChunkedUpload/?upload_id=" & Uri.EscapeDataString(If(upload_id, "")) & "&token=" & Uri.EscapeDataString(If(token, "")) & "&deviceId=" & Uri.EscapeDataString(If(deviceId, "")) & "&name=" & Uri.EscapeDataString(If(name, "")) & "&tabletName=" & Uri.EscapeDataString(If(tabletName, "")) & "", "POST",, , True, , largeRequest)
         ' An empty response gives handlers Nothing but gives direct callers a new, empty
         ' basicResponse, so both cases need checking.
         If response = "" Then
@@ -59,8 +59,8 @@ Public Class upload
         End If
     End Function
     Public Function commitFromURL(b64_url As String, name As String, token As String, deviceId As String, tabletName As String, Optional largeRequest As Boolean = False) As basicResponse
-        ' b64_url is placed in the query as given, with no conversion here.
-        Dim response As String = http.callRESTfunction(http.baseURL & "upload/commitFromURL/?b64_url=" & b64_url & "&name=" & name & "&token=" & token & "&deviceId=" & deviceId & "&tabletName=" & tabletName & "", "POST",, , True, , largeRequest)
+        ' b64_url is placed in the query percent-encoded, so its "+", "/" and "=" arrive as sent.
+        Dim response As String = http.callRESTfunction(http.baseURL & "upload/commitFromURL/?b64_url=" & Uri.EscapeDataString(If(b64_url, "")) & "&name=" & Uri.EscapeDataString(If(name, "")) & "&token=" & Uri.EscapeDataString(If(token, "")) & "&deviceId=" & Uri.EscapeDataString(If(deviceId, "")) & "&tabletName=" & Uri.EscapeDataString(If(tabletName, "")) & "", "POST",, , True, , largeRequest)
         If response = "" Then
             RaiseEvent commitFromURLDidFinish(Nothing)
             Return New basicResponse()
@@ -74,7 +74,7 @@ Public Class upload
     Public Function uploadChunk(upload_id As String, token As String, deviceId As String, postStream As String, Optional largeRequest As Boolean = False) As chunkUploadResponse
         ' Only chunkUpload, formUpload and updateForm send postStream as the request body. Their
         ' other parameters ride in the query string.
-        Dim response As String = http.callRESTfunction(http.baseURL & "upload/chunkUpload/?upload_id=" & upload_id & "&token=" & token & "&deviceId=" & deviceId & "", "POST", postStream, , True, , largeRequest)
+        Dim response As String = http.callRESTfunction(http.baseURL & "upload/chunkUpload/?upload_id=" & Uri.EscapeDataString(If(upload_id, "")) & "&token=" & Uri.EscapeDataString(If(token, "")) & "&deviceId=" & Uri.EscapeDataString(If(deviceId, "")) & "", "POST", postStream, , True, , largeRequest)
         If response = "" Then
             RaiseEvent uploadChunkDidFinish(Nothing)
             Return New chunkUploadResponse()
@@ -88,7 +88,7 @@ Public Class upload
         End If
     End Function
     Public Function uploadForm(token As String, deviceId As String, postStream As String, Optional largeRequest As Boolean = False) As basicResponse
-        Dim response As String = http.callRESTfunction(http.baseURL & "upload/formUpload/?token=" & token & "&deviceId=" & deviceId & "", "POST", postStream, , True, , largeRequest)
+        Dim response As String = http.callRESTfunction(http.baseURL & "upload/formUpload/?token=" & Uri.EscapeDataString(If(token, "")) & "&deviceId=" & Uri.EscapeDataString(If(deviceId, "")) & "", "POST", postStream, , True, , largeRequest)
         If response = "" Then
             RaiseEvent uploadFormDidFinish(Nothing)
             Return New basicResponse()
@@ -100,7 +100,7 @@ Public Class upload
         End If
     End Function
     Public Function updateForm(token As String, deviceId As String, postStream As String, Optional largeRequest As Boolean = False) As basicResponse
-        Dim response As String = http.callRESTfunction(http.baseURL & "upload/updateForm/?token=" & token & "&deviceId=" & deviceId & "", "POST", postStream, , True, , largeRequest)
+        Dim response As String = http.callRESTfunction(http.baseURL & "upload/updateForm/?token=" & Uri.EscapeDataString(If(token, "")) & "&deviceId=" & Uri.EscapeDataString(If(deviceId, "")) & "", "POST", postStream, , True, , largeRequest)
         If response = "" Then
             RaiseEvent updateFormDidFinish(Nothing)
             Return New basicResponse()

@@ -11,7 +11,7 @@ Public Class users
     ''' <param name="locale">Client language</param>
     ''' <param name="largeRequest">Indicates if the request is big.</param>
     Public Function getUserByToken(ByVal token As String, ByVal deviceId As String, ByVal locale As String, Optional ByVal largeRequest As Boolean = False) As userResponse
-        Dim result As String = http.callRESTfunction(http.baseURL & "users/token/" & token & "/?deviceId=" & deviceId & "&locale=" & locale, "GET", "", Nothing, True, 0, largeRequest)
+        Dim result As String = http.callRESTfunction(http.baseURL & "users/token/" & token & "/?deviceId=" & Uri.EscapeDataString(If(deviceId, "")) & "&locale=" & Uri.EscapeDataString(If(locale, "")), "GET", "", Nothing, True, 0, largeRequest)
 
         If (result = "") Then
             RaiseEvent getUserByTokenDidFinish(Nothing)
@@ -27,7 +27,7 @@ Public Class users
     End Function
     Public Event getUserByTokenDidFinish(ByVal value As userResponse)
     Public Sub getUserByToken_async(ByVal token As String, ByVal deviceId As String, ByVal locale As String, Optional ByVal largeRequest As Boolean = False)
-        Dim t As Threading.Thread = New Threading.Thread(Sub() getUserByToken(token, deviceId, locale))
+        Dim t As Threading.Thread = New Threading.Thread(Sub() Model.http.runAsyncCall(Sub() getUserByToken(token, deviceId, locale, largeRequest), Sub() RaiseEvent getUserByTokenDidFinish(Nothing)))
         t.Start()
     End Sub
 
@@ -40,7 +40,7 @@ Public Class users
     ''' <param name="locale">Client language</param>
     ''' <param name="largeRequest">Indicates if the request is big.</param>
     Public Function getUserById(ByVal userId As String, ByVal token As String, ByVal deviceId As String, ByVal locale As String, Optional ByVal largeRequest As Boolean = False) As userResponse
-        Dim result As String = http.callRESTfunction(http.baseURL & "users/id/" & userId & "/?token=" & token & "&deviceId=" & deviceId & "&locale=" & locale, "GET", "", Nothing, True, 0, largeRequest)
+        Dim result As String = http.callRESTfunction(http.baseURL & "users/id/" & userId & "/?token=" & Uri.EscapeDataString(If(token, "")) & "&deviceId=" & Uri.EscapeDataString(If(deviceId, "")) & "&locale=" & Uri.EscapeDataString(If(locale, "")), "GET", "", Nothing, True, 0, largeRequest)
 
         If (result = "") Then
             RaiseEvent getUserByIdDidFinish(Nothing)
@@ -56,7 +56,7 @@ Public Class users
     End Function
     Public Event getUserByIdDidFinish(ByVal value As userResponse)
     Public Sub getUserById_async(ByVal userId As String, ByVal token As String, ByVal deviceId As String, ByVal locale As String, Optional ByVal largeRequest As Boolean = False)
-        Dim t As Threading.Thread = New Threading.Thread(Sub() getUserById(userId, token, deviceId, locale))
+        Dim t As Threading.Thread = New Threading.Thread(Sub() Model.http.runAsyncCall(Sub() getUserById(userId, token, deviceId, locale, largeRequest), Sub() RaiseEvent getUserByIdDidFinish(Nothing)))
         t.Start()
     End Sub
 
@@ -69,7 +69,7 @@ Public Class users
     ''' <param name="companyId">Company id</param>
     ''' <param name="locale">Client language</param>
     Public Function getUsersFromCompany(ByVal token As String, ByVal deviceId As String, ByVal companyId As String, ByVal locale As String, ByVal getImages As String, Optional ByVal largeRequest As Boolean = False) As userListResponse
-        Dim result As String = http.callRESTfunction(http.baseURL & "users/all/?token=" & token & "&deviceId=" & deviceId & "&companyId=" & companyId & "&locale=" & locale & "&getImages=" & getImages, "GET", "", Nothing, True, 0, largeRequest)
+        Dim result As String = http.callRESTfunction(http.baseURL & "users/all/?token=" & Uri.EscapeDataString(If(token, "")) & "&deviceId=" & Uri.EscapeDataString(If(deviceId, "")) & "&companyId=" & Uri.EscapeDataString(If(companyId, "")) & "&locale=" & Uri.EscapeDataString(If(locale, "")) & "&getImages=" & Uri.EscapeDataString(If(getImages, "")), "GET", "", Nothing, True, 0, largeRequest)
 
         If (result = "") Then
             RaiseEvent getUsersFromCompanyDidFinish(Nothing)
@@ -85,7 +85,7 @@ Public Class users
     End Function
     Public Event getUsersFromCompanyDidFinish(ByVal value As userListResponse)
     Public Sub getUsersFromCompany_async(ByVal token As String, ByVal deviceId As String, ByVal companyId As String, ByVal locale As String, ByVal getImages As String, Optional ByVal largeRequest As Boolean = False)
-        Dim t As Threading.Thread = New Threading.Thread(Sub() getUsersFromCompany(token, deviceId, companyId, locale, getImages))
+        Dim t As Threading.Thread = New Threading.Thread(Sub() Model.http.runAsyncCall(Sub() getUsersFromCompany(token, deviceId, companyId, locale, getImages, largeRequest), Sub() RaiseEvent getUsersFromCompanyDidFinish(Nothing)))
         t.Start()
     End Sub
 
@@ -98,7 +98,7 @@ Public Class users
     ''' <param name="companyId">Company id</param>
     ''' <param name="locale">Client language</param>
     Public Function getMailboxesFromCompany(ByVal token As String, ByVal deviceId As String, ByVal companyId As String, ByVal locale As String, ByVal getImages As String, Optional ByVal largeRequest As Boolean = False) As userListResponse
-        Dim result As String = http.callRESTfunction(http.baseURL & "users/allmailboxes/?token=" & token & "&deviceId=" & deviceId & "&companyId=" & companyId & "&locale=" & locale & "&getImages=" & getImages, "GET", "", Nothing, True, 0, largeRequest)
+        Dim result As String = http.callRESTfunction(http.baseURL & "users/allmailboxes/?token=" & Uri.EscapeDataString(If(token, "")) & "&deviceId=" & Uri.EscapeDataString(If(deviceId, "")) & "&companyId=" & Uri.EscapeDataString(If(companyId, "")) & "&locale=" & Uri.EscapeDataString(If(locale, "")) & "&getImages=" & Uri.EscapeDataString(If(getImages, "")), "GET", "", Nothing, True, 0, largeRequest)
 
         If (result = "") Then
             RaiseEvent getMailboxesFromCompanyDidFinish(Nothing)
@@ -114,7 +114,7 @@ Public Class users
     End Function
     Public Event getMailboxesFromCompanyDidFinish(ByVal value As userListResponse)
     Public Sub getMailboxesFromCompany_async(ByVal token As String, ByVal deviceId As String, ByVal companyId As String, ByVal locale As String, ByVal getImages As String, Optional ByVal largeRequest As Boolean = False)
-        Dim t As Threading.Thread = New Threading.Thread(Sub() getMailboxesFromCompany(token, deviceId, companyId, locale, getImages))
+        Dim t As Threading.Thread = New Threading.Thread(Sub() Model.http.runAsyncCall(Sub() getMailboxesFromCompany(token, deviceId, companyId, locale, getImages, largeRequest), Sub() RaiseEvent getMailboxesFromCompanyDidFinish(Nothing)))
         t.Start()
     End Sub
 
@@ -126,7 +126,7 @@ Public Class users
     ''' <param name="companyId">Company id</param>
     ''' <param name="locale">Client language</param>
     Public Function getUsersFromCompanyRequestedByAdministrator(ByVal token As String, ByVal deviceId As String, ByVal companyId As String, ByVal locale As String, ByVal getImages As String, Optional ByVal largeRequest As Boolean = False) As userListResponse
-        Dim result As String = http.callRESTfunction(http.baseURL & "users/allRequestedByAdmin/?token=" & token & "&deviceId=" & deviceId & "&companyId=" & companyId & "&locale=" & locale & "&getImages=" & getImages, "GET", "", Nothing, True, 0, largeRequest)
+        Dim result As String = http.callRESTfunction(http.baseURL & "users/allRequestedByAdmin/?token=" & Uri.EscapeDataString(If(token, "")) & "&deviceId=" & Uri.EscapeDataString(If(deviceId, "")) & "&companyId=" & Uri.EscapeDataString(If(companyId, "")) & "&locale=" & Uri.EscapeDataString(If(locale, "")) & "&getImages=" & Uri.EscapeDataString(If(getImages, "")), "GET", "", Nothing, True, 0, largeRequest)
 
         If (result = "") Then
             RaiseEvent getUsersFromCompanyRequestedByAdministratorDidFinish(Nothing)
@@ -142,7 +142,7 @@ Public Class users
     End Function
     Public Event getUsersFromCompanyRequestedByAdministratorDidFinish(ByVal value As userListResponse)
     Public Sub getUsersFromCompanyRequestedByAdministrator_async(ByVal token As String, ByVal deviceId As String, ByVal companyId As String, ByVal locale As String, ByVal getImages As String, Optional ByVal largeRequest As Boolean = False)
-        Dim t As Threading.Thread = New Threading.Thread(Sub() getUsersFromCompanyRequestedByAdministrator(token, deviceId, companyId, locale, getImages))
+        Dim t As Threading.Thread = New Threading.Thread(Sub() Model.http.runAsyncCall(Sub() getUsersFromCompanyRequestedByAdministrator(token, deviceId, companyId, locale, getImages, largeRequest), Sub() RaiseEvent getUsersFromCompanyRequestedByAdministratorDidFinish(Nothing)))
         t.Start()
     End Sub
 
@@ -155,7 +155,7 @@ Public Class users
     ''' <param name="companyId">Company id</param>
     ''' <param name="locale">Client language</param>
     Public Function getMailboxesFromCompanyRequestedByAdministrator(ByVal token As String, ByVal deviceId As String, ByVal companyId As String, ByVal locale As String, ByVal getImages As String, Optional ByVal largeRequest As Boolean = False) As userListResponse
-        Dim result As String = http.callRESTfunction(http.baseURL & "users/allmailboxesRequestedByAdmin/?token=" & token & "&deviceId=" & deviceId & "&companyId=" & companyId & "&locale=" & locale & "&getImages=" & getImages, "GET", "", Nothing, True, 0, largeRequest)
+        Dim result As String = http.callRESTfunction(http.baseURL & "users/allmailboxesRequestedByAdmin/?token=" & Uri.EscapeDataString(If(token, "")) & "&deviceId=" & Uri.EscapeDataString(If(deviceId, "")) & "&companyId=" & Uri.EscapeDataString(If(companyId, "")) & "&locale=" & Uri.EscapeDataString(If(locale, "")) & "&getImages=" & Uri.EscapeDataString(If(getImages, "")), "GET", "", Nothing, True, 0, largeRequest)
 
         If (result = "") Then
             RaiseEvent getMailboxesFromCompanyRequestedByAdministratorDidFinish(Nothing)
@@ -171,7 +171,7 @@ Public Class users
     End Function
     Public Event getMailboxesFromCompanyRequestedByAdministratorDidFinish(ByVal value As userListResponse)
     Public Sub getMailboxesFromCompanyRequestedByAdministrator_async(ByVal token As String, ByVal deviceId As String, ByVal companyId As String, ByVal locale As String, ByVal getImages As String, Optional ByVal largeRequest As Boolean = False)
-        Dim t As Threading.Thread = New Threading.Thread(Sub() getMailboxesFromCompanyRequestedByAdministrator(token, deviceId, companyId, locale, getImages))
+        Dim t As Threading.Thread = New Threading.Thread(Sub() Model.http.runAsyncCall(Sub() getMailboxesFromCompanyRequestedByAdministrator(token, deviceId, companyId, locale, getImages, largeRequest), Sub() RaiseEvent getMailboxesFromCompanyRequestedByAdministratorDidFinish(Nothing)))
         t.Start()
     End Sub
 
@@ -193,7 +193,7 @@ Public Class users
     ''' <param name="locale">Client language</param>
     ''' <param name="postStream">Post metadata</param>
     Public Function updateUser(ByVal userId As String, ByVal token As String, ByVal deviceId As String, ByVal companyId As String, ByVal name As String, ByVal phone As String, ByVal nickname As String, ByVal canReadOthersDocuments As String, ByVal canDelete As String, ByVal canUpload As String, ByVal canModify As String, ByVal canAdministrate As String, ByVal locale As String, ByVal postStream As String, Optional ByVal largeRequest As Boolean = False) As basicResponse
-        Dim result As String = http.callRESTfunction(http.baseURL & "users/id/" & userId & "/?token=" & token & "&deviceId=" & deviceId & "&companyId=" & companyId & "&name=" & name & "&phone=" & phone & "&nickname=" & nickname & "&canReadOthersDocuments=" & canReadOthersDocuments & "&canDelete=" & canDelete & "&canUpload=" & canUpload & "&canModify=" & canModify & "&canAdministrate=" & canAdministrate & "&locale=" & locale, "POST", postStream, Nothing, True, 0, largeRequest)
+        Dim result As String = http.callRESTfunction(http.baseURL & "users/id/" & userId & "/?token=" & Uri.EscapeDataString(If(token, "")) & "&deviceId=" & Uri.EscapeDataString(If(deviceId, "")) & "&companyId=" & Uri.EscapeDataString(If(companyId, "")) & "&name=" & Uri.EscapeDataString(If(name, "")) & "&phone=" & Uri.EscapeDataString(If(phone, "")) & "&nickname=" & Uri.EscapeDataString(If(nickname, "")) & "&canReadOthersDocuments=" & Uri.EscapeDataString(If(canReadOthersDocuments, "")) & "&canDelete=" & Uri.EscapeDataString(If(canDelete, "")) & "&canUpload=" & Uri.EscapeDataString(If(canUpload, "")) & "&canModify=" & Uri.EscapeDataString(If(canModify, "")) & "&canAdministrate=" & Uri.EscapeDataString(If(canAdministrate, "")) & "&locale=" & Uri.EscapeDataString(If(locale, "")), "POST", postStream, Nothing, True, 0, largeRequest)
 
         If (result = "") Then
             RaiseEvent updateUserDidFinish(Nothing)
@@ -209,7 +209,7 @@ Public Class users
     End Function
     Public Event updateUserDidFinish(ByVal value As basicResponse)
     Public Sub updateUser_async(ByVal userId As String, ByVal token As String, ByVal deviceId As String, ByVal companyId As String, ByVal name As String, ByVal phone As String, ByVal nickname As String, ByVal canReadOthersDocuments As String, ByVal canDelete As String, ByVal canUpload As String, ByVal canModify As String, ByVal canAdministrate As String, ByVal locale As String, ByVal postStream As String, Optional ByVal largeRequest As Boolean = False)
-        Dim t As Threading.Thread = New Threading.Thread(Sub() updateUser(userId, token, deviceId, companyId, name, phone, nickname, canReadOthersDocuments, canDelete, canUpload, canModify, canAdministrate, locale, postStream))
+        Dim t As Threading.Thread = New Threading.Thread(Sub() Model.http.runAsyncCall(Sub() updateUser(userId, token, deviceId, companyId, name, phone, nickname, canReadOthersDocuments, canDelete, canUpload, canModify, canAdministrate, locale, postStream, largeRequest), Sub() RaiseEvent updateUserDidFinish(Nothing)))
         t.Start()
     End Sub
 
@@ -225,7 +225,7 @@ Public Class users
     ''' <param name="visualizationOptions">Client visualization options</param>
     ''' <param name="postStream">Post metadata</param>
     Public Function updateUserOptions(ByVal userId As String, ByVal token As String, ByVal deviceId As String, ByVal version As String, ByVal locale As String, ByVal visualizationOptions As String, ByVal postStream As String, Optional ByVal largeRequest As Boolean = False) As basicResponse
-        Dim result As String = http.callRESTfunction(http.baseURL & "users/id/options/" & userId & "/?token=" & token & "&deviceId=" & deviceId & "&version=" & version & "&locale=" & locale & "&visualizationOptions=" & visualizationOptions, "POST", postStream, Nothing, True, 0, largeRequest)
+        Dim result As String = http.callRESTfunction(http.baseURL & "users/id/options/" & userId & "/?token=" & Uri.EscapeDataString(If(token, "")) & "&deviceId=" & Uri.EscapeDataString(If(deviceId, "")) & "&version=" & Uri.EscapeDataString(If(version, "")) & "&locale=" & Uri.EscapeDataString(If(locale, "")) & "&visualizationOptions=" & Uri.EscapeDataString(If(visualizationOptions, "")), "POST", postStream, Nothing, True, 0, largeRequest)
 
         If (result = "") Then
             RaiseEvent updateUserOptionsDidFinish(Nothing)
@@ -241,7 +241,7 @@ Public Class users
     End Function
     Public Event updateUserOptionsDidFinish(ByVal value As basicResponse)
     Public Sub updateUserOptions_async(ByVal userId As String, ByVal token As String, ByVal deviceId As String, ByVal version As String, ByVal locale As String, ByVal visualizationOptions As String, ByVal postStream As String, Optional ByVal largeRequest As Boolean = False)
-        Dim t As Threading.Thread = New Threading.Thread(Sub() updateUserOptions(userId, token, deviceId, version, locale, visualizationOptions, postStream))
+        Dim t As Threading.Thread = New Threading.Thread(Sub() Model.http.runAsyncCall(Sub() updateUserOptions(userId, token, deviceId, version, locale, visualizationOptions, postStream, largeRequest), Sub() RaiseEvent updateUserOptionsDidFinish(Nothing)))
         t.Start()
     End Sub
 
@@ -256,7 +256,7 @@ Public Class users
     ''' <param name="destinationUserId">User id to which documents of the user will be moved before removing it from the company. Use an empty string to delete the user without moving documents.</param>
     ''' <param name="locale">Client language</param>
     Public Function removeUserFromCompany(ByVal companyId As String, ByVal userId As String, ByVal token As String, ByVal deviceId As String, ByVal destinationUserId As String, ByVal locale As String, Optional ByVal largeRequest As Boolean = False) As basicResponse
-        Dim result As String = http.callRESTfunction(http.baseURL & "users/" & companyId & "/" & userId & "/?token=" & token & "&deviceId=" & deviceId & "&destinationUserId=" & destinationUserId & "&locale=" & locale, "POST", "", Nothing, True, 0, largeRequest)
+        Dim result As String = http.callRESTfunction(http.baseURL & "users/" & companyId & "/" & userId & "/?token=" & Uri.EscapeDataString(If(token, "")) & "&deviceId=" & Uri.EscapeDataString(If(deviceId, "")) & "&destinationUserId=" & Uri.EscapeDataString(If(destinationUserId, "")) & "&locale=" & Uri.EscapeDataString(If(locale, "")), "POST", "", Nothing, True, 0, largeRequest)
 
         If (result = "") Then
             RaiseEvent removeUserFromCompanyDidFinish(Nothing)
@@ -272,7 +272,7 @@ Public Class users
     End Function
     Public Event removeUserFromCompanyDidFinish(ByVal value As basicResponse)
     Public Sub removeUserFromCompany_async(ByVal companyId As String, ByVal userId As String, ByVal token As String, ByVal deviceId As String, ByVal destinationUserId As String, ByVal locale As String, Optional ByVal largeRequest As Boolean = False)
-        Dim t As Threading.Thread = New Threading.Thread(Sub() removeUserFromCompany(companyId, userId, token, deviceId, destinationUserId, locale))
+        Dim t As Threading.Thread = New Threading.Thread(Sub() Model.http.runAsyncCall(Sub() removeUserFromCompany(companyId, userId, token, deviceId, destinationUserId, locale, largeRequest), Sub() RaiseEvent removeUserFromCompanyDidFinish(Nothing)))
         t.Start()
     End Sub
 
@@ -286,7 +286,7 @@ Public Class users
     ''' <param name="companyId">Company id</param>
     ''' <param name="locale">Client language</param>
     Public Function getContacts(ByVal userId As String, ByVal token As String, ByVal deviceId As String, ByVal companyId As String, ByVal locale As String, Optional ByVal largeRequest As Boolean = False) As contactListResponse
-        Dim result As String = http.callRESTfunction(http.baseURL & "users/contacts/" & userId & "/?token=" & token & "&deviceId=" & deviceId & "&companyId=" & companyId & "&locale=" & locale, "GET", "", Nothing, True, 0, largeRequest)
+        Dim result As String = http.callRESTfunction(http.baseURL & "users/contacts/" & userId & "/?token=" & Uri.EscapeDataString(If(token, "")) & "&deviceId=" & Uri.EscapeDataString(If(deviceId, "")) & "&companyId=" & Uri.EscapeDataString(If(companyId, "")) & "&locale=" & Uri.EscapeDataString(If(locale, "")), "GET", "", Nothing, True, 0, largeRequest)
 
         If (result = "") Then
             RaiseEvent getContactsDidFinish(Nothing)
@@ -302,7 +302,7 @@ Public Class users
     End Function
     Public Event getContactsDidFinish(ByVal value As contactListResponse)
     Public Sub getContacts_async(ByVal userId As String, ByVal token As String, ByVal deviceId As String, ByVal companyId As String, ByVal locale As String, Optional ByVal largeRequest As Boolean = False)
-        Dim t As Threading.Thread = New Threading.Thread(Sub() getContacts(userId, token, deviceId, companyId, locale))
+        Dim t As Threading.Thread = New Threading.Thread(Sub() Model.http.runAsyncCall(Sub() getContacts(userId, token, deviceId, companyId, locale, largeRequest), Sub() RaiseEvent getContactsDidFinish(Nothing)))
         t.Start()
     End Sub
 
@@ -318,7 +318,7 @@ Public Class users
     ''' <param name="mail">Contact mail</param>
     ''' <param name="locale">Client language</param>
     Public Function addContactToUser(ByVal userId As String, ByVal token As String, ByVal deviceId As String, ByVal companyId As String, ByVal name As String, ByVal mail As String, ByVal locale As String, Optional ByVal largeRequest As Boolean = False) As basicResponse
-        Dim result As String = http.callRESTfunction(http.baseURL & "users/contacts/new/" & userId & "/?token=" & token & "&deviceId=" & deviceId & "&companyId=" & companyId & "&name=" & name & "&mail=" & mail & "&locale=" & locale, "POST", "", Nothing, True, 0, largeRequest)
+        Dim result As String = http.callRESTfunction(http.baseURL & "users/contacts/new/" & userId & "/?token=" & Uri.EscapeDataString(If(token, "")) & "&deviceId=" & Uri.EscapeDataString(If(deviceId, "")) & "&companyId=" & Uri.EscapeDataString(If(companyId, "")) & "&name=" & Uri.EscapeDataString(If(name, "")) & "&mail=" & Uri.EscapeDataString(If(mail, "")) & "&locale=" & Uri.EscapeDataString(If(locale, "")), "POST", "", Nothing, True, 0, largeRequest)
 
         If (result = "") Then
             RaiseEvent addContactToUserDidFinish(Nothing)
@@ -334,7 +334,7 @@ Public Class users
     End Function
     Public Event addContactToUserDidFinish(ByVal value As basicResponse)
     Public Sub addContactToUser_async(ByVal userId As String, ByVal token As String, ByVal deviceId As String, ByVal companyId As String, ByVal name As String, ByVal mail As String, ByVal locale As String, Optional ByVal largeRequest As Boolean = False)
-        Dim t As Threading.Thread = New Threading.Thread(Sub() addContactToUser(userId, token, deviceId, companyId, name, mail, locale))
+        Dim t As Threading.Thread = New Threading.Thread(Sub() Model.http.runAsyncCall(Sub() addContactToUser(userId, token, deviceId, companyId, name, mail, locale, largeRequest), Sub() RaiseEvent addContactToUserDidFinish(Nothing)))
         t.Start()
     End Sub
 
@@ -348,7 +348,7 @@ Public Class users
     ''' <param name="mail">Contact mail</param>
     ''' <param name="locale">Client language</param>
     Public Function removeContactFromUser(ByVal userId As String, ByVal token As String, ByVal deviceId As String, ByVal companyId As String, ByVal mail As String, ByVal locale As String, Optional ByVal largeRequest As Boolean = False) As basicResponse
-        Dim result As String = http.callRESTfunction(http.baseURL & "users/contacts/remove/" & userId & "/?token=" & token & "&deviceId=" & deviceId & "&companyId=" & companyId & "&mail=" & mail & "&locale=" & locale, "POST", "", Nothing, True, 0, largeRequest)
+        Dim result As String = http.callRESTfunction(http.baseURL & "users/contacts/remove/" & userId & "/?token=" & Uri.EscapeDataString(If(token, "")) & "&deviceId=" & Uri.EscapeDataString(If(deviceId, "")) & "&companyId=" & Uri.EscapeDataString(If(companyId, "")) & "&mail=" & Uri.EscapeDataString(If(mail, "")) & "&locale=" & Uri.EscapeDataString(If(locale, "")), "POST", "", Nothing, True, 0, largeRequest)
 
         If (result = "") Then
             RaiseEvent removeContactFromUserDidFinish(Nothing)
@@ -364,7 +364,7 @@ Public Class users
     End Function
     Public Event removeContactFromUserDidFinish(ByVal value As basicResponse)
     Public Sub removeContactFromUser_async(ByVal userId As String, ByVal token As String, ByVal deviceId As String, ByVal companyId As String, ByVal mail As String, ByVal locale As String, Optional ByVal largeRequest As Boolean = False)
-        Dim t As Threading.Thread = New Threading.Thread(Sub() removeContactFromUser(userId, token, deviceId, companyId, mail, locale))
+        Dim t As Threading.Thread = New Threading.Thread(Sub() Model.http.runAsyncCall(Sub() removeContactFromUser(userId, token, deviceId, companyId, mail, locale, largeRequest), Sub() RaiseEvent removeContactFromUserDidFinish(Nothing)))
         t.Start()
     End Sub
 
@@ -380,7 +380,7 @@ Public Class users
     ''' <param name="mail">New value of mail of contact</param>
     ''' <param name="locale">Client language</param>
     Public Function updateContactFromUser(ByVal userId As String, ByVal token As String, ByVal deviceId As String, ByVal companyId As String, ByVal oldmail As String, ByVal name As String, ByVal mail As String, ByVal locale As String, Optional ByVal largeRequest As Boolean = False) As basicResponse
-        Dim result As String = http.callRESTfunction(http.baseURL & "users/contacts/update/" & userId & "/?token=" & token & "&deviceId=" & deviceId & "&companyId=" & companyId & "&oldmail=" & oldmail & "&name=" & name & "&mail=" & mail & "&locale=" & locale, "POST", "", Nothing, True, 0, largeRequest)
+        Dim result As String = http.callRESTfunction(http.baseURL & "users/contacts/update/" & userId & "/?token=" & Uri.EscapeDataString(If(token, "")) & "&deviceId=" & Uri.EscapeDataString(If(deviceId, "")) & "&companyId=" & Uri.EscapeDataString(If(companyId, "")) & "&oldmail=" & Uri.EscapeDataString(If(oldmail, "")) & "&name=" & Uri.EscapeDataString(If(name, "")) & "&mail=" & Uri.EscapeDataString(If(mail, "")) & "&locale=" & Uri.EscapeDataString(If(locale, "")), "POST", "", Nothing, True, 0, largeRequest)
 
         If (result = "") Then
             RaiseEvent updateContactFromUserDidFinish(Nothing)
@@ -396,7 +396,7 @@ Public Class users
     End Function
     Public Event updateContactFromUserDidFinish(ByVal value As basicResponse)
     Public Sub updateContactFromUser_async(ByVal userId As String, ByVal token As String, ByVal deviceId As String, ByVal companyId As String, ByVal oldmail As String, ByVal name As String, ByVal mail As String, ByVal locale As String, Optional ByVal largeRequest As Boolean = False)
-        Dim t As Threading.Thread = New Threading.Thread(Sub() updateContactFromUser(userId, token, deviceId, companyId, oldmail, name, mail, locale))
+        Dim t As Threading.Thread = New Threading.Thread(Sub() Model.http.runAsyncCall(Sub() updateContactFromUser(userId, token, deviceId, companyId, oldmail, name, mail, locale, largeRequest), Sub() RaiseEvent updateContactFromUserDidFinish(Nothing)))
         t.Start()
     End Sub
 
@@ -408,7 +408,7 @@ Public Class users
     ''' <param name="deviceId">Device id obtained from the server</param>
     ''' <param name="locale">Client language</param>
     Public Function getCompaniesToWhichUserBelongs(ByVal token As String, ByVal deviceId As String, ByVal locale As String, Optional ByVal largeRequest As Boolean = False) As companyListResponse
-        Dim result As String = http.callRESTfunction(http.baseURL & "users/userCompanies/?token=" & token & "&deviceId=" & deviceId & "&locale=" & locale, "GET", "", Nothing, True, 0, largeRequest)
+        Dim result As String = http.callRESTfunction(http.baseURL & "users/userCompanies/?token=" & Uri.EscapeDataString(If(token, "")) & "&deviceId=" & Uri.EscapeDataString(If(deviceId, "")) & "&locale=" & Uri.EscapeDataString(If(locale, "")), "GET", "", Nothing, True, 0, largeRequest)
 
         If (result = "") Then
             RaiseEvent getCompaniesToWhichUserBelongsDidFinish(Nothing)
@@ -424,7 +424,7 @@ Public Class users
     End Function
     Public Event getCompaniesToWhichUserBelongsDidFinish(ByVal value As companyListResponse)
     Public Sub getCompaniesToWhichUserBelongs_async(ByVal token As String, ByVal deviceId As String, ByVal locale As String, Optional ByVal largeRequest As Boolean = False)
-        Dim t As Threading.Thread = New Threading.Thread(Sub() getCompaniesToWhichUserBelongs(token, deviceId, locale))
+        Dim t As Threading.Thread = New Threading.Thread(Sub() Model.http.runAsyncCall(Sub() getCompaniesToWhichUserBelongs(token, deviceId, locale, largeRequest), Sub() RaiseEvent getCompaniesToWhichUserBelongsDidFinish(Nothing)))
         t.Start()
     End Sub
 
@@ -436,7 +436,7 @@ Public Class users
     ''' <param name="locale">Client language</param>
     ''' <param name="companyId">Company id</param>
     Public Function getCompanyInfo(ByVal token As String, ByVal deviceId As String, ByVal locale As String, ByVal companyId As String, Optional ByVal largeRequest As Boolean = False) As companyResponse
-        Dim result As String = http.callRESTfunction(http.baseURL & "users/companyInfo/?token=" & token & "&deviceId=" & deviceId & "&locale=" & locale & "&companyId=" & companyId, "GET", "", Nothing, True, 0, largeRequest)
+        Dim result As String = http.callRESTfunction(http.baseURL & "users/companyInfo/?token=" & Uri.EscapeDataString(If(token, "")) & "&deviceId=" & Uri.EscapeDataString(If(deviceId, "")) & "&locale=" & Uri.EscapeDataString(If(locale, "")) & "&companyId=" & Uri.EscapeDataString(If(companyId, "")), "GET", "", Nothing, True, 0, largeRequest)
 
         If (result = "") Then
             RaiseEvent getCompanyInfoDidFinish(Nothing)
@@ -452,7 +452,7 @@ Public Class users
     End Function
     Public Event getCompanyInfoDidFinish(ByVal value As companyResponse)
     Public Sub getCompanyInfo_async(ByVal token As String, ByVal deviceId As String, ByVal locale As String, ByVal companyId As String, Optional ByVal largeRequest As Boolean = False)
-        Dim t As Threading.Thread = New Threading.Thread(Sub() getCompanyInfo(token, deviceId, locale, companyId))
+        Dim t As Threading.Thread = New Threading.Thread(Sub() Model.http.runAsyncCall(Sub() getCompanyInfo(token, deviceId, locale, companyId, largeRequest), Sub() RaiseEvent getCompanyInfoDidFinish(Nothing)))
         t.Start()
     End Sub
 
@@ -470,7 +470,7 @@ Public Class users
     ''' <param name="smtpIsSSL">Value indicating whether the smtp server used is SSL</param>
     ''' <param name="visualizationOptions">String containing metadata information (in JSON format) for the design of company</param>
     Public Function setCompanyInfo(ByVal token As String, ByVal deviceId As String, ByVal locale As String, ByVal companyId As String, ByVal smtpServer As String, ByVal smtpUser As String, ByVal smtpPassword As String, ByVal smtpIsSSL As String, ByVal visualizationOptions As String, Optional ByVal largeRequest As Boolean = False) As basicResponse
-        Dim result As String = http.callRESTfunction(http.baseURL & "users/setCompanyInfo/?token=" & token & "&deviceId=" & deviceId & "&locale=" & locale & "&companyId=" & companyId & "&smtpServer=" & smtpServer & "&smtpUser=" & smtpUser & "&smtpPassword=" & smtpPassword & "&smtpIsSSL=" & smtpIsSSL & "&visualizationOptions=" & visualizationOptions, "POST", "", Nothing, True, 0, largeRequest)
+        Dim result As String = http.callRESTfunction(http.baseURL & "users/setCompanyInfo/?token=" & Uri.EscapeDataString(If(token, "")) & "&deviceId=" & Uri.EscapeDataString(If(deviceId, "")) & "&locale=" & Uri.EscapeDataString(If(locale, "")) & "&companyId=" & Uri.EscapeDataString(If(companyId, "")) & "&smtpServer=" & Uri.EscapeDataString(If(smtpServer, "")) & "&smtpUser=" & Uri.EscapeDataString(If(smtpUser, "")) & "&smtpPassword=" & Uri.EscapeDataString(If(smtpPassword, "")) & "&smtpIsSSL=" & Uri.EscapeDataString(If(smtpIsSSL, "")) & "&visualizationOptions=" & Uri.EscapeDataString(If(visualizationOptions, "")), "POST", "", Nothing, True, 0, largeRequest)
 
         If (result = "") Then
             RaiseEvent setCompanyInfoDidFinish(Nothing)
@@ -486,7 +486,7 @@ Public Class users
     End Function
     Public Event setCompanyInfoDidFinish(ByVal value As basicResponse)
     Public Sub setCompanyInfo_async(ByVal token As String, ByVal deviceId As String, ByVal locale As String, ByVal companyId As String, ByVal smtpServer As String, ByVal smtpUser As String, ByVal smtpPassword As String, ByVal smtpIsSSL As String, ByVal visualizationOptions As String, Optional ByVal largeRequest As Boolean = False)
-        Dim t As Threading.Thread = New Threading.Thread(Sub() setCompanyInfo(token, deviceId, locale, companyId, smtpServer, smtpUser, smtpPassword, smtpIsSSL, visualizationOptions))
+        Dim t As Threading.Thread = New Threading.Thread(Sub() Model.http.runAsyncCall(Sub() setCompanyInfo(token, deviceId, locale, companyId, smtpServer, smtpUser, smtpPassword, smtpIsSSL, visualizationOptions, largeRequest), Sub() RaiseEvent setCompanyInfoDidFinish(Nothing)))
         t.Start()
     End Sub
 
@@ -500,7 +500,7 @@ Public Class users
     ''' <param name="locale">Client language</param>
     ''' <param name="isMailbox">value indicating whether the user is actually a mailbox</param>
     Public Function sendUserSignInMail(ByVal recipientMail As String, ByVal token As String, ByVal deviceId As String, ByVal companyId As String, ByVal locale As String, ByVal isMailbox As String, Optional ByVal largeRequest As Boolean = False) As basicResponse
-        Dim result As String = http.callRESTfunction(http.baseURL & "users/users/signInMail/" & recipientMail & "/?token=" & token & "&deviceId=" & deviceId & "&companyId=" & companyId & "&locale=" & locale & "&isMailbox=" & isMailbox, "POST", "", Nothing, True, 0, largeRequest)
+        Dim result As String = http.callRESTfunction(http.baseURL & "users/users/signInMail/" & recipientMail & "/?token=" & Uri.EscapeDataString(If(token, "")) & "&deviceId=" & Uri.EscapeDataString(If(deviceId, "")) & "&companyId=" & Uri.EscapeDataString(If(companyId, "")) & "&locale=" & Uri.EscapeDataString(If(locale, "")) & "&isMailbox=" & Uri.EscapeDataString(If(isMailbox, "")), "POST", "", Nothing, True, 0, largeRequest)
 
         If (result = "") Then
             RaiseEvent sendUserSignInMailDidFinish(Nothing)
@@ -516,7 +516,7 @@ Public Class users
     End Function
     Public Event sendUserSignInMailDidFinish(ByVal value As basicResponse)
     Public Sub sendUserSignInMail_async(ByVal recipientMail As String, ByVal token As String, ByVal deviceId As String, ByVal companyId As String, ByVal locale As String, ByVal isMailbox As String, Optional ByVal largeRequest As Boolean = False)
-        Dim t As Threading.Thread = New Threading.Thread(Sub() sendUserSignInMail(recipientMail, token, deviceId, companyId, locale, isMailbox))
+        Dim t As Threading.Thread = New Threading.Thread(Sub() Model.http.runAsyncCall(Sub() sendUserSignInMail(recipientMail, token, deviceId, companyId, locale, isMailbox, largeRequest), Sub() RaiseEvent sendUserSignInMailDidFinish(Nothing)))
         t.Start()
     End Sub
 
@@ -530,7 +530,7 @@ Public Class users
     ''' <param name="companyId">Company id to which belong the user</param>
     ''' <param name="locale">Client language</param>
     Public Function sendTestMail(ByVal recipientMail As String, ByVal token As String, ByVal deviceId As String, ByVal companyId As String, ByVal locale As String, Optional ByVal largeRequest As Boolean = False) As basicResponse
-        Dim result As String = http.callRESTfunction(http.baseURL & "users/users/testMail/" & recipientMail & "/?token=" & token & "&deviceId=" & deviceId & "&companyId=" & companyId & "&locale=" & locale, "POST", "", Nothing, True, 0, largeRequest)
+        Dim result As String = http.callRESTfunction(http.baseURL & "users/users/testMail/" & recipientMail & "/?token=" & Uri.EscapeDataString(If(token, "")) & "&deviceId=" & Uri.EscapeDataString(If(deviceId, "")) & "&companyId=" & Uri.EscapeDataString(If(companyId, "")) & "&locale=" & Uri.EscapeDataString(If(locale, "")), "POST", "", Nothing, True, 0, largeRequest)
 
         If (result = "") Then
             RaiseEvent sendTestMailDidFinish(Nothing)
@@ -546,7 +546,7 @@ Public Class users
     End Function
     Public Event sendTestMailDidFinish(ByVal value As basicResponse)
     Public Sub sendTestMail_async(ByVal recipientMail As String, ByVal token As String, ByVal deviceId As String, ByVal companyId As String, ByVal locale As String, Optional ByVal largeRequest As Boolean = False)
-        Dim t As Threading.Thread = New Threading.Thread(Sub() sendTestMail(recipientMail, token, deviceId, companyId, locale))
+        Dim t As Threading.Thread = New Threading.Thread(Sub() Model.http.runAsyncCall(Sub() sendTestMail(recipientMail, token, deviceId, companyId, locale, largeRequest), Sub() RaiseEvent sendTestMailDidFinish(Nothing)))
         t.Start()
     End Sub
 

@@ -9,7 +9,7 @@ Public Class chat
     Public Event BeginWaitNotificationDidFinish(value As System.Collections.Generic.Dictionary(Of String, Object))
 
     Public Function BeginWaitNotification(userId As String, companyId As String, token As String, deviceId As String, locale As String, callback As String, state As String, Optional largeRequest As Boolean = False) As System.Collections.Generic.Dictionary(Of String, Object)
-        Dim resp As String = http.callRESTfunction(http.baseURL & "chat/notifications/" & userId & "/?companyId=" & companyId & "&token=" & token & "&deviceId=" & deviceId & "&locale=" & locale & "", "GET", callback, Nothing, True, Nothing, largeRequest)
+        Dim resp As String = http.callRESTfunction(http.baseURL & "chat/notifications/" & userId & "/?companyId=" & Uri.EscapeDataString(If(companyId, "")) & "&token=" & Uri.EscapeDataString(If(token, "")) & "&deviceId=" & Uri.EscapeDataString(If(deviceId, "")) & "&locale=" & Uri.EscapeDataString(If(locale, "")) & "", "GET", callback, Nothing, True, Nothing, largeRequest)
         ' In Visual Basic, a Nothing string also equals "", so a null response takes this branch
         ' too. Notification calls pass Nothing to both the event and the caller.
         If resp = "" Then
@@ -34,7 +34,7 @@ Public Class chat
         ' The thread is started and never joined, so the event is the only way to get the result.
         ' Handlers run on this worker thread, so Windows Forms handlers must marshal to the UI
         ' thread before touching controls.
-        Dim T As New System.Threading.Thread(Sub() BeginWaitNotification(userId, companyId, token, deviceId, locale, callback, state))
+        Dim T As New System.Threading.Thread(Sub() Model.http.runAsyncCall(Sub() BeginWaitNotification(userId, companyId, token, deviceId, locale, callback, state, largeRequest), Sub() RaiseEvent BeginWaitNotificationDidFinish(Nothing)))
         T.Start()
     End Sub
 
@@ -42,7 +42,7 @@ Public Class chat
     Public Event BeginWaitNotificationFastDidFinish(value As System.Collections.Generic.Dictionary(Of String, Object))
 
     Public Function BeginWaitNotificationFast(userId As String, companyId As String, token As String, deviceId As String, locale As String, callback As String, state As String, Optional largeRequest As Boolean = False) As System.Collections.Generic.Dictionary(Of String, Object)
-        Dim resp As String = http.callRESTfunction(http.baseURL & "chat/fastNotifications/" & userId & "/?companyId=" & companyId & "&token=" & token & "&deviceId=" & deviceId & "&locale=" & locale & "", "GET", callback, Nothing, True, Nothing, largeRequest)
+        Dim resp As String = http.callRESTfunction(http.baseURL & "chat/fastNotifications/" & userId & "/?companyId=" & Uri.EscapeDataString(If(companyId, "")) & "&token=" & Uri.EscapeDataString(If(token, "")) & "&deviceId=" & Uri.EscapeDataString(If(deviceId, "")) & "&locale=" & Uri.EscapeDataString(If(locale, "")) & "", "GET", callback, Nothing, True, Nothing, largeRequest)
         If resp = "" Then
             RaiseEvent BeginWaitNotificationFastDidFinish(Nothing)
             Return Nothing
@@ -56,7 +56,7 @@ Public Class chat
     End Function
 
     Public Sub BeginWaitNotificationFast_async(userId As String, companyId As String, token As String, deviceId As String, locale As String, callback As String, state As String, Optional largeRequest As Boolean = False)
-        Dim T As New System.Threading.Thread(Sub() BeginWaitNotificationFast(userId, companyId, token, deviceId, locale, callback, state))
+        Dim T As New System.Threading.Thread(Sub() Model.http.runAsyncCall(Sub() BeginWaitNotificationFast(userId, companyId, token, deviceId, locale, callback, state, largeRequest), Sub() RaiseEvent BeginWaitNotificationFastDidFinish(Nothing)))
         T.Start()
     End Sub
 
@@ -65,10 +65,10 @@ Public Class chat
 
     ''' <summary>
     ''' The recipient and attachment lists are comma-separated strings, for example "12,40". They
-    ''' are concatenated into the path and query exactly as given, with no encoding.
+    ''' are concatenated into the path as given, and percent-encoded into the query.
     ''' </summary>
     Public Function sendMessageToUsers(userId As String, recipientUserIdsSeparatedByComma As String, companyId As String, token As String, deviceId As String, locale As String, attachedFileIdsSeparatedByComma As String, message As String, Optional largeRequest As Boolean = False) As chatSingleMessageResponse
-        Dim resp As String = http.callRESTfunction(http.baseURL & "chat/conversations/messages/send/" & userId & "/" & recipientUserIdsSeparatedByComma & "/?companyId=" & companyId & "&token=" & token & "&deviceId=" & deviceId & "&locale=" & locale & "&attachedFileIdsSeparatedByComma=" & attachedFileIdsSeparatedByComma & "&message=" & message & "", "GET", "", Nothing, True, Nothing, largeRequest)
+        Dim resp As String = http.callRESTfunction(http.baseURL & "chat/conversations/messages/send/" & userId & "/" & recipientUserIdsSeparatedByComma & "/?companyId=" & Uri.EscapeDataString(If(companyId, "")) & "&token=" & Uri.EscapeDataString(If(token, "")) & "&deviceId=" & Uri.EscapeDataString(If(deviceId, "")) & "&locale=" & Uri.EscapeDataString(If(locale, "")) & "&attachedFileIdsSeparatedByComma=" & Uri.EscapeDataString(If(attachedFileIdsSeparatedByComma, "")) & "&message=" & Uri.EscapeDataString(If(message, "")) & "", "GET", "", Nothing, True, Nothing, largeRequest)
         If resp = "" Then
             RaiseEvent sendMessageToUsersDidFinish(Nothing)
             ' On an empty response the caller gets a new empty response object, but event handlers
@@ -87,7 +87,7 @@ Public Class chat
     End Function
 
     Public Sub sendMessageToUsers_async(userId As String, recipientUserIdsSeparatedByComma As String, companyId As String, token As String, deviceId As String, locale As String, attachedFileIdsSeparatedByComma As String, message As String, Optional largeRequest As Boolean = False)
-        Dim T As New System.Threading.Thread(Sub() sendMessageToUsers(userId, recipientUserIdsSeparatedByComma, companyId, token, deviceId, locale, attachedFileIdsSeparatedByComma, message))
+        Dim T As New System.Threading.Thread(Sub() Model.http.runAsyncCall(Sub() sendMessageToUsers(userId, recipientUserIdsSeparatedByComma, companyId, token, deviceId, locale, attachedFileIdsSeparatedByComma, message, largeRequest), Sub() RaiseEvent sendMessageToUsersDidFinish(Nothing)))
         T.Start()
     End Sub
 
@@ -95,7 +95,7 @@ Public Class chat
     Public Event getConversationsDidFinish(value As chatconversationResponse)
 
     Public Function getConversations(userId As String, companyId As String, token As String, deviceId As String, locale As String, Optional largeRequest As Boolean = False) As chatconversationResponse
-        Dim resp As String = http.callRESTfunction(http.baseURL & "chat/conversations/" & userId & "/?companyId=" & companyId & "&token=" & token & "&deviceId=" & deviceId & "&locale=" & locale & "", "GET", "", Nothing, True, Nothing, largeRequest)
+        Dim resp As String = http.callRESTfunction(http.baseURL & "chat/conversations/" & userId & "/?companyId=" & Uri.EscapeDataString(If(companyId, "")) & "&token=" & Uri.EscapeDataString(If(token, "")) & "&deviceId=" & Uri.EscapeDataString(If(deviceId, "")) & "&locale=" & Uri.EscapeDataString(If(locale, "")) & "", "GET", "", Nothing, True, Nothing, largeRequest)
         If resp = "" Then
             RaiseEvent getConversationsDidFinish(Nothing)
             Return New chatconversationResponse
@@ -110,7 +110,7 @@ Public Class chat
     End Function
 
     Public Sub getConversations_async(userId As String, companyId As String, token As String, deviceId As String, locale As String, Optional largeRequest As Boolean = False)
-        Dim T As New System.Threading.Thread(Sub() getConversations(userId, companyId, token, deviceId, locale))
+        Dim T As New System.Threading.Thread(Sub() Model.http.runAsyncCall(Sub() getConversations(userId, companyId, token, deviceId, locale, largeRequest), Sub() RaiseEvent getConversationsDidFinish(Nothing)))
         T.Start()
     End Sub
 
@@ -122,7 +122,7 @@ Public Class chat
     ''' check. Paging depends on the server's handling of these values.
     ''' </summary>
     Public Function getMessagesFromConversation(userId As String, recipientUserId As String, companyId As String, token As String, deviceId As String, locale As String, offset As String, numberOfResults As String, Optional largeRequest As Boolean = False) As chatmessageResponse
-        Dim resp As String = http.callRESTfunction(http.baseURL & "chat/conversations/messages/" & userId & "/" & recipientUserId & "/?companyId=" & companyId & "&token=" & token & "&deviceId=" & deviceId & "&locale=" & locale & "&offset=" & offset & "&numberOfResults=" & numberOfResults & "", "GET", "", Nothing, True, Nothing, largeRequest)
+        Dim resp As String = http.callRESTfunction(http.baseURL & "chat/conversations/messages/" & userId & "/" & recipientUserId & "/?companyId=" & Uri.EscapeDataString(If(companyId, "")) & "&token=" & Uri.EscapeDataString(If(token, "")) & "&deviceId=" & Uri.EscapeDataString(If(deviceId, "")) & "&locale=" & Uri.EscapeDataString(If(locale, "")) & "&offset=" & Uri.EscapeDataString(If(offset, "")) & "&numberOfResults=" & Uri.EscapeDataString(If(numberOfResults, "")) & "", "GET", "", Nothing, True, Nothing, largeRequest)
         If resp = "" Then
             RaiseEvent getMessagesFromConversationDidFinish(Nothing)
             Return New chatmessageResponse
@@ -137,7 +137,7 @@ Public Class chat
     End Function
 
     Public Sub getMessagesFromConversation_async(userId As String, recipientUserId As String, companyId As String, token As String, deviceId As String, locale As String, offset As String, numberOfResults As String, Optional largeRequest As Boolean = False)
-        Dim T As New System.Threading.Thread(Sub() getMessagesFromConversation(userId, recipientUserId, companyId, token, deviceId, locale, offset, numberOfResults))
+        Dim T As New System.Threading.Thread(Sub() Model.http.runAsyncCall(Sub() getMessagesFromConversation(userId, recipientUserId, companyId, token, deviceId, locale, offset, numberOfResults, largeRequest), Sub() RaiseEvent getMessagesFromConversationDidFinish(Nothing)))
         T.Start()
     End Sub
 

@@ -33,7 +33,7 @@ Public Class collections
     Public Function addCollection(token As String, deviceId As String, locale As String, name As String, userId As String, companyId As String, parentCollectionId As String, Optional largeRequest As Boolean = False) As basicResponse
 
         ' proceed to call REST API
-        Dim resultString As String = http.callRESTfunction(http.baseURL & "collections/standardcollections/add/?token=" & token & "&deviceId=" & deviceId & "&locale=" & locale & "&name=" & name & "&userId=" & userId & "&companyId=" & companyId & "&parentCollectionId=" & parentCollectionId & "", "POST", "", Nothing, True, 0, largeRequest)
+        Dim resultString As String = http.callRESTfunction(http.baseURL & "collections/standardcollections/add/?token=" & Uri.EscapeDataString(If(token, "")) & "&deviceId=" & Uri.EscapeDataString(If(deviceId, "")) & "&locale=" & Uri.EscapeDataString(If(locale, "")) & "&name=" & Uri.EscapeDataString(If(name, "")) & "&userId=" & Uri.EscapeDataString(If(userId, "")) & "&companyId=" & Uri.EscapeDataString(If(companyId, "")) & "&parentCollectionId=" & Uri.EscapeDataString(If(parentCollectionId, "")) & "", "POST", "", Nothing, True, 0, largeRequest)
 
         ' check if empty 
         If resultString = "" Then
@@ -52,7 +52,7 @@ Public Class collections
         ' DeserializeObject yields a Dictionary only for a top-level JSON object. An array or
         ' scalar reply fails this conversion, and malformed JSON throws inside the serializer.
         ' Nothing here catches either case, so no event is raised and the exception reaches the
-        ' caller.
+        ' caller (on the _async path, Model.http.runAsyncCall, which raises the event with Nothing).
         Dim json_dict As Dictionary(Of String, Object) = serializer.DeserializeObject(resultString)
 
         ' proceed to deserialization
@@ -68,12 +68,12 @@ Public Class collections
     ''' <summary>
     ''' Results of the _async form arrive only through addCollectionDidFinish, raised on the new
     ''' thread. Windows Forms handlers must marshal to the UI thread with Invoke before touching
-    ''' controls. An exception on this thread has no handler and ends the process.
+    ''' controls. An exception on this thread makes the event arrive with Nothing.
     ''' </summary>
     Public Sub addCollection_async(token As String, deviceId As String, locale As String, name As String, userId As String, companyId As String, parentCollectionId As String, Optional largeRequest As Boolean = False)
 
         ' create thread
-        Dim asyncThread As New Threading.Thread(Sub() addCollection(token, deviceId, locale, name, userId, companyId, parentCollectionId, largeRequest))
+        Dim asyncThread As New Threading.Thread(Sub() Model.http.runAsyncCall(Sub() addCollection(token, deviceId, locale, name, userId, companyId, parentCollectionId, largeRequest), Sub() RaiseEvent addCollectionDidFinish(Nothing)))
         ' A new thread is started per call with no limit or queue. It is a foreground thread, so
         ' the process stays alive until the request returns.
         asyncThread.Start()
@@ -84,7 +84,7 @@ Public Class collections
     Public Function removeCollection(token As String, deviceId As String, locale As String, collectionId As String, userId As String, companyId As String, Optional largeRequest As Boolean = False) As basicResponse
 
         ' proceed to call REST API
-        Dim resultString As String = http.callRESTfunction(http.baseURL & "collections/standardcollections/remove/?token=" & token & "&deviceId=" & deviceId & "&locale=" & locale & "&collectionId=" & collectionId & "&userId=" & userId & "&companyId=" & companyId & "", "POST", "", Nothing, True, 0, largeRequest)
+        Dim resultString As String = http.callRESTfunction(http.baseURL & "collections/standardcollections/remove/?token=" & Uri.EscapeDataString(If(token, "")) & "&deviceId=" & Uri.EscapeDataString(If(deviceId, "")) & "&locale=" & Uri.EscapeDataString(If(locale, "")) & "&collectionId=" & Uri.EscapeDataString(If(collectionId, "")) & "&userId=" & Uri.EscapeDataString(If(userId, "")) & "&companyId=" & Uri.EscapeDataString(If(companyId, "")) & "", "POST", "", Nothing, True, 0, largeRequest)
 
         ' check if empty 
         If resultString = "" Then
@@ -116,7 +116,7 @@ Public Class collections
     Public Sub removeCollection_async(token As String, deviceId As String, locale As String, collectionId As String, userId As String, companyId As String, Optional largeRequest As Boolean = False)
 
         ' create thread
-        Dim asyncThread As New Threading.Thread(Sub() removeCollection(token, deviceId, locale, collectionId, userId, companyId, largeRequest))
+        Dim asyncThread As New Threading.Thread(Sub() Model.http.runAsyncCall(Sub() removeCollection(token, deviceId, locale, collectionId, userId, companyId, largeRequest), Sub() RaiseEvent removeCollectionDidFinish(Nothing)))
         asyncThread.Start()
 
     End Sub
@@ -125,7 +125,7 @@ Public Class collections
     Public Function updateCollection(token As String, deviceId As String, locale As String, collectionId As String, newName As String, Optional largeRequest As Boolean = False) As basicResponse
 
         ' proceed to call REST API
-        Dim resultString As String = http.callRESTfunction(http.baseURL & "collections/standardcollections/update/?token=" & token & "&deviceId=" & deviceId & "&locale=" & locale & "&collectionId=" & collectionId & "&newName=" & newName & "", "POST", "", Nothing, True, 0, largeRequest)
+        Dim resultString As String = http.callRESTfunction(http.baseURL & "collections/standardcollections/update/?token=" & Uri.EscapeDataString(If(token, "")) & "&deviceId=" & Uri.EscapeDataString(If(deviceId, "")) & "&locale=" & Uri.EscapeDataString(If(locale, "")) & "&collectionId=" & Uri.EscapeDataString(If(collectionId, "")) & "&newName=" & Uri.EscapeDataString(If(newName, "")) & "", "POST", "", Nothing, True, 0, largeRequest)
 
         ' check if empty 
         If resultString = "" Then
@@ -157,7 +157,7 @@ Public Class collections
     Public Sub updateCollection_async(token As String, deviceId As String, locale As String, collectionId As String, newName As String, Optional largeRequest As Boolean = False)
 
         ' create thread
-        Dim asyncThread As New Threading.Thread(Sub() updateCollection(token, deviceId, locale, collectionId, newName, largeRequest))
+        Dim asyncThread As New Threading.Thread(Sub() Model.http.runAsyncCall(Sub() updateCollection(token, deviceId, locale, collectionId, newName, largeRequest), Sub() RaiseEvent updateCollectionDidFinish(Nothing)))
         asyncThread.Start()
 
     End Sub
@@ -166,7 +166,7 @@ Public Class collections
     Public Function addFilesToCollection(collectionIdsSeparatedByComma As String, token As String, deviceId As String, locale As String, userId As String, companyId As String, fileIdsSeparatedByComma As String, Optional largeRequest As Boolean = False) As basicResponse
 
         ' proceed to call REST API
-        Dim resultString As String = http.callRESTfunction(http.baseURL & "collections/standardcollections/files/" & collectionIdsSeparatedByComma & "/add/?token=" & token & "&deviceId=" & deviceId & "&locale=" & locale & "&userId=" & userId & "&companyId=" & companyId & "", "POST", fileIdsSeparatedByComma, Nothing, True, 0, largeRequest)
+        Dim resultString As String = http.callRESTfunction(http.baseURL & "collections/standardcollections/files/" & collectionIdsSeparatedByComma & "/add/?token=" & Uri.EscapeDataString(If(token, "")) & "&deviceId=" & Uri.EscapeDataString(If(deviceId, "")) & "&locale=" & Uri.EscapeDataString(If(locale, "")) & "&userId=" & Uri.EscapeDataString(If(userId, "")) & "&companyId=" & Uri.EscapeDataString(If(companyId, "")) & "", "POST", fileIdsSeparatedByComma, Nothing, True, 0, largeRequest)
 
         ' check if empty 
         If resultString = "" Then
@@ -199,7 +199,7 @@ Public Class collections
     Public Sub addFilesToCollection_async(collectionIdsSeparatedByComma As String, token As String, deviceId As String, locale As String, userId As String, companyId As String, fileIdsSeparatedByComma As String, Optional largeRequest As Boolean = False)
 
         ' create thread
-        Dim asyncThread As New Threading.Thread(Sub() addFilesToCollection(collectionIdsSeparatedByComma, token, deviceId, locale, userId, companyId, fileIdsSeparatedByComma, largeRequest))
+        Dim asyncThread As New Threading.Thread(Sub() Model.http.runAsyncCall(Sub() addFilesToCollection(collectionIdsSeparatedByComma, token, deviceId, locale, userId, companyId, fileIdsSeparatedByComma, largeRequest), Sub() RaiseEvent addFilesToCollectionDidFinish(Nothing)))
         asyncThread.Start()
 
     End Sub
@@ -208,7 +208,7 @@ Public Class collections
     Public Function removeFilesFromCollection(collectionId As String, token As String, deviceId As String, locale As String, userId As String, companyId As String, fileIdsSeparatedByComma As String, Optional largeRequest As Boolean = False) As basicResponse
 
         ' proceed to call REST API
-        Dim resultString As String = http.callRESTfunction(http.baseURL & "collections/standardcollections/files/" & collectionId & "/remove/?token=" & token & "&deviceId=" & deviceId & "&locale=" & locale & "&userId=" & userId & "&companyId=" & companyId & "", "POST", fileIdsSeparatedByComma, Nothing, True, 0, largeRequest)
+        Dim resultString As String = http.callRESTfunction(http.baseURL & "collections/standardcollections/files/" & collectionId & "/remove/?token=" & Uri.EscapeDataString(If(token, "")) & "&deviceId=" & Uri.EscapeDataString(If(deviceId, "")) & "&locale=" & Uri.EscapeDataString(If(locale, "")) & "&userId=" & Uri.EscapeDataString(If(userId, "")) & "&companyId=" & Uri.EscapeDataString(If(companyId, "")) & "", "POST", fileIdsSeparatedByComma, Nothing, True, 0, largeRequest)
 
         ' check if empty 
         If resultString = "" Then
@@ -240,7 +240,7 @@ Public Class collections
     Public Sub removeFilesFromCollection_async(collectionId As String, token As String, deviceId As String, locale As String, userId As String, companyId As String, fileIdsSeparatedByComma As String, Optional largeRequest As Boolean = False)
 
         ' create thread
-        Dim asyncThread As New Threading.Thread(Sub() removeFilesFromCollection(collectionId, token, deviceId, locale, userId, companyId, fileIdsSeparatedByComma, largeRequest))
+        Dim asyncThread As New Threading.Thread(Sub() Model.http.runAsyncCall(Sub() removeFilesFromCollection(collectionId, token, deviceId, locale, userId, companyId, fileIdsSeparatedByComma, largeRequest), Sub() RaiseEvent removeFilesFromCollectionDidFinish(Nothing)))
         asyncThread.Start()
 
     End Sub
@@ -249,7 +249,7 @@ Public Class collections
     Public Function getUserCollections(companyId As String, userId As String, token As String, deviceId As String, locale As String, numberOfResults As String, offset As String, parentCollectionId As String, Optional largeRequest As Boolean = False) As collectionListResponse
 
         ' proceed to call REST API
-        Dim resultString As String = http.callRESTfunction(http.baseURL & "collections/standardcollections/" & companyId & "/" & userId & "/?token=" & token & "&deviceId=" & deviceId & "&locale=" & locale & "&numberOfResults=" & numberOfResults & "&offset=" & offset & "&parentCollectionId=" & parentCollectionId & "", "GET", "", Nothing, True, 0, largeRequest)
+        Dim resultString As String = http.callRESTfunction(http.baseURL & "collections/standardcollections/" & companyId & "/" & userId & "/?token=" & Uri.EscapeDataString(If(token, "")) & "&deviceId=" & Uri.EscapeDataString(If(deviceId, "")) & "&locale=" & Uri.EscapeDataString(If(locale, "")) & "&numberOfResults=" & Uri.EscapeDataString(If(numberOfResults, "")) & "&offset=" & Uri.EscapeDataString(If(offset, "")) & "&parentCollectionId=" & Uri.EscapeDataString(If(parentCollectionId, "")) & "", "GET", "", Nothing, True, 0, largeRequest)
 
         ' check if empty 
         If resultString = "" Then
@@ -283,7 +283,7 @@ Public Class collections
     Public Sub getUserCollections_async(companyId As String, userId As String, token As String, deviceId As String, locale As String, numberOfResults As String, offset As String, parentCollectionId As String, Optional largeRequest As Boolean = False)
 
         ' create thread
-        Dim asyncThread As New Threading.Thread(Sub() getUserCollections(companyId, userId, token, deviceId, locale, numberOfResults, offset, parentCollectionId, largeRequest))
+        Dim asyncThread As New Threading.Thread(Sub() Model.http.runAsyncCall(Sub() getUserCollections(companyId, userId, token, deviceId, locale, numberOfResults, offset, parentCollectionId, largeRequest), Sub() RaiseEvent getUserCollectionsDidFinish(Nothing)))
         asyncThread.Start()
 
     End Sub
@@ -292,7 +292,7 @@ Public Class collections
     Public Function getUserCollectionsAndSmartCollections(companyId As String, userId As String, token As String, deviceId As String, locale As String, numberOfResults As String, offset As String, parentCollectionId As String, Optional largeRequest As Boolean = False) As abstractCollectionListResponse
 
         ' proceed to call REST API
-        Dim resultString As String = http.callRESTfunction(http.baseURL & "collections/allcollections/" & companyId & "/" & userId & "/?token=" & token & "&deviceId=" & deviceId & "&locale=" & locale & "&numberOfResults=" & numberOfResults & "&offset=" & offset & "&parentCollectionId=" & parentCollectionId & "", "GET", "", Nothing, True, 0, largeRequest)
+        Dim resultString As String = http.callRESTfunction(http.baseURL & "collections/allcollections/" & companyId & "/" & userId & "/?token=" & Uri.EscapeDataString(If(token, "")) & "&deviceId=" & Uri.EscapeDataString(If(deviceId, "")) & "&locale=" & Uri.EscapeDataString(If(locale, "")) & "&numberOfResults=" & Uri.EscapeDataString(If(numberOfResults, "")) & "&offset=" & Uri.EscapeDataString(If(offset, "")) & "&parentCollectionId=" & Uri.EscapeDataString(If(parentCollectionId, "")) & "", "GET", "", Nothing, True, 0, largeRequest)
 
         ' check if empty 
         If resultString = "" Then
@@ -324,7 +324,7 @@ Public Class collections
     Public Sub getUserCollectionsAndSmartCollections_async(companyId As String, userId As String, token As String, deviceId As String, locale As String, numberOfResults As String, offset As String, parentCollectionId As String, Optional largeRequest As Boolean = False)
 
         ' create thread
-        Dim asyncThread As New Threading.Thread(Sub() getUserCollectionsAndSmartCollections(companyId, userId, token, deviceId, locale, numberOfResults, offset, parentCollectionId, largeRequest))
+        Dim asyncThread As New Threading.Thread(Sub() Model.http.runAsyncCall(Sub() getUserCollectionsAndSmartCollections(companyId, userId, token, deviceId, locale, numberOfResults, offset, parentCollectionId, largeRequest), Sub() RaiseEvent getUserCollectionsAndSmartCollectionsDidFinish(Nothing)))
         asyncThread.Start()
 
     End Sub
@@ -333,7 +333,7 @@ Public Class collections
     Public Function getFilesFromCollection(collectionId As String, companyId As String, userId As String, token As String, deviceId As String, locale As String, numberOfResults As String, offset As String, Optional largeRequest As Boolean = False) As metadataListResponse
 
         ' proceed to call REST API
-        Dim resultString As String = http.callRESTfunction(http.baseURL & "collections/standardcollections/content/" & collectionId & "/" & companyId & "/" & userId & "/?token=" & token & "&deviceId=" & deviceId & "&locale=" & locale & "&numberOfResults=" & numberOfResults & "&offset=" & offset & "", "GET", "", Nothing, True, 0, largeRequest)
+        Dim resultString As String = http.callRESTfunction(http.baseURL & "collections/standardcollections/content/" & collectionId & "/" & companyId & "/" & userId & "/?token=" & Uri.EscapeDataString(If(token, "")) & "&deviceId=" & Uri.EscapeDataString(If(deviceId, "")) & "&locale=" & Uri.EscapeDataString(If(locale, "")) & "&numberOfResults=" & Uri.EscapeDataString(If(numberOfResults, "")) & "&offset=" & Uri.EscapeDataString(If(offset, "")) & "", "GET", "", Nothing, True, 0, largeRequest)
 
         ' check if empty 
         If resultString = "" Then
@@ -364,7 +364,7 @@ Public Class collections
     Public Sub getFilesFromCollection_async(collectionId As String, companyId As String, userId As String, token As String, deviceId As String, locale As String, numberOfResults As String, offset As String, Optional largeRequest As Boolean = False)
 
         ' create thread
-        Dim asyncThread As New Threading.Thread(Sub() getFilesFromCollection(collectionId, companyId, userId, token, deviceId, locale, numberOfResults, offset, largeRequest))
+        Dim asyncThread As New Threading.Thread(Sub() Model.http.runAsyncCall(Sub() getFilesFromCollection(collectionId, companyId, userId, token, deviceId, locale, numberOfResults, offset, largeRequest), Sub() RaiseEvent getFilesFromCollectionDidFinish(Nothing)))
         asyncThread.Start()
 
     End Sub
@@ -373,7 +373,7 @@ Public Class collections
     Public Function searchCollection(companyId As String, userId As String, token As String, deviceId As String, locale As String, numberOfResults As String, offset As String, searchStr As String, Optional largeRequest As Boolean = False) As abstractCollectionListResponse
 
         ' proceed to call REST API
-        Dim resultString As String = http.callRESTfunction(http.baseURL & "collections/allcollections/search/" & companyId & "/" & userId & "/?token=" & token & "&deviceId=" & deviceId & "&locale=" & locale & "&numberOfResults=" & numberOfResults & "&offset=" & offset & "&searchStr=" & searchStr & "", "GET", "", Nothing, True, 0, largeRequest)
+        Dim resultString As String = http.callRESTfunction(http.baseURL & "collections/allcollections/search/" & companyId & "/" & userId & "/?token=" & Uri.EscapeDataString(If(token, "")) & "&deviceId=" & Uri.EscapeDataString(If(deviceId, "")) & "&locale=" & Uri.EscapeDataString(If(locale, "")) & "&numberOfResults=" & Uri.EscapeDataString(If(numberOfResults, "")) & "&offset=" & Uri.EscapeDataString(If(offset, "")) & "&searchStr=" & Uri.EscapeDataString(If(searchStr, "")) & "", "GET", "", Nothing, True, 0, largeRequest)
 
         ' check if empty 
         If resultString = "" Then
@@ -405,7 +405,7 @@ Public Class collections
     Public Sub searchCollection_async(companyId As String, userId As String, token As String, deviceId As String, locale As String, numberOfResults As String, offset As String, searchStr As String, Optional largeRequest As Boolean = False)
 
         ' create thread
-        Dim asyncThread As New Threading.Thread(Sub() searchCollection(companyId, userId, token, deviceId, locale, numberOfResults, offset, searchStr, largeRequest))
+        Dim asyncThread As New Threading.Thread(Sub() Model.http.runAsyncCall(Sub() searchCollection(companyId, userId, token, deviceId, locale, numberOfResults, offset, searchStr, largeRequest), Sub() RaiseEvent searchCollectionDidFinish(Nothing)))
         asyncThread.Start()
 
     End Sub
@@ -414,7 +414,7 @@ Public Class collections
     Public Function getUserSmartCollections(companyId As String, userId As String, token As String, deviceId As String, locale As String, numberOfResults As String, offset As String, parentCollectionId As String, Optional largeRequest As Boolean = False) As smartCollectionListResponse
 
         ' proceed to call REST API
-        Dim resultString As String = http.callRESTfunction(http.baseURL & "collections/smartcollections/" & companyId & "/" & userId & "/?token=" & token & "&deviceId=" & deviceId & "&locale=" & locale & "&numberOfResults=" & numberOfResults & "&offset=" & offset & "&parentCollectionId=" & parentCollectionId & "", "GET", "", Nothing, True, 0, largeRequest)
+        Dim resultString As String = http.callRESTfunction(http.baseURL & "collections/smartcollections/" & companyId & "/" & userId & "/?token=" & Uri.EscapeDataString(If(token, "")) & "&deviceId=" & Uri.EscapeDataString(If(deviceId, "")) & "&locale=" & Uri.EscapeDataString(If(locale, "")) & "&numberOfResults=" & Uri.EscapeDataString(If(numberOfResults, "")) & "&offset=" & Uri.EscapeDataString(If(offset, "")) & "&parentCollectionId=" & Uri.EscapeDataString(If(parentCollectionId, "")) & "", "GET", "", Nothing, True, 0, largeRequest)
 
         ' check if empty 
         If resultString = "" Then
@@ -444,7 +444,7 @@ Public Class collections
     Public Sub getUserSmartCollections_async(companyId As String, userId As String, token As String, deviceId As String, locale As String, numberOfResults As String, offset As String, parentCollectionId As String, Optional largeRequest As Boolean = False)
 
         ' create thread
-        Dim asyncThread As New Threading.Thread(Sub() getUserSmartCollections(companyId, userId, token, deviceId, locale, numberOfResults, offset, parentCollectionId, largeRequest))
+        Dim asyncThread As New Threading.Thread(Sub() Model.http.runAsyncCall(Sub() getUserSmartCollections(companyId, userId, token, deviceId, locale, numberOfResults, offset, parentCollectionId, largeRequest), Sub() RaiseEvent getUserSmartCollectionsDidFinish(Nothing)))
         asyncThread.Start()
 
     End Sub
@@ -453,7 +453,7 @@ Public Class collections
     Public Function addSmartCollection(token As String, deviceId As String, locale As String, name As String, userId As String, companyId As String, collectionConditions As String, parentCollectionId As String, Optional largeRequest As Boolean = False) As basicResponse
 
         ' proceed to call REST API
-        Dim resultString As String = http.callRESTfunction(http.baseURL & "collections/smartcollections/add/?token=" & token & "&deviceId=" & deviceId & "&locale=" & locale & "&name=" & name & "&userId=" & userId & "&companyId=" & companyId & "&collectionConditions=" & collectionConditions & "&parentCollectionId=" & parentCollectionId & "", "POST", "", Nothing, True, 0, largeRequest)
+        Dim resultString As String = http.callRESTfunction(http.baseURL & "collections/smartcollections/add/?token=" & Uri.EscapeDataString(If(token, "")) & "&deviceId=" & Uri.EscapeDataString(If(deviceId, "")) & "&locale=" & Uri.EscapeDataString(If(locale, "")) & "&name=" & Uri.EscapeDataString(If(name, "")) & "&userId=" & Uri.EscapeDataString(If(userId, "")) & "&companyId=" & Uri.EscapeDataString(If(companyId, "")) & "&collectionConditions=" & Uri.EscapeDataString(If(collectionConditions, "")) & "&parentCollectionId=" & Uri.EscapeDataString(If(parentCollectionId, "")) & "", "POST", "", Nothing, True, 0, largeRequest)
 
         ' check if empty 
         If resultString = "" Then
@@ -485,7 +485,7 @@ Public Class collections
     Public Sub addSmartCollection_async(token As String, deviceId As String, locale As String, name As String, userId As String, companyId As String, collectionConditions As String, parentCollectionId As String, Optional largeRequest As Boolean = False)
 
         ' create thread
-        Dim asyncThread As New Threading.Thread(Sub() addSmartCollection(token, deviceId, locale, name, userId, companyId, collectionConditions, parentCollectionId, largeRequest))
+        Dim asyncThread As New Threading.Thread(Sub() Model.http.runAsyncCall(Sub() addSmartCollection(token, deviceId, locale, name, userId, companyId, collectionConditions, parentCollectionId, largeRequest), Sub() RaiseEvent addSmartCollectionDidFinish(Nothing)))
         asyncThread.Start()
 
     End Sub
@@ -494,7 +494,7 @@ Public Class collections
     Public Function removeSmartCollection(token As String, deviceId As String, locale As String, collectionId As String, userId As String, companyId As String, Optional largeRequest As Boolean = False) As basicResponse
 
         ' proceed to call REST API
-        Dim resultString As String = http.callRESTfunction(http.baseURL & "collections/smartcollections/remove/?token=" & token & "&deviceId=" & deviceId & "&locale=" & locale & "&collectionId=" & collectionId & "&userId=" & userId & "&companyId=" & companyId & "", "POST", "", Nothing, True, 0, largeRequest)
+        Dim resultString As String = http.callRESTfunction(http.baseURL & "collections/smartcollections/remove/?token=" & Uri.EscapeDataString(If(token, "")) & "&deviceId=" & Uri.EscapeDataString(If(deviceId, "")) & "&locale=" & Uri.EscapeDataString(If(locale, "")) & "&collectionId=" & Uri.EscapeDataString(If(collectionId, "")) & "&userId=" & Uri.EscapeDataString(If(userId, "")) & "&companyId=" & Uri.EscapeDataString(If(companyId, "")) & "", "POST", "", Nothing, True, 0, largeRequest)
 
         ' check if empty 
         If resultString = "" Then
@@ -525,7 +525,7 @@ Public Class collections
     Public Sub removeSmartCollection_async(token As String, deviceId As String, locale As String, collectionId As String, userId As String, companyId As String, Optional largeRequest As Boolean = False)
 
         ' create thread
-        Dim asyncThread As New Threading.Thread(Sub() removeSmartCollection(token, deviceId, locale, collectionId, userId, companyId, largeRequest))
+        Dim asyncThread As New Threading.Thread(Sub() Model.http.runAsyncCall(Sub() removeSmartCollection(token, deviceId, locale, collectionId, userId, companyId, largeRequest), Sub() RaiseEvent removeSmartCollectionDidFinish(Nothing)))
         asyncThread.Start()
 
     End Sub
@@ -534,7 +534,7 @@ Public Class collections
     Public Function updateSmartCollection(token As String, deviceId As String, locale As String, collectionId As String, newName As String, collectionConditions As String, Optional largeRequest As Boolean = False) As basicResponse
 
         ' proceed to call REST API
-        Dim resultString As String = http.callRESTfunction(http.baseURL & "collections/smartcollections/update/?token=" & token & "&deviceId=" & deviceId & "&locale=" & locale & "&collectionId=" & collectionId & "&newName=" & newName & "&collectionConditions=" & collectionConditions & "", "POST", "", Nothing, True, 0, largeRequest)
+        Dim resultString As String = http.callRESTfunction(http.baseURL & "collections/smartcollections/update/?token=" & Uri.EscapeDataString(If(token, "")) & "&deviceId=" & Uri.EscapeDataString(If(deviceId, "")) & "&locale=" & Uri.EscapeDataString(If(locale, "")) & "&collectionId=" & Uri.EscapeDataString(If(collectionId, "")) & "&newName=" & Uri.EscapeDataString(If(newName, "")) & "&collectionConditions=" & Uri.EscapeDataString(If(collectionConditions, "")) & "", "POST", "", Nothing, True, 0, largeRequest)
 
         ' check if empty 
         If resultString = "" Then
@@ -565,7 +565,7 @@ Public Class collections
     Public Sub updateSmartCollection_async(token As String, deviceId As String, locale As String, collectionId As String, newName As String, collectionConditions As String, Optional largeRequest As Boolean = False)
 
         ' create thread
-        Dim asyncThread As New Threading.Thread(Sub() updateSmartCollection(token, deviceId, locale, collectionId, newName, collectionConditions, largeRequest))
+        Dim asyncThread As New Threading.Thread(Sub() Model.http.runAsyncCall(Sub() updateSmartCollection(token, deviceId, locale, collectionId, newName, collectionConditions, largeRequest), Sub() RaiseEvent updateSmartCollectionDidFinish(Nothing)))
         asyncThread.Start()
 
     End Sub
@@ -574,7 +574,7 @@ Public Class collections
     Public Function getFilesFromSmartCollection(collectionId As String, companyId As String, userId As String, token As String, deviceId As String, locale As String, numberOfResults As String, offset As String, Optional largeRequest As Boolean = False) As metadataListResponse
 
         ' proceed to call REST API
-        Dim resultString As String = http.callRESTfunction(http.baseURL & "collections/smartcollections/content/" & collectionId & "/" & companyId & "/" & userId & "/?token=" & token & "&deviceId=" & deviceId & "&locale=" & locale & "&numberOfResults=" & numberOfResults & "&offset=" & offset & "", "GET", "", Nothing, True, 0, largeRequest)
+        Dim resultString As String = http.callRESTfunction(http.baseURL & "collections/smartcollections/content/" & collectionId & "/" & companyId & "/" & userId & "/?token=" & Uri.EscapeDataString(If(token, "")) & "&deviceId=" & Uri.EscapeDataString(If(deviceId, "")) & "&locale=" & Uri.EscapeDataString(If(locale, "")) & "&numberOfResults=" & Uri.EscapeDataString(If(numberOfResults, "")) & "&offset=" & Uri.EscapeDataString(If(offset, "")) & "", "GET", "", Nothing, True, 0, largeRequest)
 
         ' check if empty 
         If resultString = "" Then
@@ -605,7 +605,7 @@ Public Class collections
     Public Sub getFilesFromSmartCollection_async(collectionId As String, companyId As String, userId As String, token As String, deviceId As String, locale As String, numberOfResults As String, offset As String, Optional largeRequest As Boolean = False)
 
         ' create thread
-        Dim asyncThread As New Threading.Thread(Sub() getFilesFromSmartCollection(collectionId, companyId, userId, token, deviceId, locale, numberOfResults, offset, largeRequest))
+        Dim asyncThread As New Threading.Thread(Sub() Model.http.runAsyncCall(Sub() getFilesFromSmartCollection(collectionId, companyId, userId, token, deviceId, locale, numberOfResults, offset, largeRequest), Sub() RaiseEvent getFilesFromSmartCollectionDidFinish(Nothing)))
         asyncThread.Start()
 
     End Sub

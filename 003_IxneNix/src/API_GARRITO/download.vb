@@ -15,7 +15,7 @@ Public Class download
     ''' Nothing in that case, so handlers must test for it.
     ''' </summary>
     Public Function getSmallThumbnails(companyId As String, token As String, deviceId As String, locale As String, shaCommaSeparated As String, Optional largeRequest As Boolean = False) As listOfThumbnails
-        Dim response = http.callRESTfunction(http.baseURL & "download/small_thumbnails/" & companyId & "/?token=" & token & "&deviceId=" & deviceId & "&locale=" & locale & "&shaCommaSeparated=" & shaCommaSeparated & "", "GET", "", Nothing, True, 0, largeRequest)
+        Dim response = http.callRESTfunction(http.baseURL & "download/small_thumbnails/" & companyId & "/?token=" & Uri.EscapeDataString(If(token, "")) & "&deviceId=" & Uri.EscapeDataString(If(deviceId, "")) & "&locale=" & Uri.EscapeDataString(If(locale, "")) & "&shaCommaSeparated=" & Uri.EscapeDataString(If(shaCommaSeparated, "")) & "", "GET", "", Nothing, True, 0, largeRequest)
         ' Only an empty string counts as no result; any other text goes to the JSON parser.
         If response = "" Then
             RaiseEvent getSmallThumbnailsDidFinish(Nothing)
@@ -33,11 +33,11 @@ Public Class download
     ''' <summary>
     ''' Returns at once. The result arrives only through getSmallThumbnailsDidFinish, raised on the
     ''' new worker thread, so Windows Forms handlers must marshal to the UI thread before touching
-    ''' controls. Nothing here catches exceptions, and an unhandled exception on a worker thread
-    ''' ends the process.
+    ''' controls. An exception on the worker thread makes the event arrive with Nothing
+    ''' (Model.http.runAsyncCall).
     ''' </summary>
     Public Sub getSmallThumbnails_async(companyId As String, token As String, deviceId As String, locale As String, shaCommaSeparated As String, Optional largeRequest As Boolean = False)
-        Dim theThread As New System.Threading.Thread(Sub() getSmallThumbnails(companyId, token, deviceId, locale, shaCommaSeparated, False))
+        Dim theThread As New System.Threading.Thread(Sub() Model.http.runAsyncCall(Sub() getSmallThumbnails(companyId, token, deviceId, locale, shaCommaSeparated, largeRequest), Sub() RaiseEvent getSmallThumbnailsDidFinish(Nothing)))
         theThread.Start()
     End Sub
 
@@ -47,7 +47,7 @@ Public Class download
     ''' and the event gets Nothing.
     ''' </summary>
     Public Function getBigThumbnails(companyId As String, token As String, deviceId As String, locale As String, shaCommaSeparated As String, Optional largeRequest As Boolean = False) As listOfThumbnails
-        Dim response = http.callRESTfunction(http.baseURL & "download/big_thumbnails/" & companyId & "/?token=" & token & "&deviceId=" & deviceId & "&locale=" & locale & "&shaCommaSeparated=" & shaCommaSeparated & "", "GET", "", Nothing, True, 0, largeRequest)
+        Dim response = http.callRESTfunction(http.baseURL & "download/big_thumbnails/" & companyId & "/?token=" & Uri.EscapeDataString(If(token, "")) & "&deviceId=" & Uri.EscapeDataString(If(deviceId, "")) & "&locale=" & Uri.EscapeDataString(If(locale, "")) & "&shaCommaSeparated=" & Uri.EscapeDataString(If(shaCommaSeparated, "")) & "", "GET", "", Nothing, True, 0, largeRequest)
         If response = "" Then
             RaiseEvent getBigThumbnailsDidFinish(Nothing)
             Return New listOfThumbnails()
@@ -62,7 +62,7 @@ Public Class download
     ''' The result arrives only through getBigThumbnailsDidFinish, raised on the worker thread.
     ''' </summary>
     Public Sub getBigThumbnails_async(companyId As String, token As String, deviceId As String, locale As String, shaCommaSeparated As String, Optional largeRequest As Boolean = False)
-        Dim theThread As New System.Threading.Thread(Sub() getBigThumbnails(companyId, token, deviceId, locale, shaCommaSeparated, False))
+        Dim theThread As New System.Threading.Thread(Sub() Model.http.runAsyncCall(Sub() getBigThumbnails(companyId, token, deviceId, locale, shaCommaSeparated, largeRequest), Sub() RaiseEvent getBigThumbnailsDidFinish(Nothing)))
         theThread.Start()
     End Sub
 
@@ -72,7 +72,7 @@ Public Class download
     ''' the event.
     ''' </summary>
     Public Function downloadFile(fileId As String, token As String, deviceId As String, locale As String, Optional largeRequest As Boolean = False) As Stream
-        Dim retour = Model.http.downloadStream(http.baseURL & "download/files/" & fileId & "/?token=" & token & "&deviceId=" & deviceId & "&locale=" & locale & "")
+        Dim retour = Model.http.downloadStream(http.baseURL & "download/files/" & fileId & "/?token=" & Uri.EscapeDataString(If(token, "")) & "&deviceId=" & Uri.EscapeDataString(If(deviceId, "")) & "&locale=" & Uri.EscapeDataString(If(locale, "")) & "", largeRequest)
         If retour Is Nothing Then
             RaiseEvent downloadFileDidFinish(Nothing)
             Return Nothing
@@ -82,7 +82,7 @@ Public Class download
         End If
     End Function
     Public Sub downloadFile_async(fileId As String, token As String, deviceId As String, locale As String, Optional largeRequest As Boolean = False)
-        Dim theThread As New System.Threading.Thread(Sub() downloadFile(fileId, token, deviceId, locale, False))
+        Dim theThread As New System.Threading.Thread(Sub() downloadFile(fileId, token, deviceId, locale, largeRequest))
         theThread.Start()
     End Sub
 
@@ -91,7 +91,7 @@ Public Class download
     ''' An empty response returns an empty stringResponse, while the event receives Nothing.
     ''' </summary>
     Public Function getDownloadURL(fileId As String, token As String, deviceId As String, locale As String, Optional largeRequest As Boolean = False) As stringResponse
-        Dim response = http.callRESTfunction(http.baseURL & "download/getURL/" & fileId & "/?token=" & token & "&deviceId=" & deviceId & "&locale=" & locale & "", "GET", "", Nothing, True, 0, largeRequest)
+        Dim response = http.callRESTfunction(http.baseURL & "download/getURL/" & fileId & "/?token=" & Uri.EscapeDataString(If(token, "")) & "&deviceId=" & Uri.EscapeDataString(If(deviceId, "")) & "&locale=" & Uri.EscapeDataString(If(locale, "")) & "", "GET", "", Nothing, True, 0, largeRequest)
         If response = "" Then
             RaiseEvent getDownloadURLDidFinish(Nothing)
             Return New stringResponse()
@@ -103,7 +103,7 @@ Public Class download
         End If
     End Function
     Public Sub getDownloadURL_async(fileId As String, token As String, deviceId As String, locale As String, Optional largeRequest As Boolean = False)
-        Dim theThread As New System.Threading.Thread(Sub() getDownloadURL(fileId, token, deviceId, locale, False))
+        Dim theThread As New System.Threading.Thread(Sub() Model.http.runAsyncCall(Sub() getDownloadURL(fileId, token, deviceId, locale, largeRequest), Sub() RaiseEvent getDownloadURLDidFinish(Nothing)))
         theThread.Start()
     End Sub
 
@@ -113,7 +113,7 @@ Public Class download
     ''' request.
     ''' </summary>
     Public Function downloadBulk(token As String, deviceId As String, fileIdsSeparatedByComma As String, locale As String, Optional largeRequest As Boolean = False) As Stream
-        Dim retour = Model.http.downloadStream(http.baseURL & "download/bulk/?token=" & token & "&deviceId=" & deviceId & "&fileIdsSeparatedByComma=" & fileIdsSeparatedByComma & "&locale=" & locale & "")
+        Dim retour = Model.http.downloadStream(http.baseURL & "download/bulk/?token=" & Uri.EscapeDataString(If(token, "")) & "&deviceId=" & Uri.EscapeDataString(If(deviceId, "")) & "&fileIdsSeparatedByComma=" & Uri.EscapeDataString(If(fileIdsSeparatedByComma, "")) & "&locale=" & Uri.EscapeDataString(If(locale, "")) & "", largeRequest)
         If retour Is Nothing Then
             RaiseEvent downloadBulkDidFinish(Nothing)
             Return Nothing
@@ -123,7 +123,7 @@ Public Class download
         End If
     End Function
     Public Sub downloadBulk_async(token As String, deviceId As String, fileIdsSeparatedByComma As String, locale As String, Optional largeRequest As Boolean = False)
-        Dim theThread As New System.Threading.Thread(Sub() downloadBulk(token, deviceId, fileIdsSeparatedByComma, locale, False))
+        Dim theThread As New System.Threading.Thread(Sub() downloadBulk(token, deviceId, fileIdsSeparatedByComma, locale, largeRequest))
         theThread.Start()
     End Sub
 
@@ -133,7 +133,7 @@ Public Class download
     ''' recipientMail. A failed download returns Nothing.
     ''' </summary>
     Public Function downloadPublicFile(fileId As String, linkId As String, jsoninfo As String, recipientMail As String, Optional largeRequest As Boolean = False) As Stream
-        Dim retour = Model.http.downloadStream(http.baseURL & "download/publicFiles/" & fileId & "/?linkId=" & linkId & "&jsoninfo=" & jsoninfo & "&recipientMail=" & recipientMail & "")
+        Dim retour = Model.http.downloadStream(http.baseURL & "download/publicFiles/" & fileId & "/?linkId=" & Uri.EscapeDataString(If(linkId, "")) & "&jsoninfo=" & Uri.EscapeDataString(If(jsoninfo, "")) & "&recipientMail=" & Uri.EscapeDataString(If(recipientMail, "")) & "", largeRequest)
         If retour Is Nothing Then
             RaiseEvent downloadPublicFileDidFinish(Nothing)
             Return Nothing
@@ -143,7 +143,7 @@ Public Class download
         End If
     End Function
     Public Sub downloadPublicFile_async(fileId As String, linkId As String, jsoninfo As String, recipientMail As String, Optional largeRequest As Boolean = False)
-        Dim theThread As New System.Threading.Thread(Sub() downloadPublicFile(fileId, linkId, jsoninfo, recipientMail, False))
+        Dim theThread As New System.Threading.Thread(Sub() downloadPublicFile(fileId, linkId, jsoninfo, recipientMail, largeRequest))
         theThread.Start()
     End Sub
 
@@ -152,7 +152,7 @@ Public Class download
     ''' Like downloadPublicFile, but the ids are sent in one request as a single query value.
     ''' </summary>
     Public Function downloadPublicBulk(fileIdsSeparatedByComma As String, linkId As String, jsoninfo As String, recipientMail As String, Optional largeRequest As Boolean = False) As Stream
-        Dim retour = Model.http.downloadStream(http.baseURL & "download/publicBulk/?fileIdsSeparatedByComma=" & fileIdsSeparatedByComma & "&linkId=" & linkId & "&jsoninfo=" & jsoninfo & "&recipientMail=" & recipientMail & "")
+        Dim retour = Model.http.downloadStream(http.baseURL & "download/publicBulk/?fileIdsSeparatedByComma=" & Uri.EscapeDataString(If(fileIdsSeparatedByComma, "")) & "&linkId=" & Uri.EscapeDataString(If(linkId, "")) & "&jsoninfo=" & Uri.EscapeDataString(If(jsoninfo, "")) & "&recipientMail=" & Uri.EscapeDataString(If(recipientMail, "")) & "", largeRequest)
         If retour Is Nothing Then
             RaiseEvent downloadPublicBulkDidFinish(Nothing)
             Return Nothing
@@ -162,7 +162,7 @@ Public Class download
         End If
     End Function
     Public Sub downloadPublicBulk_async(fileIdsSeparatedByComma As String, linkId As String, jsoninfo As String, recipientMail As String, Optional largeRequest As Boolean = False)
-        Dim theThread As New System.Threading.Thread(Sub() downloadPublicBulk(fileIdsSeparatedByComma, linkId, jsoninfo, recipientMail, False))
+        Dim theThread As New System.Threading.Thread(Sub() downloadPublicBulk(fileIdsSeparatedByComma, linkId, jsoninfo, recipientMail, largeRequest))
         theThread.Start()
     End Sub
 

@@ -9,8 +9,8 @@ Namespace API_GARRITO
 ''' Each operation here is a pair. The function calls the service, raises its DidFinish event and
 ''' returns the typed response. The _async sub starts a new thread that calls the function and
 ''' throws away the return value, so for _async callers the event is the only way to get the result.
-''' Every argument is a string that is added to the URL path or query exactly as given, with no
-''' encoding here, so callers must pass values that are already fit for a URL.
+''' Every argument is a string. Path values are added exactly as given, so they must already be
+''' fit for a URL; query values are percent-encoded here.
 ''' </summary>
 Public Class fileActions
 
@@ -29,7 +29,7 @@ Public Class fileActions
        ' http.baseURL is joined directly to "fileActions/...", so it must end with "/". For
        ' example, token "abc" and ids "1,2" produce
        ' ".../fileActions/removeFile/?token=abc&deviceID=...&fileIdsSeparatedByComma=1,2&locale=...&companyId=...".
-       Dim temp As String = http.callRESTfunction(http.baseURL & "fileActions/removeFile/?token=" & token & "&deviceID=" & deviceID & "&fileIdsSeparatedByComma=" & fileIdsSeparatedByComma & "&locale=" & locale & "&companyId=" & companyId & "", "POST", "", Nothing, True, 0, largeRequest)
+       Dim temp As String = http.callRESTfunction(http.baseURL & "fileActions/removeFile/?token=" & Uri.EscapeDataString(If(token, "")) & "&deviceID=" & Uri.EscapeDataString(If(deviceID, "")) & "&fileIdsSeparatedByComma=" & Uri.EscapeDataString(If(fileIdsSeparatedByComma, "")) & "&locale=" & Uri.EscapeDataString(If(locale, "")) & "&companyId=" & Uri.EscapeDataString(If(companyId, "")) & "", "POST", "", Nothing, True, 0, largeRequest)
        ' In VB a Nothing string compares equal to "", so a Nothing reply also takes this branch
        ' and is not parsed.
        If temp = "" Then
@@ -62,7 +62,7 @@ Public Class fileActions
     ' DidFinish events can arrive in any order. The thread is a foreground thread (IsBackground
     ' defaults to False), so a request still in flight keeps the process alive after the main form
     ' closes.
-    Dim rmt1 As New System.Threading.Thread(Sub() removeFile(token, deviceID, fileIdsSeparatedByComma, locale, companyId))
+    Dim rmt1 As New System.Threading.Thread(Sub() Model.http.runAsyncCall(Sub() removeFile(token, deviceID, fileIdsSeparatedByComma, locale, companyId, largeRequest), Sub() RaiseEvent removeFileDidFinish(Nothing)))
     rmt1.Start()
     End Sub
    Public Event removeFileDefinitiveDidFinish(ByVal value As basicResponse)
@@ -72,7 +72,7 @@ Public Class fileActions
    ''' through removeFileDidFinish.
    ''' </summary>
    Public Function removeFileDefinitive(ByVal token As String, ByVal deviceID As String, ByVal fileIdsSeparatedByComma As String, ByVal locale As String, ByVal companyId As String, Optional ByVal largeRequest As Boolean = False) As basicResponse
-       Dim temp As String = http.callRESTfunction(http.baseURL & "fileActions/removeFileDefinitive/?token=" & token & "&deviceID=" & deviceID & "&fileIdsSeparatedByComma=" & fileIdsSeparatedByComma & "&locale=" & locale & "&companyId=" & companyId & "", "POST", "", Nothing, True, 0, largeRequest)
+       Dim temp As String = http.callRESTfunction(http.baseURL & "fileActions/removeFileDefinitive/?token=" & Uri.EscapeDataString(If(token, "")) & "&deviceID=" & Uri.EscapeDataString(If(deviceID, "")) & "&fileIdsSeparatedByComma=" & Uri.EscapeDataString(If(fileIdsSeparatedByComma, "")) & "&locale=" & Uri.EscapeDataString(If(locale, "")) & "&companyId=" & Uri.EscapeDataString(If(companyId, "")) & "", "POST", "", Nothing, True, 0, largeRequest)
        If temp = "" Then
            RaiseEvent removeFileDefinitiveDidFinish(Nothing)
            Return New basicResponse
@@ -86,7 +86,7 @@ Public Class fileActions
     Public Sub removeFileDefinitive_async(ByVal token As String, ByVal deviceID As String, ByVal fileIdsSeparatedByComma As String, ByVal locale As String, ByVal companyId As String, Optional ByVal largeRequest As Boolean = False)
     ' The lambda captures the parameters by value at call time. Changing the caller's variables
     ' after this call has no effect on the request.
-    Dim rmt1 As New System.Threading.Thread(Sub() removeFileDefinitive(token, deviceID, fileIdsSeparatedByComma, locale, companyId))
+    Dim rmt1 As New System.Threading.Thread(Sub() Model.http.runAsyncCall(Sub() removeFileDefinitive(token, deviceID, fileIdsSeparatedByComma, locale, companyId, largeRequest), Sub() RaiseEvent removeFileDefinitiveDidFinish(Nothing)))
     rmt1.Start()
     End Sub
    Public Event restoreFileDidFinish(ByVal value As basicResponse)
@@ -95,7 +95,7 @@ Public Class fileActions
    ''' and locale.
    ''' </summary>
    Public Function restoreFile(ByVal token As String, ByVal deviceID As String, ByVal fileIdsSeparatedByComma As String, ByVal locale As String, Optional ByVal largeRequest As Boolean = False) As basicResponse
-       Dim temp As String = http.callRESTfunction(http.baseURL & "fileActions/restoreFile/?token=" & token & "&deviceID=" & deviceID & "&fileIdsSeparatedByComma=" & fileIdsSeparatedByComma & "&locale=" & locale & "", "POST", "", Nothing, True, 0, largeRequest)
+       Dim temp As String = http.callRESTfunction(http.baseURL & "fileActions/restoreFile/?token=" & Uri.EscapeDataString(If(token, "")) & "&deviceID=" & Uri.EscapeDataString(If(deviceID, "")) & "&fileIdsSeparatedByComma=" & Uri.EscapeDataString(If(fileIdsSeparatedByComma, "")) & "&locale=" & Uri.EscapeDataString(If(locale, "")) & "", "POST", "", Nothing, True, 0, largeRequest)
        If temp = "" Then
            RaiseEvent restoreFileDidFinish(Nothing)
            Return New basicResponse
@@ -109,7 +109,7 @@ Public Class fileActions
     Public Sub restoreFile_async(ByVal token As String, ByVal deviceID As String, ByVal fileIdsSeparatedByComma As String, ByVal locale As String, Optional ByVal largeRequest As Boolean = False)
     ' The arguments are positional. If restoreFile's parameter list is reordered, this call must
     ' be updated to match or it will send values under the wrong names.
-    Dim rmt1 As New System.Threading.Thread(Sub() restoreFile(token, deviceID, fileIdsSeparatedByComma, locale))
+    Dim rmt1 As New System.Threading.Thread(Sub() Model.http.runAsyncCall(Sub() restoreFile(token, deviceID, fileIdsSeparatedByComma, locale, largeRequest), Sub() RaiseEvent restoreFileDidFinish(Nothing)))
     rmt1.Start()
     End Sub
    Public Event restoreVersionOfDocumentDidFinish(ByVal value As versionsMetadataListResponse)
@@ -121,7 +121,7 @@ Public Class fileActions
        ' fileId is a path segment, so a value containing "/" would change the route. This endpoint
        ' is called with GET, and its query name is "deviceId" in lower case. Each endpoint's exact
        ' spelling (deviceID or deviceId) must be kept as it is.
-       Dim temp As String = http.callRESTfunction(http.baseURL & "fileActions/restoreVersionOfDocument/" & fileId & "/?token=" & token & "&deviceId=" & deviceId & "&locale=" & locale & "&companyId=" & companyId & "", "GET", "", Nothing, True, 0, largeRequest)
+       Dim temp As String = http.callRESTfunction(http.baseURL & "fileActions/restoreVersionOfDocument/" & fileId & "/?token=" & Uri.EscapeDataString(If(token, "")) & "&deviceId=" & Uri.EscapeDataString(If(deviceId, "")) & "&locale=" & Uri.EscapeDataString(If(locale, "")) & "&companyId=" & Uri.EscapeDataString(If(companyId, "")) & "", "GET", "", Nothing, True, 0, largeRequest)
        If temp = "" Then
            RaiseEvent restoreVersionOfDocumentDidFinish(Nothing)
            Return New versionsMetadataListResponse
@@ -133,7 +133,7 @@ Public Class fileActions
        Return result
    End Function
     Public Sub restoreVersionOfDocument_async(ByVal fileId As String, ByVal token As String, ByVal deviceId As String, ByVal locale As String, ByVal companyId As String, Optional ByVal largeRequest As Boolean = False)
-    Dim rmt1 As New System.Threading.Thread(Sub() restoreVersionOfDocument(fileId, token, deviceId, locale, companyId))
+    Dim rmt1 As New System.Threading.Thread(Sub() Model.http.runAsyncCall(Sub() restoreVersionOfDocument(fileId, token, deviceId, locale, companyId, largeRequest), Sub() RaiseEvent restoreVersionOfDocumentDidFinish(Nothing)))
     rmt1.Start()
     End Sub
    Public Event removePublicLinksDidFinish(ByVal value As basicResponse)
@@ -142,7 +142,7 @@ Public Class fileActions
    ''' </summary>
    Public Function removePublicLinks(ByVal token As String, ByVal deviceID As String, ByVal linkIdsSeparatedByComma As String, ByVal locale As String, Optional ByVal largeRequest As Boolean = False) As basicResponse
        ' The endpoint path is "removeLinks", which differs from the method name.
-       Dim temp As String = http.callRESTfunction(http.baseURL & "fileActions/removeLinks/?token=" & token & "&deviceID=" & deviceID & "&linkIdsSeparatedByComma=" & linkIdsSeparatedByComma & "&locale=" & locale & "", "POST", "", Nothing, True, 0, largeRequest)
+       Dim temp As String = http.callRESTfunction(http.baseURL & "fileActions/removeLinks/?token=" & Uri.EscapeDataString(If(token, "")) & "&deviceID=" & Uri.EscapeDataString(If(deviceID, "")) & "&linkIdsSeparatedByComma=" & Uri.EscapeDataString(If(linkIdsSeparatedByComma, "")) & "&locale=" & Uri.EscapeDataString(If(locale, "")) & "", "POST", "", Nothing, True, 0, largeRequest)
        If temp = "" Then
            RaiseEvent removePublicLinksDidFinish(Nothing)
            Return New basicResponse
@@ -154,18 +154,18 @@ Public Class fileActions
        Return result
    End Function
     Public Sub removePublicLinks_async(ByVal token As String, ByVal deviceID As String, ByVal linkIdsSeparatedByComma As String, ByVal locale As String, Optional ByVal largeRequest As Boolean = False)
-    Dim rmt1 As New System.Threading.Thread(Sub() removePublicLinks(token, deviceID, linkIdsSeparatedByComma, locale))
+    Dim rmt1 As New System.Threading.Thread(Sub() Model.http.runAsyncCall(Sub() removePublicLinks(token, deviceID, linkIdsSeparatedByComma, locale, largeRequest), Sub() RaiseEvent removePublicLinksDidFinish(Nothing)))
     rmt1.Start()
     End Sub
    Public Event addPublicLinkDidFinish(ByVal value As publicLinkResponse)
    ''' <summary>
-   ''' password, expiryDateInUTC and message go into the query string as given. No date format check
-   ''' or escaping happens here, so a message with spaces or "&amp;" must be encoded by the caller.
+   ''' password, expiryDateInUTC and message go into the query string percent-encoded. No date
+   ''' format check happens here.
    ''' </summary>
    Public Function addPublicLink(ByVal token As String, ByVal deviceID As String, ByVal fileIdsSeparatedByComma As String, ByVal password As String, ByVal expiryDateInUTC As String, ByVal message As String, ByVal fromUserId As String, ByVal fromCompanyId As String, ByVal locale As String, Optional ByVal largeRequest As Boolean = False) As publicLinkResponse
        ' The same "publicLink" path is used with POST here, and with GET plus a link id in
        ' getPublicLink.
-       Dim temp As String = http.callRESTfunction(http.baseURL & "fileActions/publicLink/?token=" & token & "&deviceID=" & deviceID & "&fileIdsSeparatedByComma=" & fileIdsSeparatedByComma & "&password=" & password & "&expiryDateInUTC=" & expiryDateInUTC & "&message=" & message & "&fromUserId=" & fromUserId & "&fromCompanyId=" & fromCompanyId & "&locale=" & locale & "", "POST", "", Nothing, True, 0, largeRequest)
+       Dim temp As String = http.callRESTfunction(http.baseURL & "fileActions/publicLink/?token=" & Uri.EscapeDataString(If(token, "")) & "&deviceID=" & Uri.EscapeDataString(If(deviceID, "")) & "&fileIdsSeparatedByComma=" & Uri.EscapeDataString(If(fileIdsSeparatedByComma, "")) & "&password=" & Uri.EscapeDataString(If(password, "")) & "&expiryDateInUTC=" & Uri.EscapeDataString(If(expiryDateInUTC, "")) & "&message=" & Uri.EscapeDataString(If(message, "")) & "&fromUserId=" & Uri.EscapeDataString(If(fromUserId, "")) & "&fromCompanyId=" & Uri.EscapeDataString(If(fromCompanyId, "")) & "&locale=" & Uri.EscapeDataString(If(locale, "")) & "", "POST", "", Nothing, True, 0, largeRequest)
        If temp = "" Then
            RaiseEvent addPublicLinkDidFinish(Nothing)
            Return New publicLinkResponse
@@ -177,7 +177,7 @@ Public Class fileActions
        Return result
    End Function
     Public Sub addPublicLink_async(ByVal token As String, ByVal deviceID As String, ByVal fileIdsSeparatedByComma As String, ByVal password As String, ByVal expiryDateInUTC As String, ByVal message As String, ByVal fromUserId As String, ByVal fromCompanyId As String, ByVal locale As String, Optional ByVal largeRequest As Boolean = False)
-    Dim rmt1 As New System.Threading.Thread(Sub() addPublicLink(token, deviceID, fileIdsSeparatedByComma, password, expiryDateInUTC, message, fromUserId, fromCompanyId, locale))
+    Dim rmt1 As New System.Threading.Thread(Sub() Model.http.runAsyncCall(Sub() addPublicLink(token, deviceID, fileIdsSeparatedByComma, password, expiryDateInUTC, message, fromUserId, fromCompanyId, locale, largeRequest), Sub() RaiseEvent addPublicLinkDidFinish(Nothing)))
     rmt1.Start()
     End Sub
    Public Event getPublicLinkDidFinish(ByVal value As publicLinkForEndUserResponse)
@@ -186,9 +186,9 @@ Public Class fileActions
    ''' recipientMail are sent.
    ''' </summary>
    Public Function getPublicLink(ByVal linkId As String, ByVal password As String, ByVal jsoninfo As String, ByVal recipientMail As String, Optional ByVal largeRequest As Boolean = False) As publicLinkForEndUserResponse
-       ' jsoninfo is JSON text placed in the query. Characters such as "{", "\"" and "&" must
-       ' already be encoded, or the query will split at the wrong place.
-       Dim temp As String = http.callRESTfunction(http.baseURL & "fileActions/publicLink/" & linkId & "/?password=" & password & "&jsoninfo=" & jsoninfo & "&recipientMail=" & recipientMail & "", "GET", "", Nothing, True, 0, largeRequest)
+       ' jsoninfo is JSON text placed in the query, percent-encoded so that "{", "\"" and "&"
+       ' do not split it.
+       Dim temp As String = http.callRESTfunction(http.baseURL & "fileActions/publicLink/" & linkId & "/?password=" & Uri.EscapeDataString(If(password, "")) & "&jsoninfo=" & Uri.EscapeDataString(If(jsoninfo, "")) & "&recipientMail=" & Uri.EscapeDataString(If(recipientMail, "")) & "", "GET", "", Nothing, True, 0, largeRequest)
        If temp = "" Then
            RaiseEvent getPublicLinkDidFinish(Nothing)
            Return New publicLinkForEndUserResponse
@@ -200,7 +200,7 @@ Public Class fileActions
        Return result
    End Function
     Public Sub getPublicLink_async(ByVal linkId As String, ByVal password As String, ByVal jsoninfo As String, ByVal recipientMail As String, Optional ByVal largeRequest As Boolean = False)
-    Dim rmt1 As New System.Threading.Thread(Sub() getPublicLink(linkId, password, jsoninfo, recipientMail))
+    Dim rmt1 As New System.Threading.Thread(Sub() Model.http.runAsyncCall(Sub() getPublicLink(linkId, password, jsoninfo, recipientMail, largeRequest), Sub() RaiseEvent getPublicLinkDidFinish(Nothing)))
     rmt1.Start()
     End Sub
    Public Event addAttemptToPublicLinkDidFinish(ByVal value As basicResponse)
@@ -209,7 +209,7 @@ Public Class fileActions
    ''' </summary>
    Public Function addAttemptToPublicLink(ByVal linkId As String, ByVal attempts As String, Optional ByVal largeRequest As Boolean = False) As basicResponse
        ' linkId follows "publicLink/update/" as a path segment.
-       Dim temp As String = http.callRESTfunction(http.baseURL & "fileActions/publicLink/update/" & linkId & "/?attempts=" & attempts & "", "POST", "", Nothing, True, 0, largeRequest)
+       Dim temp As String = http.callRESTfunction(http.baseURL & "fileActions/publicLink/update/" & linkId & "/?attempts=" & Uri.EscapeDataString(If(attempts, "")) & "", "POST", "", Nothing, True, 0, largeRequest)
        If temp = "" Then
            RaiseEvent addAttemptToPublicLinkDidFinish(Nothing)
            Return New basicResponse
@@ -221,13 +221,13 @@ Public Class fileActions
        Return result
    End Function
     Public Sub addAttemptToPublicLink_async(ByVal linkId As String, ByVal attempts As String, Optional ByVal largeRequest As Boolean = False)
-    Dim rmt1 As New System.Threading.Thread(Sub() addAttemptToPublicLink(linkId, attempts))
+    Dim rmt1 As New System.Threading.Thread(Sub() Model.http.runAsyncCall(Sub() addAttemptToPublicLink(linkId, attempts, largeRequest), Sub() RaiseEvent addAttemptToPublicLinkDidFinish(Nothing)))
     rmt1.Start()
     End Sub
    Public Event sendPublicLinkByMailDidFinish(ByVal value As basicResponse)
    Public Function sendPublicLinkByMail(ByVal linkId As String, ByVal token As String, ByVal deviceID As String, ByVal toMailsSeparatedByComma As String, ByVal CcoMailsSeparatedByComma As String, ByVal locale As String, Optional ByVal largeRequest As Boolean = False) As basicResponse
        ' linkId is a path segment after "publicLink/send/".
-       Dim temp As String = http.callRESTfunction(http.baseURL & "fileActions/publicLink/send/" & linkId & "/?token=" & token & "&deviceID=" & deviceID & "&toMailsSeparatedByComma=" & toMailsSeparatedByComma & "&CcoMailsSeparatedByComma=" & CcoMailsSeparatedByComma & "&locale=" & locale & "", "POST", "", Nothing, True, 0, largeRequest)
+       Dim temp As String = http.callRESTfunction(http.baseURL & "fileActions/publicLink/send/" & linkId & "/?token=" & Uri.EscapeDataString(If(token, "")) & "&deviceID=" & Uri.EscapeDataString(If(deviceID, "")) & "&toMailsSeparatedByComma=" & Uri.EscapeDataString(If(toMailsSeparatedByComma, "")) & "&CcoMailsSeparatedByComma=" & Uri.EscapeDataString(If(CcoMailsSeparatedByComma, "")) & "&locale=" & Uri.EscapeDataString(If(locale, "")) & "", "POST", "", Nothing, True, 0, largeRequest)
        If temp = "" Then
            RaiseEvent sendPublicLinkByMailDidFinish(Nothing)
            Return New basicResponse
@@ -239,7 +239,7 @@ Public Class fileActions
        Return result
    End Function
     Public Sub sendPublicLinkByMail_async(ByVal linkId As String, ByVal token As String, ByVal deviceID As String, ByVal toMailsSeparatedByComma As String, ByVal CcoMailsSeparatedByComma As String, ByVal locale As String, Optional ByVal largeRequest As Boolean = False)
-    Dim rmt1 As New System.Threading.Thread(Sub() sendPublicLinkByMail(linkId, token, deviceID, toMailsSeparatedByComma, CcoMailsSeparatedByComma, locale))
+    Dim rmt1 As New System.Threading.Thread(Sub() Model.http.runAsyncCall(Sub() sendPublicLinkByMail(linkId, token, deviceID, toMailsSeparatedByComma, CcoMailsSeparatedByComma, locale, largeRequest), Sub() RaiseEvent sendPublicLinkByMailDidFinish(Nothing)))
     rmt1.Start()
     End Sub
    Public Event addMailSentEntryDidFinish(ByVal value As basicResponse)
@@ -248,7 +248,7 @@ Public Class fileActions
    ''' a different endpoint. The two calls are not interchangeable.
    ''' </summary>
    Public Function addMailSentEntry(ByVal linkId As String, ByVal token As String, ByVal deviceID As String, ByVal toMailsSeparatedByComma As String, ByVal CcoMailsSeparatedByComma As String, ByVal locale As String, Optional ByVal largeRequest As Boolean = False) As basicResponse
-       Dim temp As String = http.callRESTfunction(http.baseURL & "fileActions/addMailSentEntry/send/" & linkId & "/?token=" & token & "&deviceID=" & deviceID & "&toMailsSeparatedByComma=" & toMailsSeparatedByComma & "&CcoMailsSeparatedByComma=" & CcoMailsSeparatedByComma & "&locale=" & locale & "", "POST", "", Nothing, True, 0, largeRequest)
+       Dim temp As String = http.callRESTfunction(http.baseURL & "fileActions/addMailSentEntry/send/" & linkId & "/?token=" & Uri.EscapeDataString(If(token, "")) & "&deviceID=" & Uri.EscapeDataString(If(deviceID, "")) & "&toMailsSeparatedByComma=" & Uri.EscapeDataString(If(toMailsSeparatedByComma, "")) & "&CcoMailsSeparatedByComma=" & Uri.EscapeDataString(If(CcoMailsSeparatedByComma, "")) & "&locale=" & Uri.EscapeDataString(If(locale, "")) & "", "POST", "", Nothing, True, 0, largeRequest)
        If temp = "" Then
            RaiseEvent addMailSentEntryDidFinish(Nothing)
            Return New basicResponse
@@ -260,17 +260,17 @@ Public Class fileActions
        Return result
    End Function
     Public Sub addMailSentEntry_async(ByVal linkId As String, ByVal token As String, ByVal deviceID As String, ByVal toMailsSeparatedByComma As String, ByVal CcoMailsSeparatedByComma As String, ByVal locale As String, Optional ByVal largeRequest As Boolean = False)
-    Dim rmt1 As New System.Threading.Thread(Sub() addMailSentEntry(linkId, token, deviceID, toMailsSeparatedByComma, CcoMailsSeparatedByComma, locale))
+    Dim rmt1 As New System.Threading.Thread(Sub() Model.http.runAsyncCall(Sub() addMailSentEntry(linkId, token, deviceID, toMailsSeparatedByComma, CcoMailsSeparatedByComma, locale, largeRequest), Sub() RaiseEvent addMailSentEntryDidFinish(Nothing)))
     rmt1.Start()
     End Sub
    Public Event renameSingleFileDidFinish(ByVal value As basicResponse)
    ''' <summary>
-   ''' newFileName is added to the query as is. A name containing "&amp;", "#" or "+" must be
-   ''' encoded by the caller, or the service will receive a different name.
+   ''' newFileName is added to the query percent-encoded, so a name containing "&amp;", "#" or "+"
+   ''' reaches the service unchanged.
    ''' </summary>
    Public Function renameSingleFile(ByVal fileId As String, ByVal token As String, ByVal deviceID As String, ByVal locale As String, ByVal newFileName As String, ByVal companyId As String, Optional ByVal largeRequest As Boolean = False) As basicResponse
        ' fileId is a path segment after "rename/".
-       Dim temp As String = http.callRESTfunction(http.baseURL & "fileActions/rename/" & fileId & "/?token=" & token & "&deviceID=" & deviceID & "&locale=" & locale & "&newFileName=" & newFileName & "&companyId=" & companyId & "", "POST", "", Nothing, True, 0, largeRequest)
+       Dim temp As String = http.callRESTfunction(http.baseURL & "fileActions/rename/" & fileId & "/?token=" & Uri.EscapeDataString(If(token, "")) & "&deviceID=" & Uri.EscapeDataString(If(deviceID, "")) & "&locale=" & Uri.EscapeDataString(If(locale, "")) & "&newFileName=" & Uri.EscapeDataString(If(newFileName, "")) & "&companyId=" & Uri.EscapeDataString(If(companyId, "")) & "", "POST", "", Nothing, True, 0, largeRequest)
        If temp = "" Then
            RaiseEvent renameSingleFileDidFinish(Nothing)
            Return New basicResponse
@@ -282,7 +282,7 @@ Public Class fileActions
        Return result
    End Function
     Public Sub renameSingleFile_async(ByVal fileId As String, ByVal token As String, ByVal deviceID As String, ByVal locale As String, ByVal newFileName As String, ByVal companyId As String, Optional ByVal largeRequest As Boolean = False)
-    Dim rmt1 As New System.Threading.Thread(Sub() renameSingleFile(fileId, token, deviceID, locale, newFileName, companyId))
+    Dim rmt1 As New System.Threading.Thread(Sub() Model.http.runAsyncCall(Sub() renameSingleFile(fileId, token, deviceID, locale, newFileName, companyId, largeRequest), Sub() RaiseEvent renameSingleFileDidFinish(Nothing)))
     rmt1.Start()
     End Sub
    Public Event renameMultipleFileDidFinish(ByVal value As metadataListResponse)
@@ -293,7 +293,7 @@ Public Class fileActions
    Public Function renameMultipleFile(ByVal token As String, ByVal deviceID As String, ByVal locale As String, ByVal fileIdsSeparatedByComma As String, ByVal renameRulesJSON As String, ByVal companyId As String, Optional ByVal largeRequest As Boolean = False) As metadataListResponse
        ' renameRulesJSON is JSON text placed in the query string, so it is subject to the same
        ' encoding rule as other query values.
-       Dim temp As String = http.callRESTfunction(http.baseURL & "fileActions/renameMultiple/?token=" & token & "&deviceID=" & deviceID & "&locale=" & locale & "&fileIdsSeparatedByComma=" & fileIdsSeparatedByComma & "&renameRulesJSON=" & renameRulesJSON & "&companyId=" & companyId & "", "POST", "", Nothing, True, 0, largeRequest)
+       Dim temp As String = http.callRESTfunction(http.baseURL & "fileActions/renameMultiple/?token=" & Uri.EscapeDataString(If(token, "")) & "&deviceID=" & Uri.EscapeDataString(If(deviceID, "")) & "&locale=" & Uri.EscapeDataString(If(locale, "")) & "&fileIdsSeparatedByComma=" & Uri.EscapeDataString(If(fileIdsSeparatedByComma, "")) & "&renameRulesJSON=" & Uri.EscapeDataString(If(renameRulesJSON, "")) & "&companyId=" & Uri.EscapeDataString(If(companyId, "")) & "", "POST", "", Nothing, True, 0, largeRequest)
        If temp = "" Then
            RaiseEvent renameMultipleFileDidFinish(Nothing)
            Return New metadataListResponse
@@ -305,7 +305,7 @@ Public Class fileActions
        Return result
    End Function
     Public Sub renameMultipleFile_async(ByVal token As String, ByVal deviceID As String, ByVal locale As String, ByVal fileIdsSeparatedByComma As String, ByVal renameRulesJSON As String, ByVal companyId As String, Optional ByVal largeRequest As Boolean = False)
-    Dim rmt1 As New System.Threading.Thread(Sub() renameMultipleFile(token, deviceID, locale, fileIdsSeparatedByComma, renameRulesJSON, companyId))
+    Dim rmt1 As New System.Threading.Thread(Sub() Model.http.runAsyncCall(Sub() renameMultipleFile(token, deviceID, locale, fileIdsSeparatedByComma, renameRulesJSON, companyId, largeRequest), Sub() RaiseEvent renameMultipleFileDidFinish(Nothing)))
     rmt1.Start()
     End Sub
    Public Event encryptFilesDidFinish(ByVal value As metadataListResponse)
@@ -314,7 +314,7 @@ Public Class fileActions
    ''' "false". Nothing here converts or validates them.
    ''' </summary>
    Public Function encryptFiles(ByVal token As String, ByVal deviceID As String, ByVal locale As String, ByVal fileIdsSeparatedByComma As String, ByVal password As String, ByVal deleteOriginal As String, ByVal encryptAsHtml As String, ByVal companyId As String, Optional ByVal largeRequest As Boolean = False) As metadataListResponse
-       Dim temp As String = http.callRESTfunction(http.baseURL & "fileActions/encryptFiles/?token=" & token & "&deviceID=" & deviceID & "&locale=" & locale & "&fileIdsSeparatedByComma=" & fileIdsSeparatedByComma & "&password=" & password & "&deleteOriginal=" & deleteOriginal & "&encryptAsHtml=" & encryptAsHtml & "&companyId=" & companyId & "", "POST", "", Nothing, True, 0, largeRequest)
+       Dim temp As String = http.callRESTfunction(http.baseURL & "fileActions/encryptFiles/?token=" & Uri.EscapeDataString(If(token, "")) & "&deviceID=" & Uri.EscapeDataString(If(deviceID, "")) & "&locale=" & Uri.EscapeDataString(If(locale, "")) & "&fileIdsSeparatedByComma=" & Uri.EscapeDataString(If(fileIdsSeparatedByComma, "")) & "&password=" & Uri.EscapeDataString(If(password, "")) & "&deleteOriginal=" & Uri.EscapeDataString(If(deleteOriginal, "")) & "&encryptAsHtml=" & Uri.EscapeDataString(If(encryptAsHtml, "")) & "&companyId=" & Uri.EscapeDataString(If(companyId, "")) & "", "POST", "", Nothing, True, 0, largeRequest)
        If temp = "" Then
            RaiseEvent encryptFilesDidFinish(Nothing)
            Return New metadataListResponse
@@ -326,7 +326,7 @@ Public Class fileActions
        Return result
    End Function
     Public Sub encryptFiles_async(ByVal token As String, ByVal deviceID As String, ByVal locale As String, ByVal fileIdsSeparatedByComma As String, ByVal password As String, ByVal deleteOriginal As String, ByVal encryptAsHtml As String, ByVal companyId As String, Optional ByVal largeRequest As Boolean = False)
-    Dim rmt1 As New System.Threading.Thread(Sub() encryptFiles(token, deviceID, locale, fileIdsSeparatedByComma, password, deleteOriginal, encryptAsHtml, companyId))
+    Dim rmt1 As New System.Threading.Thread(Sub() Model.http.runAsyncCall(Sub() encryptFiles(token, deviceID, locale, fileIdsSeparatedByComma, password, deleteOriginal, encryptAsHtml, companyId, largeRequest), Sub() RaiseEvent encryptFilesDidFinish(Nothing)))
     rmt1.Start()
     End Sub
    Public Event decryptFilesDidFinish(ByVal value As metadataListResponse)
@@ -335,7 +335,7 @@ Public Class fileActions
    ''' encryptAsHtml or deleteOriginal.
    ''' </summary>
    Public Function decryptFiles(ByVal token As String, ByVal deviceID As String, ByVal locale As String, ByVal fileIdsSeparatedByComma As String, ByVal password As String, ByVal companyId As String, Optional ByVal largeRequest As Boolean = False) As metadataListResponse
-       Dim temp As String = http.callRESTfunction(http.baseURL & "fileActions/decryptFiles/?token=" & token & "&deviceID=" & deviceID & "&locale=" & locale & "&fileIdsSeparatedByComma=" & fileIdsSeparatedByComma & "&password=" & password & "&companyId=" & companyId & "", "POST", "", Nothing, True, 0, largeRequest)
+       Dim temp As String = http.callRESTfunction(http.baseURL & "fileActions/decryptFiles/?token=" & Uri.EscapeDataString(If(token, "")) & "&deviceID=" & Uri.EscapeDataString(If(deviceID, "")) & "&locale=" & Uri.EscapeDataString(If(locale, "")) & "&fileIdsSeparatedByComma=" & Uri.EscapeDataString(If(fileIdsSeparatedByComma, "")) & "&password=" & Uri.EscapeDataString(If(password, "")) & "&companyId=" & Uri.EscapeDataString(If(companyId, "")) & "", "POST", "", Nothing, True, 0, largeRequest)
        If temp = "" Then
            RaiseEvent decryptFilesDidFinish(Nothing)
            Return New metadataListResponse
@@ -347,7 +347,7 @@ Public Class fileActions
        Return result
    End Function
     Public Sub decryptFiles_async(ByVal token As String, ByVal deviceID As String, ByVal locale As String, ByVal fileIdsSeparatedByComma As String, ByVal password As String, ByVal companyId As String, Optional ByVal largeRequest As Boolean = False)
-    Dim rmt1 As New System.Threading.Thread(Sub() decryptFiles(token, deviceID, locale, fileIdsSeparatedByComma, password, companyId))
+    Dim rmt1 As New System.Threading.Thread(Sub() Model.http.runAsyncCall(Sub() decryptFiles(token, deviceID, locale, fileIdsSeparatedByComma, password, companyId, largeRequest), Sub() RaiseEvent decryptFilesDidFinish(Nothing)))
     rmt1.Start()
     End Sub
    Public Event tagFilesDidFinish(ByVal value As metadataListResponse)
@@ -356,7 +356,7 @@ Public Class fileActions
    ''' a tag that itself contains a comma cannot be expressed.
    ''' </summary>
    Public Function tagFiles(ByVal token As String, ByVal deviceID As String, ByVal locale As String, ByVal fileIdsSeparatedByComma As String, ByVal tagsSeparatedByComma As String, ByVal companyId As String, Optional ByVal largeRequest As Boolean = False) As metadataListResponse
-       Dim temp As String = http.callRESTfunction(http.baseURL & "fileActions/tagFiles/?token=" & token & "&deviceID=" & deviceID & "&locale=" & locale & "&fileIdsSeparatedByComma=" & fileIdsSeparatedByComma & "&tagsSeparatedByComma=" & tagsSeparatedByComma & "&companyId=" & companyId & "", "POST", "", Nothing, True, 0, largeRequest)
+       Dim temp As String = http.callRESTfunction(http.baseURL & "fileActions/tagFiles/?token=" & Uri.EscapeDataString(If(token, "")) & "&deviceID=" & Uri.EscapeDataString(If(deviceID, "")) & "&locale=" & Uri.EscapeDataString(If(locale, "")) & "&fileIdsSeparatedByComma=" & Uri.EscapeDataString(If(fileIdsSeparatedByComma, "")) & "&tagsSeparatedByComma=" & Uri.EscapeDataString(If(tagsSeparatedByComma, "")) & "&companyId=" & Uri.EscapeDataString(If(companyId, "")) & "", "POST", "", Nothing, True, 0, largeRequest)
        If temp = "" Then
            RaiseEvent tagFilesDidFinish(Nothing)
            Return New metadataListResponse
@@ -368,7 +368,7 @@ Public Class fileActions
        Return result
    End Function
     Public Sub tagFiles_async(ByVal token As String, ByVal deviceID As String, ByVal locale As String, ByVal fileIdsSeparatedByComma As String, ByVal tagsSeparatedByComma As String, ByVal companyId As String, Optional ByVal largeRequest As Boolean = False)
-    Dim rmt1 As New System.Threading.Thread(Sub() tagFiles(token, deviceID, locale, fileIdsSeparatedByComma, tagsSeparatedByComma, companyId))
+    Dim rmt1 As New System.Threading.Thread(Sub() Model.http.runAsyncCall(Sub() tagFiles(token, deviceID, locale, fileIdsSeparatedByComma, tagsSeparatedByComma, companyId, largeRequest), Sub() RaiseEvent tagFilesDidFinish(Nothing)))
     rmt1.Start()
     End Sub
    Public Event untagMultipleFilesDidFinish(ByVal value As basicResponse)
@@ -377,7 +377,7 @@ Public Class fileActions
    ''' types differ.
    ''' </summary>
    Public Function untagMultipleFiles(ByVal token As String, ByVal deviceID As String, ByVal locale As String, ByVal fileIdsSeparatedByComma As String, ByVal tagsSeparatedByComma As String, ByVal companyId As String, Optional ByVal largeRequest As Boolean = False) As basicResponse
-       Dim temp As String = http.callRESTfunction(http.baseURL & "fileActions/untagMultipleFiles/?token=" & token & "&deviceID=" & deviceID & "&locale=" & locale & "&fileIdsSeparatedByComma=" & fileIdsSeparatedByComma & "&tagsSeparatedByComma=" & tagsSeparatedByComma & "&companyId=" & companyId & "", "POST", "", Nothing, True, 0, largeRequest)
+       Dim temp As String = http.callRESTfunction(http.baseURL & "fileActions/untagMultipleFiles/?token=" & Uri.EscapeDataString(If(token, "")) & "&deviceID=" & Uri.EscapeDataString(If(deviceID, "")) & "&locale=" & Uri.EscapeDataString(If(locale, "")) & "&fileIdsSeparatedByComma=" & Uri.EscapeDataString(If(fileIdsSeparatedByComma, "")) & "&tagsSeparatedByComma=" & Uri.EscapeDataString(If(tagsSeparatedByComma, "")) & "&companyId=" & Uri.EscapeDataString(If(companyId, "")) & "", "POST", "", Nothing, True, 0, largeRequest)
        If temp = "" Then
            RaiseEvent untagMultipleFilesDidFinish(Nothing)
            Return New basicResponse
@@ -389,7 +389,7 @@ Public Class fileActions
        Return result
    End Function
     Public Sub untagMultipleFiles_async(ByVal token As String, ByVal deviceID As String, ByVal locale As String, ByVal fileIdsSeparatedByComma As String, ByVal tagsSeparatedByComma As String, ByVal companyId As String, Optional ByVal largeRequest As Boolean = False)
-    Dim rmt1 As New System.Threading.Thread(Sub() untagMultipleFiles(token, deviceID, locale, fileIdsSeparatedByComma, tagsSeparatedByComma, companyId))
+    Dim rmt1 As New System.Threading.Thread(Sub() Model.http.runAsyncCall(Sub() untagMultipleFiles(token, deviceID, locale, fileIdsSeparatedByComma, tagsSeparatedByComma, companyId, largeRequest), Sub() RaiseEvent untagMultipleFilesDidFinish(Nothing)))
     rmt1.Start()
     End Sub
    Public Event removeAllTagsFromMultipleFilesDidFinish(ByVal value As basicResponse)
@@ -397,7 +397,7 @@ Public Class fileActions
    ''' No tag list is sent. Only the file ids, company and session values are passed.
    ''' </summary>
    Public Function removeAllTagsFromMultipleFiles(ByVal token As String, ByVal deviceID As String, ByVal locale As String, ByVal fileIdsSeparatedByComma As String, ByVal companyId As String, Optional ByVal largeRequest As Boolean = False) As basicResponse
-       Dim temp As String = http.callRESTfunction(http.baseURL & "fileActions/removeAllTagsFromMultipleFiles/?token=" & token & "&deviceID=" & deviceID & "&locale=" & locale & "&fileIdsSeparatedByComma=" & fileIdsSeparatedByComma & "&companyId=" & companyId & "", "POST", "", Nothing, True, 0, largeRequest)
+       Dim temp As String = http.callRESTfunction(http.baseURL & "fileActions/removeAllTagsFromMultipleFiles/?token=" & Uri.EscapeDataString(If(token, "")) & "&deviceID=" & Uri.EscapeDataString(If(deviceID, "")) & "&locale=" & Uri.EscapeDataString(If(locale, "")) & "&fileIdsSeparatedByComma=" & Uri.EscapeDataString(If(fileIdsSeparatedByComma, "")) & "&companyId=" & Uri.EscapeDataString(If(companyId, "")) & "", "POST", "", Nothing, True, 0, largeRequest)
        If temp = "" Then
            RaiseEvent removeAllTagsFromMultipleFilesDidFinish(Nothing)
            Return New basicResponse
@@ -409,7 +409,7 @@ Public Class fileActions
        Return result
    End Function
     Public Sub removeAllTagsFromMultipleFiles_async(ByVal token As String, ByVal deviceID As String, ByVal locale As String, ByVal fileIdsSeparatedByComma As String, ByVal companyId As String, Optional ByVal largeRequest As Boolean = False)
-    Dim rmt1 As New System.Threading.Thread(Sub() removeAllTagsFromMultipleFiles(token, deviceID, locale, fileIdsSeparatedByComma, companyId))
+    Dim rmt1 As New System.Threading.Thread(Sub() Model.http.runAsyncCall(Sub() removeAllTagsFromMultipleFiles(token, deviceID, locale, fileIdsSeparatedByComma, companyId, largeRequest), Sub() RaiseEvent removeAllTagsFromMultipleFilesDidFinish(Nothing)))
     rmt1.Start()
     End Sub
    Public Event changeFileOwnerDidFinish(ByVal value As basicResponse)
@@ -417,7 +417,7 @@ Public Class fileActions
    ''' newOwnerId is applied to every id in fileIdsSeparatedByComma in one request.
    ''' </summary>
    Public Function changeFileOwner(ByVal token As String, ByVal deviceID As String, ByVal locale As String, ByVal fileIdsSeparatedByComma As String, ByVal newOwnerId As String, ByVal companyId As String, Optional ByVal largeRequest As Boolean = False) As basicResponse
-       Dim temp As String = http.callRESTfunction(http.baseURL & "fileActions/changeFileOwner/?token=" & token & "&deviceID=" & deviceID & "&locale=" & locale & "&fileIdsSeparatedByComma=" & fileIdsSeparatedByComma & "&newOwnerId=" & newOwnerId & "&companyId=" & companyId & "", "POST", "", Nothing, True, 0, largeRequest)
+       Dim temp As String = http.callRESTfunction(http.baseURL & "fileActions/changeFileOwner/?token=" & Uri.EscapeDataString(If(token, "")) & "&deviceID=" & Uri.EscapeDataString(If(deviceID, "")) & "&locale=" & Uri.EscapeDataString(If(locale, "")) & "&fileIdsSeparatedByComma=" & Uri.EscapeDataString(If(fileIdsSeparatedByComma, "")) & "&newOwnerId=" & Uri.EscapeDataString(If(newOwnerId, "")) & "&companyId=" & Uri.EscapeDataString(If(companyId, "")) & "", "POST", "", Nothing, True, 0, largeRequest)
        If temp = "" Then
            RaiseEvent changeFileOwnerDidFinish(Nothing)
            Return New basicResponse
@@ -429,7 +429,7 @@ Public Class fileActions
        Return result
    End Function
     Public Sub changeFileOwner_async(ByVal token As String, ByVal deviceID As String, ByVal locale As String, ByVal fileIdsSeparatedByComma As String, ByVal newOwnerId As String, ByVal companyId As String, Optional ByVal largeRequest As Boolean = False)
-    Dim rmt1 As New System.Threading.Thread(Sub() changeFileOwner(token, deviceID, locale, fileIdsSeparatedByComma, newOwnerId, companyId))
+    Dim rmt1 As New System.Threading.Thread(Sub() Model.http.runAsyncCall(Sub() changeFileOwner(token, deviceID, locale, fileIdsSeparatedByComma, newOwnerId, companyId, largeRequest), Sub() RaiseEvent changeFileOwnerDidFinish(Nothing)))
     rmt1.Start()
     End Sub
    Public Event getNotificationsForFileDidFinish(ByVal value As fileNotificationResponse)
@@ -439,7 +439,7 @@ Public Class fileActions
    ''' </summary>
    Public Function getNotificationsForFile(ByVal fileId As String, ByVal userMail As String, ByVal token As String, ByVal deviceId As String, ByVal fromCompanyId As String, ByVal locale As String, Optional ByVal largeRequest As Boolean = False) As fileNotificationResponse
        ' This is called with GET and uses the lower-case "deviceId" key.
-       Dim temp As String = http.callRESTfunction(http.baseURL & "fileActions/fileNotifications/" & fileId & "/" & userMail & "/?token=" & token & "&deviceId=" & deviceId & "&fromCompanyId=" & fromCompanyId & "&locale=" & locale & "", "GET", "", Nothing, True, 0, largeRequest)
+       Dim temp As String = http.callRESTfunction(http.baseURL & "fileActions/fileNotifications/" & fileId & "/" & userMail & "/?token=" & Uri.EscapeDataString(If(token, "")) & "&deviceId=" & Uri.EscapeDataString(If(deviceId, "")) & "&fromCompanyId=" & Uri.EscapeDataString(If(fromCompanyId, "")) & "&locale=" & Uri.EscapeDataString(If(locale, "")) & "", "GET", "", Nothing, True, 0, largeRequest)
        If temp = "" Then
            RaiseEvent getNotificationsForFileDidFinish(Nothing)
            Return New fileNotificationResponse
@@ -451,7 +451,7 @@ Public Class fileActions
        Return result
    End Function
     Public Sub getNotificationsForFile_async(ByVal fileId As String, ByVal userMail As String, ByVal token As String, ByVal deviceId As String, ByVal fromCompanyId As String, ByVal locale As String, Optional ByVal largeRequest As Boolean = False)
-    Dim rmt1 As New System.Threading.Thread(Sub() getNotificationsForFile(fileId, userMail, token, deviceId, fromCompanyId, locale))
+    Dim rmt1 As New System.Threading.Thread(Sub() Model.http.runAsyncCall(Sub() getNotificationsForFile(fileId, userMail, token, deviceId, fromCompanyId, locale, largeRequest), Sub() RaiseEvent getNotificationsForFileDidFinish(Nothing)))
     rmt1.Start()
     End Sub
    Public Event getNotificationsForUserDidFinish(ByVal value As fileNotificationListResponse)
@@ -462,7 +462,7 @@ Public Class fileActions
    Public Function getNotificationsForUser(ByVal userMail As String, ByVal token As String, ByVal deviceId As String, ByVal fromCompanyId As String, ByVal numberOfResults As String, ByVal offset As String, ByVal locale As String, Optional ByVal largeRequest As Boolean = False) As fileNotificationListResponse
        ' userMail is a path segment after "userFileNotifications/". The paging values travel in
        ' the query.
-       Dim temp As String = http.callRESTfunction(http.baseURL & "fileActions/userFileNotifications/" & userMail & "/?token=" & token & "&deviceId=" & deviceId & "&fromCompanyId=" & fromCompanyId & "&numberOfResults=" & numberOfResults & "&offset=" & offset & "&locale=" & locale & "", "GET", "", Nothing, True, 0, largeRequest)
+       Dim temp As String = http.callRESTfunction(http.baseURL & "fileActions/userFileNotifications/" & userMail & "/?token=" & Uri.EscapeDataString(If(token, "")) & "&deviceId=" & Uri.EscapeDataString(If(deviceId, "")) & "&fromCompanyId=" & Uri.EscapeDataString(If(fromCompanyId, "")) & "&numberOfResults=" & Uri.EscapeDataString(If(numberOfResults, "")) & "&offset=" & Uri.EscapeDataString(If(offset, "")) & "&locale=" & Uri.EscapeDataString(If(locale, "")) & "", "GET", "", Nothing, True, 0, largeRequest)
        If temp = "" Then
            RaiseEvent getNotificationsForUserDidFinish(Nothing)
            Return New fileNotificationListResponse
@@ -474,7 +474,7 @@ Public Class fileActions
        Return result
    End Function
     Public Sub getNotificationsForUser_async(ByVal userMail As String, ByVal token As String, ByVal deviceId As String, ByVal fromCompanyId As String, ByVal numberOfResults As String, ByVal offset As String, ByVal locale As String, Optional ByVal largeRequest As Boolean = False)
-    Dim rmt1 As New System.Threading.Thread(Sub() getNotificationsForUser(userMail, token, deviceId, fromCompanyId, numberOfResults, offset, locale))
+    Dim rmt1 As New System.Threading.Thread(Sub() Model.http.runAsyncCall(Sub() getNotificationsForUser(userMail, token, deviceId, fromCompanyId, numberOfResults, offset, locale, largeRequest), Sub() RaiseEvent getNotificationsForUserDidFinish(Nothing)))
     rmt1.Start()
     End Sub
    Public Event getNotificationsForCompanyDidFinish(ByVal value As fileNotificationListResponse)
@@ -483,7 +483,7 @@ Public Class fileActions
    ''' uses the same paging keys.
    ''' </summary>
    Public Function getNotificationsForCompany(ByVal token As String, ByVal deviceId As String, ByVal fromCompanyId As String, ByVal numberOfResults As String, ByVal offset As String, ByVal locale As String, Optional ByVal largeRequest As Boolean = False) As fileNotificationListResponse
-       Dim temp As String = http.callRESTfunction(http.baseURL & "fileActions/companyFileNotifications/?token=" & token & "&deviceId=" & deviceId & "&fromCompanyId=" & fromCompanyId & "&numberOfResults=" & numberOfResults & "&offset=" & offset & "&locale=" & locale & "", "GET", "", Nothing, True, 0, largeRequest)
+       Dim temp As String = http.callRESTfunction(http.baseURL & "fileActions/companyFileNotifications/?token=" & Uri.EscapeDataString(If(token, "")) & "&deviceId=" & Uri.EscapeDataString(If(deviceId, "")) & "&fromCompanyId=" & Uri.EscapeDataString(If(fromCompanyId, "")) & "&numberOfResults=" & Uri.EscapeDataString(If(numberOfResults, "")) & "&offset=" & Uri.EscapeDataString(If(offset, "")) & "&locale=" & Uri.EscapeDataString(If(locale, "")) & "", "GET", "", Nothing, True, 0, largeRequest)
        If temp = "" Then
            RaiseEvent getNotificationsForCompanyDidFinish(Nothing)
            Return New fileNotificationListResponse
@@ -495,7 +495,7 @@ Public Class fileActions
        Return result
    End Function
     Public Sub getNotificationsForCompany_async(ByVal token As String, ByVal deviceId As String, ByVal fromCompanyId As String, ByVal numberOfResults As String, ByVal offset As String, ByVal locale As String, Optional ByVal largeRequest As Boolean = False)
-    Dim rmt1 As New System.Threading.Thread(Sub() getNotificationsForCompany(token, deviceId, fromCompanyId, numberOfResults, offset, locale))
+    Dim rmt1 As New System.Threading.Thread(Sub() Model.http.runAsyncCall(Sub() getNotificationsForCompany(token, deviceId, fromCompanyId, numberOfResults, offset, locale, largeRequest), Sub() RaiseEvent getNotificationsForCompanyDidFinish(Nothing)))
     rmt1.Start()
     End Sub
    Public Event setNotificationForFileDidFinish(ByVal value As basicResponse)
@@ -503,7 +503,7 @@ Public Class fileActions
    ''' Here the id list comes first and is placed in the path, not the query.
    ''' </summary>
    Public Function setNotificationForFile(ByVal fileIdsSeparatedByComma As String, ByVal userMail As String, ByVal token As String, ByVal deviceId As String, ByVal fromCompanyId As String, ByVal locale As String, ByVal notificationDateInUTC As String, ByVal message As String, Optional ByVal largeRequest As Boolean = False) As basicResponse
-       Dim temp As String = http.callRESTfunction(http.baseURL & "fileActions/setNotificationForFile/" & fileIdsSeparatedByComma & "/" & userMail & "/add/?token=" & token & "&deviceId=" & deviceId & "&fromCompanyId=" & fromCompanyId & "&locale=" & locale & "&notificationDateInUTC=" & notificationDateInUTC & "&message=" & message & "", "POST", "", Nothing, True, 0, largeRequest)
+       Dim temp As String = http.callRESTfunction(http.baseURL & "fileActions/setNotificationForFile/" & fileIdsSeparatedByComma & "/" & userMail & "/add/?token=" & Uri.EscapeDataString(If(token, "")) & "&deviceId=" & Uri.EscapeDataString(If(deviceId, "")) & "&fromCompanyId=" & Uri.EscapeDataString(If(fromCompanyId, "")) & "&locale=" & Uri.EscapeDataString(If(locale, "")) & "&notificationDateInUTC=" & Uri.EscapeDataString(If(notificationDateInUTC, "")) & "&message=" & Uri.EscapeDataString(If(message, "")) & "", "POST", "", Nothing, True, 0, largeRequest)
        If temp = "" Then
            RaiseEvent setNotificationForFileDidFinish(Nothing)
            Return New basicResponse
@@ -515,14 +515,14 @@ Public Class fileActions
        Return result
    End Function
     Public Sub setNotificationForFile_async(ByVal fileIdsSeparatedByComma As String, ByVal userMail As String, ByVal token As String, ByVal deviceId As String, ByVal fromCompanyId As String, ByVal locale As String, ByVal notificationDateInUTC As String, ByVal message As String, Optional ByVal largeRequest As Boolean = False)
-    Dim rmt1 As New System.Threading.Thread(Sub() setNotificationForFile(fileIdsSeparatedByComma, userMail, token, deviceId, fromCompanyId, locale, notificationDateInUTC, message))
+    Dim rmt1 As New System.Threading.Thread(Sub() Model.http.runAsyncCall(Sub() setNotificationForFile(fileIdsSeparatedByComma, userMail, token, deviceId, fromCompanyId, locale, notificationDateInUTC, message, largeRequest), Sub() RaiseEvent setNotificationForFileDidFinish(Nothing)))
     rmt1.Start()
     End Sub
    Public Event removeNotificationForFileDidFinish(ByVal value As basicResponse)
    Public Function removeNotificationForFile(ByVal fileIdsSeparatedByComma As String, ByVal userMail As String, ByVal token As String, ByVal deviceId As String, ByVal fromCompanyId As String, ByVal locale As String, Optional ByVal largeRequest As Boolean = False) As basicResponse
        ' This mirrors setNotificationForFile with "remove" as the last path segment. It sends no
        ' date or message.
-       Dim temp As String = http.callRESTfunction(http.baseURL & "fileActions/removeNotificationForFile/" & fileIdsSeparatedByComma & "/" & userMail & "/remove/?token=" & token & "&deviceId=" & deviceId & "&fromCompanyId=" & fromCompanyId & "&locale=" & locale & "", "POST", "", Nothing, True, 0, largeRequest)
+       Dim temp As String = http.callRESTfunction(http.baseURL & "fileActions/removeNotificationForFile/" & fileIdsSeparatedByComma & "/" & userMail & "/remove/?token=" & Uri.EscapeDataString(If(token, "")) & "&deviceId=" & Uri.EscapeDataString(If(deviceId, "")) & "&fromCompanyId=" & Uri.EscapeDataString(If(fromCompanyId, "")) & "&locale=" & Uri.EscapeDataString(If(locale, "")) & "", "POST", "", Nothing, True, 0, largeRequest)
        If temp = "" Then
            RaiseEvent removeNotificationForFileDidFinish(Nothing)
            Return New basicResponse
@@ -534,7 +534,7 @@ Public Class fileActions
        Return result
    End Function
     Public Sub removeNotificationForFile_async(ByVal fileIdsSeparatedByComma As String, ByVal userMail As String, ByVal token As String, ByVal deviceId As String, ByVal fromCompanyId As String, ByVal locale As String, Optional ByVal largeRequest As Boolean = False)
-    Dim rmt1 As New System.Threading.Thread(Sub() removeNotificationForFile(fileIdsSeparatedByComma, userMail, token, deviceId, fromCompanyId, locale))
+    Dim rmt1 As New System.Threading.Thread(Sub() Model.http.runAsyncCall(Sub() removeNotificationForFile(fileIdsSeparatedByComma, userMail, token, deviceId, fromCompanyId, locale, largeRequest), Sub() RaiseEvent removeNotificationForFileDidFinish(Nothing)))
     rmt1.Start()
     End Sub
    Public Event getLibraryItemsDidFinish(ByVal value As libraryItemsResponse)
@@ -542,7 +542,7 @@ Public Class fileActions
    ''' This is GET with no paging. All library items come back in one reply.
    ''' </summary>
    Public Function getLibraryItems(ByVal token As String, ByVal deviceId As String, ByVal fromCompanyId As String, ByVal locale As String, Optional ByVal largeRequest As Boolean = False) As libraryItemsResponse
-       Dim temp As String = http.callRESTfunction(http.baseURL & "fileActions/libraryItems/?token=" & token & "&deviceId=" & deviceId & "&fromCompanyId=" & fromCompanyId & "&locale=" & locale & "", "GET", "", Nothing, True, 0, largeRequest)
+       Dim temp As String = http.callRESTfunction(http.baseURL & "fileActions/libraryItems/?token=" & Uri.EscapeDataString(If(token, "")) & "&deviceId=" & Uri.EscapeDataString(If(deviceId, "")) & "&fromCompanyId=" & Uri.EscapeDataString(If(fromCompanyId, "")) & "&locale=" & Uri.EscapeDataString(If(locale, "")) & "", "GET", "", Nothing, True, 0, largeRequest)
        If temp = "" Then
            RaiseEvent getLibraryItemsDidFinish(Nothing)
            Return New libraryItemsResponse
@@ -554,13 +554,13 @@ Public Class fileActions
        Return result
    End Function
     Public Sub getLibraryItems_async(ByVal token As String, ByVal deviceId As String, ByVal fromCompanyId As String, ByVal locale As String, Optional ByVal largeRequest As Boolean = False)
-    Dim rmt1 As New System.Threading.Thread(Sub() getLibraryItems(token, deviceId, fromCompanyId, locale))
+    Dim rmt1 As New System.Threading.Thread(Sub() Model.http.runAsyncCall(Sub() getLibraryItems(token, deviceId, fromCompanyId, locale, largeRequest), Sub() RaiseEvent getLibraryItemsDidFinish(Nothing)))
     rmt1.Start()
     End Sub
    Public Event removeLibraryItemDidFinish(ByVal value As basicResponse)
    Public Function removeLibraryItem(ByVal libraryItemId As String, ByVal token As String, ByVal deviceId As String, ByVal fromCompanyId As String, ByVal locale As String, Optional ByVal largeRequest As Boolean = False) As basicResponse
        ' libraryItemId is a path segment after "libraryItems/remove/".
-       Dim temp As String = http.callRESTfunction(http.baseURL & "fileActions/libraryItems/remove/" & libraryItemId & "/?token=" & token & "&deviceId=" & deviceId & "&fromCompanyId=" & fromCompanyId & "&locale=" & locale & "", "POST", "", Nothing, True, 0, largeRequest)
+       Dim temp As String = http.callRESTfunction(http.baseURL & "fileActions/libraryItems/remove/" & libraryItemId & "/?token=" & Uri.EscapeDataString(If(token, "")) & "&deviceId=" & Uri.EscapeDataString(If(deviceId, "")) & "&fromCompanyId=" & Uri.EscapeDataString(If(fromCompanyId, "")) & "&locale=" & Uri.EscapeDataString(If(locale, "")) & "", "POST", "", Nothing, True, 0, largeRequest)
        If temp = "" Then
            RaiseEvent removeLibraryItemDidFinish(Nothing)
            Return New basicResponse
@@ -572,7 +572,7 @@ Public Class fileActions
        Return result
    End Function
     Public Sub removeLibraryItem_async(ByVal libraryItemId As String, ByVal token As String, ByVal deviceId As String, ByVal fromCompanyId As String, ByVal locale As String, Optional ByVal largeRequest As Boolean = False)
-    Dim rmt1 As New System.Threading.Thread(Sub() removeLibraryItem(libraryItemId, token, deviceId, fromCompanyId, locale))
+    Dim rmt1 As New System.Threading.Thread(Sub() Model.http.runAsyncCall(Sub() removeLibraryItem(libraryItemId, token, deviceId, fromCompanyId, locale, largeRequest), Sub() RaiseEvent removeLibraryItemDidFinish(Nothing)))
     rmt1.Start()
     End Sub
    Public Event addLibraryItemDidFinish(ByVal value As basicResponse)
@@ -583,7 +583,7 @@ Public Class fileActions
    Public Function addLibraryItem(ByVal token As String, ByVal deviceId As String, ByVal fromCompanyId As String, ByVal name As String, ByVal singularName As String, ByVal iconId As String, ByVal locale As String, ByVal hideDefaultList As String, ByVal editingLibraryId As String, ByVal postStream As String, Optional ByVal largeRequest As Boolean = False) As basicResponse
        ' postStream is passed where the other calls pass an empty string, and the query values go
        ' in the URL.
-       Dim temp As String = http.callRESTfunction(http.baseURL & "fileActions/libraryItems/add/?token=" & token & "&deviceId=" & deviceId & "&fromCompanyId=" & fromCompanyId & "&name=" & name & "&singularName=" & singularName & "&iconId=" & iconId & "&locale=" & locale & "&hideDefaultList=" & hideDefaultList & "&editingLibraryId=" & editingLibraryId & "", "POST", postStream, Nothing, True, 0, largeRequest)
+       Dim temp As String = http.callRESTfunction(http.baseURL & "fileActions/libraryItems/add/?token=" & Uri.EscapeDataString(If(token, "")) & "&deviceId=" & Uri.EscapeDataString(If(deviceId, "")) & "&fromCompanyId=" & Uri.EscapeDataString(If(fromCompanyId, "")) & "&name=" & Uri.EscapeDataString(If(name, "")) & "&singularName=" & Uri.EscapeDataString(If(singularName, "")) & "&iconId=" & Uri.EscapeDataString(If(iconId, "")) & "&locale=" & Uri.EscapeDataString(If(locale, "")) & "&hideDefaultList=" & Uri.EscapeDataString(If(hideDefaultList, "")) & "&editingLibraryId=" & Uri.EscapeDataString(If(editingLibraryId, "")) & "", "POST", postStream, Nothing, True, 0, largeRequest)
        If temp = "" Then
            RaiseEvent addLibraryItemDidFinish(Nothing)
            Return New basicResponse
@@ -595,7 +595,7 @@ Public Class fileActions
        Return result
    End Function
     Public Sub addLibraryItem_async(ByVal token As String, ByVal deviceId As String, ByVal fromCompanyId As String, ByVal name As String, ByVal singularName As String, ByVal iconId As String, ByVal locale As String, ByVal hideDefaultList As String, ByVal editingLibraryId As String, ByVal postStream As String, Optional ByVal largeRequest As Boolean = False)
-    Dim rmt1 As New System.Threading.Thread(Sub() addLibraryItem(token, deviceId, fromCompanyId, name, singularName, iconId, locale, hideDefaultList, editingLibraryId, postStream))
+    Dim rmt1 As New System.Threading.Thread(Sub() Model.http.runAsyncCall(Sub() addLibraryItem(token, deviceId, fromCompanyId, name, singularName, iconId, locale, hideDefaultList, editingLibraryId, postStream, largeRequest), Sub() RaiseEvent addLibraryItemDidFinish(Nothing)))
     rmt1.Start()
     End Sub
    Public Event addLibraryItemRowDidFinish(ByVal value As basicResponse)
@@ -605,7 +605,7 @@ Public Class fileActions
    ''' </summary>
    Public Function addLibraryItemRow(ByVal token As String, ByVal deviceId As String, ByVal fromCompanyId As String, ByVal libreryItemId As String, ByVal locale As String, ByVal postStream As String, Optional ByVal largeRequest As Boolean = False) As basicResponse
        ' Like addLibraryItem, this passes postStream in the third argument.
-       Dim temp As String = http.callRESTfunction(http.baseURL & "fileActions/libraryItems/addRow/?token=" & token & "&deviceId=" & deviceId & "&fromCompanyId=" & fromCompanyId & "&libreryItemId=" & libreryItemId & "&locale=" & locale & "", "POST", postStream, Nothing, True, 0, largeRequest)
+       Dim temp As String = http.callRESTfunction(http.baseURL & "fileActions/libraryItems/addRow/?token=" & Uri.EscapeDataString(If(token, "")) & "&deviceId=" & Uri.EscapeDataString(If(deviceId, "")) & "&fromCompanyId=" & Uri.EscapeDataString(If(fromCompanyId, "")) & "&libreryItemId=" & Uri.EscapeDataString(If(libreryItemId, "")) & "&locale=" & Uri.EscapeDataString(If(locale, "")) & "", "POST", postStream, Nothing, True, 0, largeRequest)
        If temp = "" Then
            RaiseEvent addLibraryItemRowDidFinish(Nothing)
            Return New basicResponse
@@ -617,14 +617,14 @@ Public Class fileActions
        Return result
    End Function
     Public Sub addLibraryItemRow_async(ByVal token As String, ByVal deviceId As String, ByVal fromCompanyId As String, ByVal libreryItemId As String, ByVal locale As String, ByVal postStream As String, Optional ByVal largeRequest As Boolean = False)
-    Dim rmt1 As New System.Threading.Thread(Sub() addLibraryItemRow(token, deviceId, fromCompanyId, libreryItemId, locale, postStream))
+    Dim rmt1 As New System.Threading.Thread(Sub() Model.http.runAsyncCall(Sub() addLibraryItemRow(token, deviceId, fromCompanyId, libreryItemId, locale, postStream, largeRequest), Sub() RaiseEvent addLibraryItemRowDidFinish(Nothing)))
     rmt1.Start()
     End Sub
    Public Event editLibraryItemRowDidFinish(ByVal value As basicResponse)
    Public Function editLibraryItemRow(ByVal token As String, ByVal deviceId As String, ByVal fromCompanyId As String, ByVal libreryItemId As String, ByVal rowId As String, ByVal locale As String, ByVal postStream As String, Optional ByVal largeRequest As Boolean = False) As basicResponse
        ' rowId selects the row, and postStream is passed in the same position as in
        ' addLibraryItemRow.
-       Dim temp As String = http.callRESTfunction(http.baseURL & "fileActions/libraryItems/editRow/?token=" & token & "&deviceId=" & deviceId & "&fromCompanyId=" & fromCompanyId & "&libreryItemId=" & libreryItemId & "&rowId=" & rowId & "&locale=" & locale & "", "POST", postStream, Nothing, True, 0, largeRequest)
+       Dim temp As String = http.callRESTfunction(http.baseURL & "fileActions/libraryItems/editRow/?token=" & Uri.EscapeDataString(If(token, "")) & "&deviceId=" & Uri.EscapeDataString(If(deviceId, "")) & "&fromCompanyId=" & Uri.EscapeDataString(If(fromCompanyId, "")) & "&libreryItemId=" & Uri.EscapeDataString(If(libreryItemId, "")) & "&rowId=" & Uri.EscapeDataString(If(rowId, "")) & "&locale=" & Uri.EscapeDataString(If(locale, "")) & "", "POST", postStream, Nothing, True, 0, largeRequest)
        If temp = "" Then
            RaiseEvent editLibraryItemRowDidFinish(Nothing)
            Return New basicResponse
@@ -636,13 +636,13 @@ Public Class fileActions
        Return result
    End Function
     Public Sub editLibraryItemRow_async(ByVal token As String, ByVal deviceId As String, ByVal fromCompanyId As String, ByVal libreryItemId As String, ByVal rowId As String, ByVal locale As String, ByVal postStream As String, Optional ByVal largeRequest As Boolean = False)
-    Dim rmt1 As New System.Threading.Thread(Sub() editLibraryItemRow(token, deviceId, fromCompanyId, libreryItemId, rowId, locale, postStream))
+    Dim rmt1 As New System.Threading.Thread(Sub() Model.http.runAsyncCall(Sub() editLibraryItemRow(token, deviceId, fromCompanyId, libreryItemId, rowId, locale, postStream, largeRequest), Sub() RaiseEvent editLibraryItemRowDidFinish(Nothing)))
     rmt1.Start()
     End Sub
    Public Event removeLibraryItemRowDidFinish(ByVal value As basicResponse)
    Public Function removeLibraryItemRow(ByVal token As String, ByVal deviceId As String, ByVal fromCompanyId As String, ByVal libreryItemId As String, ByVal rowId As String, ByVal locale As String, Optional ByVal largeRequest As Boolean = False) As basicResponse
        ' This posts with an empty third argument, unlike the add and edit row calls.
-       Dim temp As String = http.callRESTfunction(http.baseURL & "fileActions/libraryItems/removeRow/?token=" & token & "&deviceId=" & deviceId & "&fromCompanyId=" & fromCompanyId & "&libreryItemId=" & libreryItemId & "&rowId=" & rowId & "&locale=" & locale & "", "POST", "", Nothing, True, 0, largeRequest)
+       Dim temp As String = http.callRESTfunction(http.baseURL & "fileActions/libraryItems/removeRow/?token=" & Uri.EscapeDataString(If(token, "")) & "&deviceId=" & Uri.EscapeDataString(If(deviceId, "")) & "&fromCompanyId=" & Uri.EscapeDataString(If(fromCompanyId, "")) & "&libreryItemId=" & Uri.EscapeDataString(If(libreryItemId, "")) & "&rowId=" & Uri.EscapeDataString(If(rowId, "")) & "&locale=" & Uri.EscapeDataString(If(locale, "")) & "", "POST", "", Nothing, True, 0, largeRequest)
        If temp = "" Then
            RaiseEvent removeLibraryItemRowDidFinish(Nothing)
            Return New basicResponse
@@ -654,7 +654,7 @@ Public Class fileActions
        Return result
    End Function
     Public Sub removeLibraryItemRow_async(ByVal token As String, ByVal deviceId As String, ByVal fromCompanyId As String, ByVal libreryItemId As String, ByVal rowId As String, ByVal locale As String, Optional ByVal largeRequest As Boolean = False)
-    Dim rmt1 As New System.Threading.Thread(Sub() removeLibraryItemRow(token, deviceId, fromCompanyId, libreryItemId, rowId, locale))
+    Dim rmt1 As New System.Threading.Thread(Sub() Model.http.runAsyncCall(Sub() removeLibraryItemRow(token, deviceId, fromCompanyId, libreryItemId, rowId, locale, largeRequest), Sub() RaiseEvent removeLibraryItemRowDidFinish(Nothing)))
     rmt1.Start()
     End Sub
    Public Event getLibraryItemRowsDidFinish(ByVal value As libraryItemRowsResponse)
@@ -664,7 +664,7 @@ Public Class fileActions
    ''' </summary>
    Public Function getLibraryItemRows(ByVal libraryItemId As String, ByVal token As String, ByVal deviceId As String, ByVal fromCompanyId As String, ByVal numrows As String, ByVal offset As String, ByVal locale As String, Optional ByVal largeRequest As Boolean = False) As libraryItemRowsResponse
        ' numrows and offset are strings that are passed through unchanged.
-       Dim temp As String = http.callRESTfunction(http.baseURL & "fileActions/libraryItems/getRows/" & libraryItemId & "/?token=" & token & "&deviceId=" & deviceId & "&fromCompanyId=" & fromCompanyId & "&numrows=" & numrows & "&offset=" & offset & "&locale=" & locale & "", "GET", "", Nothing, True, 0, largeRequest)
+       Dim temp As String = http.callRESTfunction(http.baseURL & "fileActions/libraryItems/getRows/" & libraryItemId & "/?token=" & Uri.EscapeDataString(If(token, "")) & "&deviceId=" & Uri.EscapeDataString(If(deviceId, "")) & "&fromCompanyId=" & Uri.EscapeDataString(If(fromCompanyId, "")) & "&numrows=" & Uri.EscapeDataString(If(numrows, "")) & "&offset=" & Uri.EscapeDataString(If(offset, "")) & "&locale=" & Uri.EscapeDataString(If(locale, "")) & "", "GET", "", Nothing, True, 0, largeRequest)
        If temp = "" Then
            RaiseEvent getLibraryItemRowsDidFinish(Nothing)
            Return New libraryItemRowsResponse
@@ -676,7 +676,7 @@ Public Class fileActions
        Return result
    End Function
     Public Sub getLibraryItemRows_async(ByVal libraryItemId As String, ByVal token As String, ByVal deviceId As String, ByVal fromCompanyId As String, ByVal numrows As String, ByVal offset As String, ByVal locale As String, Optional ByVal largeRequest As Boolean = False)
-    Dim rmt1 As New System.Threading.Thread(Sub() getLibraryItemRows(libraryItemId, token, deviceId, fromCompanyId, numrows, offset, locale))
+    Dim rmt1 As New System.Threading.Thread(Sub() Model.http.runAsyncCall(Sub() getLibraryItemRows(libraryItemId, token, deviceId, fromCompanyId, numrows, offset, locale, largeRequest), Sub() RaiseEvent getLibraryItemRowsDidFinish(Nothing)))
     rmt1.Start()
     End Sub
    Public Event searchLibraryItemRowDidFinish(ByVal value As libraryItemRowsResponse)
@@ -687,7 +687,7 @@ Public Class fileActions
    Public Function searchLibraryItemRow(ByVal token As String, ByVal deviceId As String, ByVal fromCompanyId As String, ByVal libreryItemId As String, ByVal numrows As String, ByVal offset As String, ByVal locale As String, ByVal postStream As String, Optional ByVal largeRequest As Boolean = False) As libraryItemRowsResponse
        ' This is a POST with postStream, even though it returns rows like the GET in
        ' getLibraryItemRows.
-       Dim temp As String = http.callRESTfunction(http.baseURL & "fileActions/libraryItems/search/?token=" & token & "&deviceId=" & deviceId & "&fromCompanyId=" & fromCompanyId & "&libreryItemId=" & libreryItemId & "&numrows=" & numrows & "&offset=" & offset & "&locale=" & locale & "", "POST", postStream, Nothing, True, 0, largeRequest)
+       Dim temp As String = http.callRESTfunction(http.baseURL & "fileActions/libraryItems/search/?token=" & Uri.EscapeDataString(If(token, "")) & "&deviceId=" & Uri.EscapeDataString(If(deviceId, "")) & "&fromCompanyId=" & Uri.EscapeDataString(If(fromCompanyId, "")) & "&libreryItemId=" & Uri.EscapeDataString(If(libreryItemId, "")) & "&numrows=" & Uri.EscapeDataString(If(numrows, "")) & "&offset=" & Uri.EscapeDataString(If(offset, "")) & "&locale=" & Uri.EscapeDataString(If(locale, "")) & "", "POST", postStream, Nothing, True, 0, largeRequest)
        If temp = "" Then
            RaiseEvent searchLibraryItemRowDidFinish(Nothing)
            Return New libraryItemRowsResponse
@@ -699,7 +699,7 @@ Public Class fileActions
        Return result
    End Function
     Public Sub searchLibraryItemRow_async(ByVal token As String, ByVal deviceId As String, ByVal fromCompanyId As String, ByVal libreryItemId As String, ByVal numrows As String, ByVal offset As String, ByVal locale As String, ByVal postStream As String, Optional ByVal largeRequest As Boolean = False)
-    Dim rmt1 As New System.Threading.Thread(Sub() searchLibraryItemRow(token, deviceId, fromCompanyId, libreryItemId, numrows, offset, locale, postStream))
+    Dim rmt1 As New System.Threading.Thread(Sub() Model.http.runAsyncCall(Sub() searchLibraryItemRow(token, deviceId, fromCompanyId, libreryItemId, numrows, offset, locale, postStream, largeRequest), Sub() RaiseEvent searchLibraryItemRowDidFinish(Nothing)))
     rmt1.Start()
     End Sub
    Public Event addFileToLibraryItemRowDidFinish(ByVal value As basicResponse)
@@ -710,7 +710,7 @@ Public Class fileActions
    Public Function addFileToLibraryItemRow(ByVal fromCompanyId As String, ByVal libreryItemId As String, ByVal rowId As String, ByVal token As String, ByVal deviceId As String, ByVal fileId As String, ByVal locale As String, Optional ByVal largeRequest As Boolean = False) As basicResponse
        ' The path order is company, library item, then row, for example
        ' ".../addFileToRow/5/12/3/?...". fileId goes in the query.
-       Dim temp As String = http.callRESTfunction(http.baseURL & "fileActions/libraryItems/addFileToRow/" & fromCompanyId & "/" & libreryItemId & "/" & rowId & "/?token=" & token & "&deviceId=" & deviceId & "&fileId=" & fileId & "&locale=" & locale & "", "POST", "", Nothing, True, 0, largeRequest)
+       Dim temp As String = http.callRESTfunction(http.baseURL & "fileActions/libraryItems/addFileToRow/" & fromCompanyId & "/" & libreryItemId & "/" & rowId & "/?token=" & Uri.EscapeDataString(If(token, "")) & "&deviceId=" & Uri.EscapeDataString(If(deviceId, "")) & "&fileId=" & Uri.EscapeDataString(If(fileId, "")) & "&locale=" & Uri.EscapeDataString(If(locale, "")) & "", "POST", "", Nothing, True, 0, largeRequest)
        If temp = "" Then
            RaiseEvent addFileToLibraryItemRowDidFinish(Nothing)
            Return New basicResponse
@@ -722,7 +722,7 @@ Public Class fileActions
        Return result
    End Function
     Public Sub addFileToLibraryItemRow_async(ByVal fromCompanyId As String, ByVal libreryItemId As String, ByVal rowId As String, ByVal token As String, ByVal deviceId As String, ByVal fileId As String, ByVal locale As String, Optional ByVal largeRequest As Boolean = False)
-    Dim rmt1 As New System.Threading.Thread(Sub() addFileToLibraryItemRow(fromCompanyId, libreryItemId, rowId, token, deviceId, fileId, locale))
+    Dim rmt1 As New System.Threading.Thread(Sub() Model.http.runAsyncCall(Sub() addFileToLibraryItemRow(fromCompanyId, libreryItemId, rowId, token, deviceId, fileId, locale, largeRequest), Sub() RaiseEvent addFileToLibraryItemRowDidFinish(Nothing)))
     rmt1.Start()
     End Sub
    Public Event getFullPreviewDidFinish(ByVal value As fullPreviewResponse)
@@ -733,7 +733,7 @@ Public Class fileActions
    Public Function getFullPreview(ByVal fileId As String, ByVal token As String, ByVal deviceId As String, ByVal locale As String, ByVal companyId As String, ByVal offset As String, ByVal numberOfPages As String, Optional ByVal largeRequest As Boolean = False) As fullPreviewResponse
        ' fileId is a path segment, and this is called with GET using the lower-case "deviceId"
        ' key.
-       Dim temp As String = http.callRESTfunction(http.baseURL & "fileActions/fullPreview/" & fileId & "/?token=" & token & "&deviceId=" & deviceId & "&locale=" & locale & "&companyId=" & companyId & "&offset=" & offset & "&numberOfPages=" & numberOfPages & "", "GET", "", Nothing, True, 0, largeRequest)
+       Dim temp As String = http.callRESTfunction(http.baseURL & "fileActions/fullPreview/" & fileId & "/?token=" & Uri.EscapeDataString(If(token, "")) & "&deviceId=" & Uri.EscapeDataString(If(deviceId, "")) & "&locale=" & Uri.EscapeDataString(If(locale, "")) & "&companyId=" & Uri.EscapeDataString(If(companyId, "")) & "&offset=" & Uri.EscapeDataString(If(offset, "")) & "&numberOfPages=" & Uri.EscapeDataString(If(numberOfPages, "")) & "", "GET", "", Nothing, True, 0, largeRequest)
        If temp = "" Then
            RaiseEvent getFullPreviewDidFinish(Nothing)
            Return New fullPreviewResponse
@@ -747,7 +747,7 @@ Public Class fileActions
     Public Sub getFullPreview_async(ByVal fileId As String, ByVal token As String, ByVal deviceId As String, ByVal locale As String, ByVal companyId As String, ByVal offset As String, ByVal numberOfPages As String, Optional ByVal largeRequest As Boolean = False)
     ' As in every _async wrapper, the full preview reply reaches the caller only through
     ' getFullPreviewDidFinish, and that event is raised on this new thread.
-    Dim rmt1 As New System.Threading.Thread(Sub() getFullPreview(fileId, token, deviceId, locale, companyId, offset, numberOfPages))
+    Dim rmt1 As New System.Threading.Thread(Sub() Model.http.runAsyncCall(Sub() getFullPreview(fileId, token, deviceId, locale, companyId, offset, numberOfPages, largeRequest), Sub() RaiseEvent getFullPreviewDidFinish(Nothing)))
     rmt1.Start()
     End Sub
 End Class

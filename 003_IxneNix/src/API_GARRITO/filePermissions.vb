@@ -13,10 +13,10 @@ Namespace API_GARRITO
         ''' chooses their text form.
         ''' </summary>
         Public Function addOrUpdatePermissionToUser(ByVal companyId As String, ByVal userId As String, ByVal token As String, ByVal deviceId As String, ByVal fileIdsSeparatedByComma As String, ByVal canView As String, ByVal canModify As String, ByVal canDelete As String, ByVal locale As String, Optional ByVal largeRequest As Boolean = False) As basicResponse
-            ' Every value is joined into the URL as given, with no encoding, and the POST body is
-            ' empty. Each value must already be URL-safe: an "&", "#" or "?" inside a token or id
-            ' would split or cut the query string.
-            Dim callResult As String = http.callRESTfunction(http.baseURL & "filePermissions/addToUser/" & companyId & "/" & userId & "/?token=" & token & "&deviceId=" & deviceId & "&fileIdsSeparatedByComma=" & fileIdsSeparatedByComma & "&canView=" & canView & "&canModify=" & canModify & "&canDelete=" & canDelete & "&locale=" & locale & "" & "", "POST", "", Nothing, True, 0, largeRequest)
+            ' Path values are joined into the URL as given and query values percent-encoded, and
+            ' the POST body is empty. A path value must already be URL-safe: a "/", "#" or "?"
+            ' inside an id would split or cut the URL.
+            Dim callResult As String = http.callRESTfunction(http.baseURL & "filePermissions/addToUser/" & companyId & "/" & userId & "/?token=" & Uri.EscapeDataString(If(token, "")) & "&deviceId=" & Uri.EscapeDataString(If(deviceId, "")) & "&fileIdsSeparatedByComma=" & Uri.EscapeDataString(If(fileIdsSeparatedByComma, "")) & "&canView=" & Uri.EscapeDataString(If(canView, "")) & "&canModify=" & Uri.EscapeDataString(If(canModify, "")) & "&canDelete=" & Uri.EscapeDataString(If(canDelete, "")) & "&locale=" & Uri.EscapeDataString(If(locale, "")) & "" & "", "POST", "", Nothing, True, 0, largeRequest)
             ' An empty reply is the only case handled apart from parsing; any other text goes to
             ' the JSON parser below.
             If callResult = "" Then
@@ -36,7 +36,7 @@ Namespace API_GARRITO
                 ' The reply must be a JSON object at the top level. For an array or a plain value,
                 ' DeserializeObject returns something that is not a Dictionary, and the assignment
                 ' throws. Malformed JSON also throws. In both cases the exception leaves the
-                ' function and no event is raised.
+                ' function and no event is raised here (the _async sub then raises it with Nothing).
                 Dim tMMMMM As Dictionary(Of String, Object) = tES.DeserializeObject(callResult)
                 Dim result As Object = http.deserializeDictionary(GetType(basicResponse), tMMMMM)
                 ' The event fires before the return and on the calling thread. A synchronous
@@ -57,7 +57,7 @@ Namespace API_GARRITO
             ' The lambda captures the arguments, so the caller may reuse its own variables at
             ' once. Each call gets its own thread, so several calls can run at the same time and
             ' their events can arrive in any order.
-            Dim newThread As New System.Threading.Thread(Sub() addOrUpdatePermissionToUser(companyId, userId, token, deviceId, fileIdsSeparatedByComma, canView, canModify, canDelete, locale, largeRequest))
+            Dim newThread As New System.Threading.Thread(Sub() Model.http.runAsyncCall(Sub() addOrUpdatePermissionToUser(companyId, userId, token, deviceId, fileIdsSeparatedByComma, canView, canModify, canDelete, locale, largeRequest), Sub() RaiseEvent addOrUpdatePermissionToUserDidFinish(Nothing)))
             ' A new Thread is a foreground thread by default. A call still waiting on the server
             ' therefore keeps the process alive after the last form closes.
             newThread.Start()
@@ -68,7 +68,7 @@ Namespace API_GARRITO
         ''' the same as in addOrUpdatePermissionToUser.
         ''' </summary>
         Public Function removePermissionFromAllUsers(ByVal companyId As String, ByVal token As String, ByVal deviceId As String, ByVal fileIdsSeparatedByComma As String, ByVal locale As String, Optional ByVal largeRequest As Boolean = False) As basicResponse
-            Dim callResult As String = http.callRESTfunction(http.baseURL & "filePermissions/removeFromAllUsers/" & companyId & "/?token=" & token & "&deviceId=" & deviceId & "&fileIdsSeparatedByComma=" & fileIdsSeparatedByComma & "&locale=" & locale & "" & "", "POST", "", Nothing, True, 0, largeRequest)
+            Dim callResult As String = http.callRESTfunction(http.baseURL & "filePermissions/removeFromAllUsers/" & companyId & "/?token=" & Uri.EscapeDataString(If(token, "")) & "&deviceId=" & Uri.EscapeDataString(If(deviceId, "")) & "&fileIdsSeparatedByComma=" & Uri.EscapeDataString(If(fileIdsSeparatedByComma, "")) & "&locale=" & Uri.EscapeDataString(If(locale, "")) & "" & "", "POST", "", Nothing, True, 0, largeRequest)
             If callResult = "" Then
                 RaiseEvent removePermissionFromAllUsersDidFinish(Nothing)
                 Return New basicResponse
@@ -84,7 +84,7 @@ Namespace API_GARRITO
         Public Event removePermissionFromAllUsersDidFinish(ByVal value As basicResponse)
 
         Public Sub removePermissionFromAllUsers_async(ByVal companyId As String, ByVal token As String, ByVal deviceId As String, ByVal fileIdsSeparatedByComma As String, ByVal locale As String, Optional ByVal largeRequest As Boolean = False)
-            Dim newThread As New System.Threading.Thread(Sub() removePermissionFromAllUsers(companyId, token, deviceId, fileIdsSeparatedByComma, locale, largeRequest))
+            Dim newThread As New System.Threading.Thread(Sub() Model.http.runAsyncCall(Sub() removePermissionFromAllUsers(companyId, token, deviceId, fileIdsSeparatedByComma, locale, largeRequest), Sub() RaiseEvent removePermissionFromAllUsersDidFinish(Nothing)))
             newThread.Start()
         End Sub
 
@@ -93,7 +93,7 @@ Namespace API_GARRITO
         ''' Nothing and the function returns an empty userFilePermissionResponse.
         ''' </summary>
         Public Function getUsersPermissionsForFile(ByVal companyId As String, ByVal fileId As String, ByVal token As String, ByVal deviceId As String, ByVal locale As String, Optional ByVal largeRequest As Boolean = False) As userFilePermissionResponse
-            Dim callResult As String = http.callRESTfunction(http.baseURL & "filePermissions/user/" & companyId & "/" & fileId & "/?token=" & token & "&deviceId=" & deviceId & "&locale=" & locale & "" & "", "GET", "", Nothing, True, 0, largeRequest)
+            Dim callResult As String = http.callRESTfunction(http.baseURL & "filePermissions/user/" & companyId & "/" & fileId & "/?token=" & Uri.EscapeDataString(If(token, "")) & "&deviceId=" & Uri.EscapeDataString(If(deviceId, "")) & "&locale=" & Uri.EscapeDataString(If(locale, "")) & "" & "", "GET", "", Nothing, True, 0, largeRequest)
             If callResult = "" Then
                 RaiseEvent getUsersPermissionsForFileDidFinish(Nothing)
                 Return New userFilePermissionResponse
@@ -109,7 +109,7 @@ Namespace API_GARRITO
         Public Event getUsersPermissionsForFileDidFinish(ByVal value As userFilePermissionResponse)
 
         Public Sub getUsersPermissionsForFile_async(ByVal companyId As String, ByVal fileId As String, ByVal token As String, ByVal deviceId As String, ByVal locale As String, Optional ByVal largeRequest As Boolean = False)
-            Dim newThread As New System.Threading.Thread(Sub() getUsersPermissionsForFile(companyId, fileId, token, deviceId, locale, largeRequest))
+            Dim newThread As New System.Threading.Thread(Sub() Model.http.runAsyncCall(Sub() getUsersPermissionsForFile(companyId, fileId, token, deviceId, locale, largeRequest), Sub() RaiseEvent getUsersPermissionsForFileDidFinish(Nothing)))
             newThread.Start()
         End Sub
 
@@ -118,7 +118,7 @@ Namespace API_GARRITO
         ''' userId in the path, and the query is otherwise the same.
         ''' </summary>
         Public Function addOrUpdatePermissionToGroup(ByVal companyId As String, ByVal groupId As String, ByVal token As String, ByVal deviceId As String, ByVal fileIdsSeparatedByComma As String, ByVal canView As String, ByVal canModify As String, ByVal canDelete As String, ByVal locale As String, Optional ByVal largeRequest As Boolean = False) As basicResponse
-            Dim callResult As String = http.callRESTfunction(http.baseURL & "filePermissions/addToGroup/" & companyId & "/" & groupId & "/?token=" & token & "&deviceId=" & deviceId & "&fileIdsSeparatedByComma=" & fileIdsSeparatedByComma & "&canView=" & canView & "&canModify=" & canModify & "&canDelete=" & canDelete & "&locale=" & locale & "" & "", "POST", "", Nothing, True, 0, largeRequest)
+            Dim callResult As String = http.callRESTfunction(http.baseURL & "filePermissions/addToGroup/" & companyId & "/" & groupId & "/?token=" & Uri.EscapeDataString(If(token, "")) & "&deviceId=" & Uri.EscapeDataString(If(deviceId, "")) & "&fileIdsSeparatedByComma=" & Uri.EscapeDataString(If(fileIdsSeparatedByComma, "")) & "&canView=" & Uri.EscapeDataString(If(canView, "")) & "&canModify=" & Uri.EscapeDataString(If(canModify, "")) & "&canDelete=" & Uri.EscapeDataString(If(canDelete, "")) & "&locale=" & Uri.EscapeDataString(If(locale, "")) & "" & "", "POST", "", Nothing, True, 0, largeRequest)
             If callResult = "" Then
                 RaiseEvent addOrUpdatePermissionToGroupDidFinish(Nothing)
                 Return New basicResponse
@@ -134,7 +134,7 @@ Namespace API_GARRITO
         Public Event addOrUpdatePermissionToGroupDidFinish(ByVal value As basicResponse)
 
         Public Sub addOrUpdatePermissionToGroup_async(ByVal companyId As String, ByVal groupId As String, ByVal token As String, ByVal deviceId As String, ByVal fileIdsSeparatedByComma As String, ByVal canView As String, ByVal canModify As String, ByVal canDelete As String, ByVal locale As String, Optional ByVal largeRequest As Boolean = False)
-            Dim newThread As New System.Threading.Thread(Sub() addOrUpdatePermissionToGroup(companyId, groupId, token, deviceId, fileIdsSeparatedByComma, canView, canModify, canDelete, locale, largeRequest))
+            Dim newThread As New System.Threading.Thread(Sub() Model.http.runAsyncCall(Sub() addOrUpdatePermissionToGroup(companyId, groupId, token, deviceId, fileIdsSeparatedByComma, canView, canModify, canDelete, locale, largeRequest), Sub() RaiseEvent addOrUpdatePermissionToGroupDidFinish(Nothing)))
             newThread.Start()
         End Sub
 
@@ -143,7 +143,7 @@ Namespace API_GARRITO
         ''' empty-reply rules.
         ''' </summary>
         Public Function removePermissionFromAllGroups(ByVal companyId As String, ByVal token As String, ByVal deviceId As String, ByVal fileIdsSeparatedByComma As String, ByVal locale As String, Optional ByVal largeRequest As Boolean = False) As basicResponse
-            Dim callResult As String = http.callRESTfunction(http.baseURL & "filePermissions/removeFromAllGroups/" & companyId & "/?token=" & token & "&deviceId=" & deviceId & "&fileIdsSeparatedByComma=" & fileIdsSeparatedByComma & "&locale=" & locale & "" & "", "POST", "", Nothing, True, 0, largeRequest)
+            Dim callResult As String = http.callRESTfunction(http.baseURL & "filePermissions/removeFromAllGroups/" & companyId & "/?token=" & Uri.EscapeDataString(If(token, "")) & "&deviceId=" & Uri.EscapeDataString(If(deviceId, "")) & "&fileIdsSeparatedByComma=" & Uri.EscapeDataString(If(fileIdsSeparatedByComma, "")) & "&locale=" & Uri.EscapeDataString(If(locale, "")) & "" & "", "POST", "", Nothing, True, 0, largeRequest)
             If callResult = "" Then
                 RaiseEvent removePermissionFromAllGroupsDidFinish(Nothing)
                 Return New basicResponse
@@ -159,7 +159,7 @@ Namespace API_GARRITO
         Public Event removePermissionFromAllGroupsDidFinish(ByVal value As basicResponse)
 
         Public Sub removePermissionFromAllGroups_async(ByVal companyId As String, ByVal token As String, ByVal deviceId As String, ByVal fileIdsSeparatedByComma As String, ByVal locale As String, Optional ByVal largeRequest As Boolean = False)
-            Dim newThread As New System.Threading.Thread(Sub() removePermissionFromAllGroups(companyId, token, deviceId, fileIdsSeparatedByComma, locale, largeRequest))
+            Dim newThread As New System.Threading.Thread(Sub() Model.http.runAsyncCall(Sub() removePermissionFromAllGroups(companyId, token, deviceId, fileIdsSeparatedByComma, locale, largeRequest), Sub() RaiseEvent removePermissionFromAllGroupsDidFinish(Nothing)))
             newThread.Start()
         End Sub
 
@@ -168,7 +168,7 @@ Namespace API_GARRITO
         ''' Nothing and the function returns an empty groupFilePermissionResponse.
         ''' </summary>
         Public Function getGroupsPermissionsForFile(ByVal companyId As String, ByVal fileId As String, ByVal token As String, ByVal deviceId As String, ByVal locale As String, Optional ByVal largeRequest As Boolean = False) As groupFilePermissionResponse
-            Dim callResult As String = http.callRESTfunction(http.baseURL & "filePermissions/group/" & companyId & "/" & fileId & "/?token=" & token & "&deviceId=" & deviceId & "&locale=" & locale & "" & "", "GET", "", Nothing, True, 0, largeRequest)
+            Dim callResult As String = http.callRESTfunction(http.baseURL & "filePermissions/group/" & companyId & "/" & fileId & "/?token=" & Uri.EscapeDataString(If(token, "")) & "&deviceId=" & Uri.EscapeDataString(If(deviceId, "")) & "&locale=" & Uri.EscapeDataString(If(locale, "")) & "" & "", "GET", "", Nothing, True, 0, largeRequest)
             If callResult = "" Then
                 RaiseEvent getGroupsPermissionsForFileDidFinish(Nothing)
                 Return New groupFilePermissionResponse
@@ -184,7 +184,7 @@ Namespace API_GARRITO
         Public Event getGroupsPermissionsForFileDidFinish(ByVal value As groupFilePermissionResponse)
 
         Public Sub getGroupsPermissionsForFile_async(ByVal companyId As String, ByVal fileId As String, ByVal token As String, ByVal deviceId As String, ByVal locale As String, Optional ByVal largeRequest As Boolean = False)
-            Dim newThread As New System.Threading.Thread(Sub() getGroupsPermissionsForFile(companyId, fileId, token, deviceId, locale, largeRequest))
+            Dim newThread As New System.Threading.Thread(Sub() Model.http.runAsyncCall(Sub() getGroupsPermissionsForFile(companyId, fileId, token, deviceId, locale, largeRequest), Sub() RaiseEvent getGroupsPermissionsForFileDidFinish(Nothing)))
             newThread.Start()
         End Sub
 
@@ -196,7 +196,7 @@ Namespace API_GARRITO
         Public Function addOrUpdateDefaultPermissionToUser(ByVal companyId As String, ByVal userIdSeparatedByComma As String, ByVal senderUserId As String, ByVal token As String, ByVal deviceId As String, ByVal canViewSeparatedByComma As String, ByVal canModifySeparatedByComma As String, ByVal canDeleteSeparatedByComma As String, ByVal locale As String, Optional ByVal largeRequest As Boolean = False) As basicResponse
             ' senderUserId is the last path segment here, after the id list. Its position must
             ' stay fixed, because the path has no names to tell the segments apart.
-            Dim callResult As String = http.callRESTfunction(http.baseURL & "filePermissions/addDefaultToUser/" & companyId & "/" & userIdSeparatedByComma & "/" & senderUserId & "/?token=" & token & "&deviceId=" & deviceId & "&canViewSeparatedByComma=" & canViewSeparatedByComma & "&canModifySeparatedByComma=" & canModifySeparatedByComma & "&canDeleteSeparatedByComma=" & canDeleteSeparatedByComma & "&locale=" & locale & "" & "", "POST", "", Nothing, True, 0, largeRequest)
+            Dim callResult As String = http.callRESTfunction(http.baseURL & "filePermissions/addDefaultToUser/" & companyId & "/" & userIdSeparatedByComma & "/" & senderUserId & "/?token=" & Uri.EscapeDataString(If(token, "")) & "&deviceId=" & Uri.EscapeDataString(If(deviceId, "")) & "&canViewSeparatedByComma=" & Uri.EscapeDataString(If(canViewSeparatedByComma, "")) & "&canModifySeparatedByComma=" & Uri.EscapeDataString(If(canModifySeparatedByComma, "")) & "&canDeleteSeparatedByComma=" & Uri.EscapeDataString(If(canDeleteSeparatedByComma, "")) & "&locale=" & Uri.EscapeDataString(If(locale, "")) & "" & "", "POST", "", Nothing, True, 0, largeRequest)
             If callResult = "" Then
                 RaiseEvent addOrUpdateDefaultPermissionToUserDidFinish(Nothing)
                 Return New basicResponse
@@ -212,7 +212,7 @@ Namespace API_GARRITO
         Public Event addOrUpdateDefaultPermissionToUserDidFinish(ByVal value As basicResponse)
 
         Public Sub addOrUpdateDefaultPermissionToUser_async(ByVal companyId As String, ByVal userIdSeparatedByComma As String, ByVal senderUserId As String, ByVal token As String, ByVal deviceId As String, ByVal canViewSeparatedByComma As String, ByVal canModifySeparatedByComma As String, ByVal canDeleteSeparatedByComma As String, ByVal locale As String, Optional ByVal largeRequest As Boolean = False)
-            Dim newThread As New System.Threading.Thread(Sub() addOrUpdateDefaultPermissionToUser(companyId, userIdSeparatedByComma, senderUserId, token, deviceId, canViewSeparatedByComma, canModifySeparatedByComma, canDeleteSeparatedByComma, locale, largeRequest))
+            Dim newThread As New System.Threading.Thread(Sub() Model.http.runAsyncCall(Sub() addOrUpdateDefaultPermissionToUser(companyId, userIdSeparatedByComma, senderUserId, token, deviceId, canViewSeparatedByComma, canModifySeparatedByComma, canDeleteSeparatedByComma, locale, largeRequest), Sub() RaiseEvent addOrUpdateDefaultPermissionToUserDidFinish(Nothing)))
             newThread.Start()
         End Sub
 
@@ -221,7 +221,7 @@ Namespace API_GARRITO
         ''' event rules are the same as above.
         ''' </summary>
         Public Function removeDefaultPermissionFromAllUsers(ByVal companyId As String, ByVal senderUserId As String, ByVal token As String, ByVal deviceId As String, ByVal locale As String, Optional ByVal largeRequest As Boolean = False) As basicResponse
-            Dim callResult As String = http.callRESTfunction(http.baseURL & "filePermissions/removeDefaultFromAllUsers/" & companyId & "/" & senderUserId & "/?token=" & token & "&deviceId=" & deviceId & "&locale=" & locale & "" & "", "POST", "", Nothing, True, 0, largeRequest)
+            Dim callResult As String = http.callRESTfunction(http.baseURL & "filePermissions/removeDefaultFromAllUsers/" & companyId & "/" & senderUserId & "/?token=" & Uri.EscapeDataString(If(token, "")) & "&deviceId=" & Uri.EscapeDataString(If(deviceId, "")) & "&locale=" & Uri.EscapeDataString(If(locale, "")) & "" & "", "POST", "", Nothing, True, 0, largeRequest)
             If callResult = "" Then
                 RaiseEvent removeDefaultPermissionFromAllUsersDidFinish(Nothing)
                 Return New basicResponse
@@ -237,7 +237,7 @@ Namespace API_GARRITO
         Public Event removeDefaultPermissionFromAllUsersDidFinish(ByVal value As basicResponse)
 
         Public Sub removeDefaultPermissionFromAllUsers_async(ByVal companyId As String, ByVal senderUserId As String, ByVal token As String, ByVal deviceId As String, ByVal locale As String, Optional ByVal largeRequest As Boolean = False)
-            Dim newThread As New System.Threading.Thread(Sub() removeDefaultPermissionFromAllUsers(companyId, senderUserId, token, deviceId, locale, largeRequest))
+            Dim newThread As New System.Threading.Thread(Sub() Model.http.runAsyncCall(Sub() removeDefaultPermissionFromAllUsers(companyId, senderUserId, token, deviceId, locale, largeRequest), Sub() RaiseEvent removeDefaultPermissionFromAllUsersDidFinish(Nothing)))
             newThread.Start()
         End Sub
 
@@ -246,7 +246,7 @@ Namespace API_GARRITO
         ''' Nothing and the function returns an empty userDefaultPermissionResponse.
         ''' </summary>
         Public Function getDefaultUsersPermissions(ByVal companyId As String, ByVal senderUserId As String, ByVal token As String, ByVal deviceId As String, ByVal locale As String, Optional ByVal largeRequest As Boolean = False) As userDefaultPermissionResponse
-            Dim callResult As String = http.callRESTfunction(http.baseURL & "filePermissions/userDefault/" & companyId & "/" & senderUserId & "/?token=" & token & "&deviceId=" & deviceId & "&locale=" & locale & "" & "", "GET", "", Nothing, True, 0, largeRequest)
+            Dim callResult As String = http.callRESTfunction(http.baseURL & "filePermissions/userDefault/" & companyId & "/" & senderUserId & "/?token=" & Uri.EscapeDataString(If(token, "")) & "&deviceId=" & Uri.EscapeDataString(If(deviceId, "")) & "&locale=" & Uri.EscapeDataString(If(locale, "")) & "" & "", "GET", "", Nothing, True, 0, largeRequest)
             If callResult = "" Then
                 RaiseEvent getDefaultUsersPermissionsDidFinish(Nothing)
                 Return New userDefaultPermissionResponse
@@ -262,7 +262,7 @@ Namespace API_GARRITO
         Public Event getDefaultUsersPermissionsDidFinish(ByVal value As userDefaultPermissionResponse)
 
         Public Sub getDefaultUsersPermissions_async(ByVal companyId As String, ByVal senderUserId As String, ByVal token As String, ByVal deviceId As String, ByVal locale As String, Optional ByVal largeRequest As Boolean = False)
-            Dim newThread As New System.Threading.Thread(Sub() getDefaultUsersPermissions(companyId, senderUserId, token, deviceId, locale, largeRequest))
+            Dim newThread As New System.Threading.Thread(Sub() Model.http.runAsyncCall(Sub() getDefaultUsersPermissions(companyId, senderUserId, token, deviceId, locale, largeRequest), Sub() RaiseEvent getDefaultUsersPermissionsDidFinish(Nothing)))
             newThread.Start()
         End Sub
 
@@ -271,7 +271,7 @@ Namespace API_GARRITO
         ''' group ids sit in the path before senderUserId, under the same URL-safety rule.
         ''' </summary>
         Public Function addOrUpdateDefaultPermissionToGroup(ByVal companyId As String, ByVal groupIdSeparatedByComma As String, ByVal senderUserId As String, ByVal token As String, ByVal deviceId As String, ByVal canViewSeparatedByComma As String, ByVal canModifySeparatedByComma As String, ByVal canDeleteSeparatedByComma As String, ByVal locale As String, Optional ByVal largeRequest As Boolean = False) As basicResponse
-            Dim callResult As String = http.callRESTfunction(http.baseURL & "filePermissions/addDefaultToGroup/" & companyId & "/" & groupIdSeparatedByComma & "/" & senderUserId & "/?token=" & token & "&deviceId=" & deviceId & "&canViewSeparatedByComma=" & canViewSeparatedByComma & "&canModifySeparatedByComma=" & canModifySeparatedByComma & "&canDeleteSeparatedByComma=" & canDeleteSeparatedByComma & "&locale=" & locale & "" & "", "POST", "", Nothing, True, 0, largeRequest)
+            Dim callResult As String = http.callRESTfunction(http.baseURL & "filePermissions/addDefaultToGroup/" & companyId & "/" & groupIdSeparatedByComma & "/" & senderUserId & "/?token=" & Uri.EscapeDataString(If(token, "")) & "&deviceId=" & Uri.EscapeDataString(If(deviceId, "")) & "&canViewSeparatedByComma=" & Uri.EscapeDataString(If(canViewSeparatedByComma, "")) & "&canModifySeparatedByComma=" & Uri.EscapeDataString(If(canModifySeparatedByComma, "")) & "&canDeleteSeparatedByComma=" & Uri.EscapeDataString(If(canDeleteSeparatedByComma, "")) & "&locale=" & Uri.EscapeDataString(If(locale, "")) & "" & "", "POST", "", Nothing, True, 0, largeRequest)
             If callResult = "" Then
                 RaiseEvent addOrUpdateDefaultPermissionToGroupDidFinish(Nothing)
                 Return New basicResponse
@@ -287,7 +287,7 @@ Namespace API_GARRITO
         Public Event addOrUpdateDefaultPermissionToGroupDidFinish(ByVal value As basicResponse)
 
         Public Sub addOrUpdateDefaultPermissionToGroup_async(ByVal companyId As String, ByVal groupIdSeparatedByComma As String, ByVal senderUserId As String, ByVal token As String, ByVal deviceId As String, ByVal canViewSeparatedByComma As String, ByVal canModifySeparatedByComma As String, ByVal canDeleteSeparatedByComma As String, ByVal locale As String, Optional ByVal largeRequest As Boolean = False)
-            Dim newThread As New System.Threading.Thread(Sub() addOrUpdateDefaultPermissionToGroup(companyId, groupIdSeparatedByComma, senderUserId, token, deviceId, canViewSeparatedByComma, canModifySeparatedByComma, canDeleteSeparatedByComma, locale, largeRequest))
+            Dim newThread As New System.Threading.Thread(Sub() Model.http.runAsyncCall(Sub() addOrUpdateDefaultPermissionToGroup(companyId, groupIdSeparatedByComma, senderUserId, token, deviceId, canViewSeparatedByComma, canModifySeparatedByComma, canDeleteSeparatedByComma, locale, largeRequest), Sub() RaiseEvent addOrUpdateDefaultPermissionToGroupDidFinish(Nothing)))
             newThread.Start()
         End Sub
 
@@ -295,7 +295,7 @@ Namespace API_GARRITO
         ''' This is the group counterpart of removeDefaultPermissionFromAllUsers.
         ''' </summary>
         Public Function removeDefaultPermissionFromAllGroups(ByVal companyId As String, ByVal senderUserId As String, ByVal token As String, ByVal deviceId As String, ByVal locale As String, Optional ByVal largeRequest As Boolean = False) As basicResponse
-            Dim callResult As String = http.callRESTfunction(http.baseURL & "filePermissions/removeDefaultFromAllGroup/" & companyId & "/" & senderUserId & "/?token=" & token & "&deviceId=" & deviceId & "&locale=" & locale & "" & "", "POST", "", Nothing, True, 0, largeRequest)
+            Dim callResult As String = http.callRESTfunction(http.baseURL & "filePermissions/removeDefaultFromAllGroup/" & companyId & "/" & senderUserId & "/?token=" & Uri.EscapeDataString(If(token, "")) & "&deviceId=" & Uri.EscapeDataString(If(deviceId, "")) & "&locale=" & Uri.EscapeDataString(If(locale, "")) & "" & "", "POST", "", Nothing, True, 0, largeRequest)
             If callResult = "" Then
                 RaiseEvent removeDefaultPermissionFromAllGroupsDidFinish(Nothing)
                 Return New basicResponse
@@ -311,7 +311,7 @@ Namespace API_GARRITO
         Public Event removeDefaultPermissionFromAllGroupsDidFinish(ByVal value As basicResponse)
 
         Public Sub removeDefaultPermissionFromAllGroups_async(ByVal companyId As String, ByVal senderUserId As String, ByVal token As String, ByVal deviceId As String, ByVal locale As String, Optional ByVal largeRequest As Boolean = False)
-            Dim newThread As New System.Threading.Thread(Sub() removeDefaultPermissionFromAllGroups(companyId, senderUserId, token, deviceId, locale, largeRequest))
+            Dim newThread As New System.Threading.Thread(Sub() Model.http.runAsyncCall(Sub() removeDefaultPermissionFromAllGroups(companyId, senderUserId, token, deviceId, locale, largeRequest), Sub() RaiseEvent removeDefaultPermissionFromAllGroupsDidFinish(Nothing)))
             newThread.Start()
         End Sub
 
@@ -320,7 +320,7 @@ Namespace API_GARRITO
         ''' get Nothing and the function returns an empty groupDefaultPermissionResponse.
         ''' </summary>
         Public Function getDefaultGroupsPermissions(ByVal companyId As String, ByVal senderUserId As String, ByVal token As String, ByVal deviceId As String, ByVal locale As String, Optional ByVal largeRequest As Boolean = False) As groupDefaultPermissionResponse
-            Dim callResult As String = http.callRESTfunction(http.baseURL & "filePermissions/groupDefault/" & companyId & "/" & senderUserId & "/?token=" & token & "&deviceId=" & deviceId & "&locale=" & locale & "" & "", "GET", "", Nothing, True, 0, largeRequest)
+            Dim callResult As String = http.callRESTfunction(http.baseURL & "filePermissions/groupDefault/" & companyId & "/" & senderUserId & "/?token=" & Uri.EscapeDataString(If(token, "")) & "&deviceId=" & Uri.EscapeDataString(If(deviceId, "")) & "&locale=" & Uri.EscapeDataString(If(locale, "")) & "" & "", "GET", "", Nothing, True, 0, largeRequest)
             If callResult = "" Then
                 RaiseEvent getDefaultGroupsPermissionsDidFinish(Nothing)
                 Return New groupDefaultPermissionResponse
@@ -336,7 +336,7 @@ Namespace API_GARRITO
         Public Event getDefaultGroupsPermissionsDidFinish(ByVal value As groupDefaultPermissionResponse)
 
         Public Sub getDefaultGroupsPermissions_async(ByVal companyId As String, ByVal senderUserId As String, ByVal token As String, ByVal deviceId As String, ByVal locale As String, Optional ByVal largeRequest As Boolean = False)
-            Dim newThread As New System.Threading.Thread(Sub() getDefaultGroupsPermissions(companyId, senderUserId, token, deviceId, locale, largeRequest))
+            Dim newThread As New System.Threading.Thread(Sub() Model.http.runAsyncCall(Sub() getDefaultGroupsPermissions(companyId, senderUserId, token, deviceId, locale, largeRequest), Sub() RaiseEvent getDefaultGroupsPermissionsDidFinish(Nothing)))
             newThread.Start()
         End Sub
 

@@ -18,7 +18,7 @@ Public Class login
         Return object_
     End Function
     Public Sub createCompany_async(name As String, mail As String, locale As String, userPassword As String, Optional largeRequest As Boolean = False)
-        Dim thread As System.Threading.Thread = New System.Threading.Thread(Sub() createCompany(name, mail, locale, userPassword, False))
+        Dim thread As System.Threading.Thread = New System.Threading.Thread(Sub() Model.http.runAsyncCall(Sub() createCompany(name, mail, locale, userPassword, largeRequest), Sub() RaiseEvent createCompanyDidFinish(Nothing)))
         thread.Start()
     End Sub
     '/login/token/
@@ -35,7 +35,7 @@ Public Class login
         Return object_
     End Function
     Public Sub tokenIsValid_async(token As String, deviceID As String, locale As String, Optional largeRequest As Boolean = False)
-        Dim thread As System.Threading.Thread = New System.Threading.Thread(Sub() tokenIsValid(token, deviceID, locale, False))
+        Dim thread As System.Threading.Thread = New System.Threading.Thread(Sub() Model.http.runAsyncCall(Sub() tokenIsValid(token, deviceID, locale, largeRequest), Sub() RaiseEvent tokenIsValidDidFinish(Nothing)))
         thread.Start()
     End Sub
     '/login/request/
@@ -52,7 +52,7 @@ Public Class login
         Return object_
     End Function
     Public Sub requestToken_async(mail As String, password As String, deviceId As String, deviceBrand As String, locale As String, Optional largeRequest As Boolean = False)
-        Dim thread As System.Threading.Thread = New System.Threading.Thread(Sub() requestToken(mail, password, deviceId, deviceBrand, locale, False))
+        Dim thread As System.Threading.Thread = New System.Threading.Thread(Sub() Model.http.runAsyncCall(Sub() requestToken(mail, password, deviceId, deviceBrand, locale, largeRequest), Sub() RaiseEvent requestTokenDidFinish(Nothing)))
         thread.Start()
     End Sub
     '/login/changeUserPassword/
@@ -73,7 +73,7 @@ Public Class login
         Return object_
     End Function
     Public Sub changeUserPassword_async(mail As String, gendate As String, userPassword As String, validationhash As String, Optional largeRequest As Boolean = False)
-        Dim thread As System.Threading.Thread = New System.Threading.Thread(Sub() changeUserPassword(mail, gendate, userPassword, validationhash, False))
+        Dim thread As System.Threading.Thread = New System.Threading.Thread(Sub() Model.http.runAsyncCall(Sub() changeUserPassword(mail, gendate, userPassword, validationhash, largeRequest), Sub() RaiseEvent changeUserPasswordDidFinish(Nothing)))
         thread.Start()
     End Sub
     '/login/sendPasswordRecoveryMail/
@@ -94,7 +94,7 @@ Public Class login
         Return object_
     End Function
     Public Sub sendPasswordRecoveryMail_async(mail As String, Optional largeRequest As Boolean = False)
-        Dim thread As System.Threading.Thread = New System.Threading.Thread(Sub() sendPasswordRecoveryMail(mail, False))
+        Dim thread As System.Threading.Thread = New System.Threading.Thread(Sub() Model.http.runAsyncCall(Sub() sendPasswordRecoveryMail(mail, largeRequest), Sub() RaiseEvent sendPasswordRecoveryMailDidFinish(Nothing)))
         thread.Start()
     End Sub
 End Class

@@ -46,13 +46,13 @@ Namespace API_GARRITO
 #Region "Functions"
         ''' <summary>
         ''' All arguments are strings, and the methods take them in different orders, so a swapped
-        ''' argument still compiles. Values are concatenated into the URL exactly as given, so any
-        ''' escaping must already be applied.
+        ''' argument still compiles. Path values are concatenated into the URL exactly as given;
+        ''' query values are percent-encoded.
         ''' </summary>
         Public Function getAllDocuments(token As String, deviceId As String, fromCompanyId As String, numberOfResults As String, offset As String, locale As String, Optional largeRequest As Boolean = False) As metadataListResponse
             ' With numberOfResults "20" and offset "40", the query holds
             ' "&numberOfResults=20&offset=40".
-            Dim data As String = http.callRESTfunction(http.baseURL + "metadata/all/?token=" + token + "&deviceId=" + deviceId + "&fromCompanyId=" + fromCompanyId + "&numberOfResults=" + numberOfResults + "&offset=" + offset + "&locale=" + locale + "", "GET", "", Nothing, True, 0, largeRequest)
+            Dim data As String = http.callRESTfunction(http.baseURL + "metadata/all/?token=" + Uri.EscapeDataString(If(token, "")) + "&deviceId=" + Uri.EscapeDataString(If(deviceId, "")) + "&fromCompanyId=" + Uri.EscapeDataString(If(fromCompanyId, "")) + "&numberOfResults=" + Uri.EscapeDataString(If(numberOfResults, "")) + "&offset=" + Uri.EscapeDataString(If(offset, "")) + "&locale=" + Uri.EscapeDataString(If(locale, "")) + "", "GET", "", Nothing, True, 0, largeRequest)
             ' An empty reply raises the event with Nothing but returns a new empty response. Event
             ' handlers must test for Nothing, while callers of the return value never receive
             ' Nothing from this branch.
@@ -79,7 +79,7 @@ Namespace API_GARRITO
         ''' until it completes. The result reaches the caller only through getAllDocumentsDidFinish.
         ''' </summary>
         Public Sub getAllDocuments_async(token As String, deviceId As String, fromCompanyId As String, numberOfResults As String, offset As String, locale As String, Optional largeRequest As Boolean = False)
-            Dim t As New Thread(Sub() getAllDocuments(token, deviceId, fromCompanyId, numberOfResults, offset,  locale))
+            Dim t As New Thread(Sub() Model.http.runAsyncCall(Sub() getAllDocuments(token, deviceId, fromCompanyId, numberOfResults, offset, locale, largeRequest), Sub() RaiseEvent getAllDocumentsDidFinish(Nothing)))
             t.Start()
         End Sub
 
@@ -88,7 +88,7 @@ Namespace API_GARRITO
         ''' "metadata/trash/user/{mail}/".
         ''' </summary>
         Public Function getAllDocumentsInTrash(token As String, deviceId As String, fromCompanyId As String, numberOfResults As String, offset As String, locale As String, Optional largeRequest As Boolean = False) As metadataListResponse
-            Dim data As String = http.callRESTfunction(http.baseURL + "metadata/alltrash/all/?token=" + token + "&deviceId=" + deviceId + "&fromCompanyId=" + fromCompanyId + "&numberOfResults=" + numberOfResults + "&offset=" + offset + "&locale=" + locale + "", "GET", "", Nothing, True, 0, largeRequest)
+            Dim data As String = http.callRESTfunction(http.baseURL + "metadata/alltrash/all/?token=" + Uri.EscapeDataString(If(token, "")) + "&deviceId=" + Uri.EscapeDataString(If(deviceId, "")) + "&fromCompanyId=" + Uri.EscapeDataString(If(fromCompanyId, "")) + "&numberOfResults=" + Uri.EscapeDataString(If(numberOfResults, "")) + "&offset=" + Uri.EscapeDataString(If(offset, "")) + "&locale=" + Uri.EscapeDataString(If(locale, "")) + "", "GET", "", Nothing, True, 0, largeRequest)
             If data = "" Then
                 RaiseEvent getAllDocumentsInTrashDidFinish(Nothing)
                 Return New metadataListResponse
@@ -102,7 +102,7 @@ Namespace API_GARRITO
         End Function
 
         Public Sub getAllDocumentsInTrash_async(token As String, deviceId As String, fromCompanyId As String, numberOfResults As String, offset As String, locale As String, Optional largeRequest As Boolean = False)
-            Dim t As New Thread(Sub() getAllDocumentsInTrash(token, deviceId, fromCompanyId, numberOfResults, offset,  locale))
+            Dim t As New Thread(Sub() Model.http.runAsyncCall(Sub() getAllDocumentsInTrash(token, deviceId, fromCompanyId, numberOfResults, offset, locale, largeRequest), Sub() RaiseEvent getAllDocumentsInTrashDidFinish(Nothing)))
             t.Start()
         End Sub
 
@@ -110,7 +110,7 @@ Namespace API_GARRITO
             ' searchWordsSeparatedByComma goes into the query as a single value, so its commas are
             ' sent as they are. An empty ownerMail or collectionId still sends the key with an
             ' empty value.
-            Dim data As String = http.callRESTfunction(http.baseURL + "metadata/search/?token=" + token + "&deviceId=" + deviceId + "&fromCompanyId=" + fromCompanyId + "&numberOfResults=" + numberOfResults + "&offset=" + offset + "&searchWordsSeparatedByComma=" + searchWordsSeparatedByComma + "&ownerMail=" + ownerMail + "&collectionId=" + collectionId + "&locale=" + locale + "", "GET", "", Nothing, True, 0, largeRequest)
+            Dim data As String = http.callRESTfunction(http.baseURL + "metadata/search/?token=" + Uri.EscapeDataString(If(token, "")) + "&deviceId=" + Uri.EscapeDataString(If(deviceId, "")) + "&fromCompanyId=" + Uri.EscapeDataString(If(fromCompanyId, "")) + "&numberOfResults=" + Uri.EscapeDataString(If(numberOfResults, "")) + "&offset=" + Uri.EscapeDataString(If(offset, "")) + "&searchWordsSeparatedByComma=" + Uri.EscapeDataString(If(searchWordsSeparatedByComma, "")) + "&ownerMail=" + Uri.EscapeDataString(If(ownerMail, "")) + "&collectionId=" + Uri.EscapeDataString(If(collectionId, "")) + "&locale=" + Uri.EscapeDataString(If(locale, "")) + "", "GET", "", Nothing, True, 0, largeRequest)
             If data = "" Then
                 RaiseEvent searchDidFinish(Nothing)
                 Return New metadataListResponse
@@ -124,7 +124,7 @@ Namespace API_GARRITO
         End Function
 
         Public Sub search_async(token As String, deviceId As String, fromCompanyId As String, numberOfResults As String, offset As String, searchWordsSeparatedByComma As String, ownerMail As String, collectionId As String, locale As String, Optional largeRequest As Boolean = False)
-            Dim t As New Thread(Sub() search(token, deviceId, fromCompanyId, numberOfResults, offset, searchWordsSeparatedByComma, ownerMail, collectionId, locale))
+            Dim t As New Thread(Sub() Model.http.runAsyncCall(Sub() search(token, deviceId, fromCompanyId, numberOfResults, offset, searchWordsSeparatedByComma, ownerMail, collectionId, locale, largeRequest), Sub() RaiseEvent searchDidFinish(Nothing)))
             t.Start()
         End Sub
 
@@ -133,7 +133,7 @@ Namespace API_GARRITO
         ''' is the first argument.
         ''' </summary>
         Public Function searchSimilar(token As String, deviceId As String, fromCompanyId As String, fileId As String, numberOfResults As String, offset As String, locale As String, Optional largeRequest As Boolean = False) As metadataListResponse
-            Dim data As String = http.callRESTfunction(http.baseURL + "metadata/searchSimilar/?token=" + token + "&deviceId=" + deviceId + "&fromCompanyId=" + fromCompanyId + "&fileId=" + fileId + "&numberOfResults=" + numberOfResults + "&offset=" + offset + "&locale=" + locale + "", "GET", "", Nothing, True, 0, largeRequest)
+            Dim data As String = http.callRESTfunction(http.baseURL + "metadata/searchSimilar/?token=" + Uri.EscapeDataString(If(token, "")) + "&deviceId=" + Uri.EscapeDataString(If(deviceId, "")) + "&fromCompanyId=" + Uri.EscapeDataString(If(fromCompanyId, "")) + "&fileId=" + Uri.EscapeDataString(If(fileId, "")) + "&numberOfResults=" + Uri.EscapeDataString(If(numberOfResults, "")) + "&offset=" + Uri.EscapeDataString(If(offset, "")) + "&locale=" + Uri.EscapeDataString(If(locale, "")) + "", "GET", "", Nothing, True, 0, largeRequest)
             If data = "" Then
                 RaiseEvent searchSimilarDidFinish(Nothing)
                 Return New metadataListResponse
@@ -147,7 +147,7 @@ Namespace API_GARRITO
         End Function
 
         Public Sub searchSimilar_async(token As String, deviceId As String, fromCompanyId As String, fileId As String, numberOfResults As String, offset As String, locale As String, Optional largeRequest As Boolean = False)
-            Dim t As New Thread(Sub() searchSimilar(token, deviceId, fromCompanyId, fileId, numberOfResults, offset, locale))
+            Dim t As New Thread(Sub() Model.http.runAsyncCall(Sub() searchSimilar(token, deviceId, fromCompanyId, fileId, numberOfResults, offset, locale, largeRequest), Sub() RaiseEvent searchSimilarDidFinish(Nothing)))
             t.Start()
         End Sub
 
@@ -157,7 +157,7 @@ Namespace API_GARRITO
         ''' fromCompanyId, and locale comes third in the argument list.
         ''' </summary>
         Public Function advancedSearch(token As String, deviceId As String, locale As String, companyId As String, collectionConditions As String, numberOfResults As String, offset As String, Optional largeRequest As Boolean = False) As metadataListResponse
-            Dim data As String = http.callRESTfunction(http.baseURL + "metadata/advancedSearch/?token=" + token + "&deviceId=" + deviceId + "&locale=" + locale + "&companyId=" + companyId + "&collectionConditions=" + collectionConditions + "&numberOfResults=" + numberOfResults + "&offset=" + offset + "", "POST", "", Nothing, True, 0, largeRequest)
+            Dim data As String = http.callRESTfunction(http.baseURL + "metadata/advancedSearch/?token=" + Uri.EscapeDataString(If(token, "")) + "&deviceId=" + Uri.EscapeDataString(If(deviceId, "")) + "&locale=" + Uri.EscapeDataString(If(locale, "")) + "&companyId=" + Uri.EscapeDataString(If(companyId, "")) + "&collectionConditions=" + Uri.EscapeDataString(If(collectionConditions, "")) + "&numberOfResults=" + Uri.EscapeDataString(If(numberOfResults, "")) + "&offset=" + Uri.EscapeDataString(If(offset, "")) + "", "POST", "", Nothing, True, 0, largeRequest)
             If data = "" Then
                 RaiseEvent advancedSearchDidFinish(Nothing)
                 Return New metadataListResponse
@@ -171,7 +171,7 @@ Namespace API_GARRITO
         End Function
 
         Public Sub advancedSearch_async(token As String, deviceId As String, locale As String, companyId As String, collectionConditions As String, numberOfResults As String, offset As String, Optional largeRequest As Boolean = False)
-            Dim t As New Thread(Sub() advancedSearch(token, deviceId, locale, companyId, collectionConditions, numberOfResults, offset))
+            Dim t As New Thread(Sub() Model.http.runAsyncCall(Sub() advancedSearch(token, deviceId, locale, companyId, collectionConditions, numberOfResults, offset, largeRequest), Sub() RaiseEvent advancedSearchDidFinish(Nothing)))
             t.Start()
         End Sub
 
@@ -180,7 +180,7 @@ Namespace API_GARRITO
         ''' "metadata/user/{userMail}/?token=...".
         ''' </summary>
         Public Function getUserDocuments(userMail As String, token As String, deviceId As String, fromCompanyId As String, numberOfResults As String, offset As String, locale As String, Optional largeRequest As Boolean = False) As metadataListResponse
-            Dim data As String = http.callRESTfunction(http.baseURL + "metadata/user/" + userMail + "/?token=" + token + "&deviceId=" + deviceId + "&fromCompanyId=" + fromCompanyId + "&numberOfResults=" + numberOfResults + "&offset=" + offset + "&locale=" + locale + "", "GET", "", Nothing, True, 0, largeRequest)
+            Dim data As String = http.callRESTfunction(http.baseURL + "metadata/user/" + userMail + "/?token=" + Uri.EscapeDataString(If(token, "")) + "&deviceId=" + Uri.EscapeDataString(If(deviceId, "")) + "&fromCompanyId=" + Uri.EscapeDataString(If(fromCompanyId, "")) + "&numberOfResults=" + Uri.EscapeDataString(If(numberOfResults, "")) + "&offset=" + Uri.EscapeDataString(If(offset, "")) + "&locale=" + Uri.EscapeDataString(If(locale, "")) + "", "GET", "", Nothing, True, 0, largeRequest)
             If data = "" Then
                 RaiseEvent getUserDocumentsDidFinish(Nothing)
                 Return New metadataListResponse
@@ -194,7 +194,7 @@ Namespace API_GARRITO
         End Function
 
         Public Sub getUserDocuments_async(userMail As String, token As String, deviceId As String, fromCompanyId As String, numberOfResults As String, offset As String, locale As String, Optional largeRequest As Boolean = False)
-            Dim t As New Thread(Sub() getUserDocuments(userMail, token, deviceId, fromCompanyId, numberOfResults, offset, locale))
+            Dim t As New Thread(Sub() Model.http.runAsyncCall(Sub() getUserDocuments(userMail, token, deviceId, fromCompanyId, numberOfResults, offset, locale, largeRequest), Sub() RaiseEvent getUserDocumentsDidFinish(Nothing)))
             t.Start()
         End Sub
 
@@ -203,7 +203,7 @@ Namespace API_GARRITO
         ''' "metadata/trash/user/" differs.
         ''' </summary>
         Public Function getUserDocumentsInTrash(userMail As String, token As String, deviceId As String, fromCompanyId As String, numberOfResults As String, offset As String, locale As String, Optional largeRequest As Boolean = False) As metadataListResponse
-            Dim data As String = http.callRESTfunction(http.baseURL + "metadata/trash/user/" + userMail + "/?token=" + token + "&deviceId=" + deviceId + "&fromCompanyId=" + fromCompanyId + "&numberOfResults=" + numberOfResults + "&offset=" + offset + "&locale=" + locale + "", "GET", "", Nothing, True, 0, largeRequest)
+            Dim data As String = http.callRESTfunction(http.baseURL + "metadata/trash/user/" + userMail + "/?token=" + Uri.EscapeDataString(If(token, "")) + "&deviceId=" + Uri.EscapeDataString(If(deviceId, "")) + "&fromCompanyId=" + Uri.EscapeDataString(If(fromCompanyId, "")) + "&numberOfResults=" + Uri.EscapeDataString(If(numberOfResults, "")) + "&offset=" + Uri.EscapeDataString(If(offset, "")) + "&locale=" + Uri.EscapeDataString(If(locale, "")) + "", "GET", "", Nothing, True, 0, largeRequest)
             If data = "" Then
                 RaiseEvent getUserDocumentsInTrashDidFinish(Nothing)
                 Return New metadataListResponse
@@ -217,7 +217,7 @@ Namespace API_GARRITO
         End Function
 
         Public Sub getUserDocumentsInTrash_async(userMail As String, token As String, deviceId As String, fromCompanyId As String, numberOfResults As String, offset As String, locale As String, Optional largeRequest As Boolean = False)
-            Dim t As New Thread(Sub() getUserDocumentsInTrash(userMail, token, deviceId, fromCompanyId, numberOfResults, offset, locale))
+            Dim t As New Thread(Sub() Model.http.runAsyncCall(Sub() getUserDocumentsInTrash(userMail, token, deviceId, fromCompanyId, numberOfResults, offset, locale, largeRequest), Sub() RaiseEvent getUserDocumentsInTrashDidFinish(Nothing)))
             t.Start()
         End Sub
 
@@ -227,7 +227,7 @@ Namespace API_GARRITO
         ''' publicLinkListResponse rather than metadataListResponse.
         ''' </summary>
         Public Function getUserPublicLinks(fromCompanyId As String, userMail As String, token As String, deviceId As String, numberOfResults As String, offset As String, locale As String, Optional largeRequest As Boolean = False) As publicLinkListResponse
-            Dim data As String = http.callRESTfunction(http.baseURL + "metadata/publicLinks/" + fromCompanyId + "/" + userMail + "/?token=" + token + "&deviceId=" + deviceId + "&numberOfResults=" + numberOfResults + "&offset=" + offset + "&locale=" + locale + "", "GET", "", Nothing, True, 0, largeRequest)
+            Dim data As String = http.callRESTfunction(http.baseURL + "metadata/publicLinks/" + fromCompanyId + "/" + userMail + "/?token=" + Uri.EscapeDataString(If(token, "")) + "&deviceId=" + Uri.EscapeDataString(If(deviceId, "")) + "&numberOfResults=" + Uri.EscapeDataString(If(numberOfResults, "")) + "&offset=" + Uri.EscapeDataString(If(offset, "")) + "&locale=" + Uri.EscapeDataString(If(locale, "")) + "", "GET", "", Nothing, True, 0, largeRequest)
             If data = "" Then
                 RaiseEvent getUserPublicLinksDidFinish(Nothing)
                 Return New publicLinkListResponse
@@ -241,7 +241,7 @@ Namespace API_GARRITO
         End Function
 
         Public Sub getUserPublicLinks_async(fromCompanyId As String, userMail As String, token As String, deviceId As String, numberOfResults As String, offset As String, locale As String, Optional largeRequest As Boolean = False)
-            Dim t As New Thread(Sub() getUserPublicLinks(fromCompanyId, userMail, token, deviceId, numberOfResults, offset, locale))
+            Dim t As New Thread(Sub() Model.http.runAsyncCall(Sub() getUserPublicLinks(fromCompanyId, userMail, token, deviceId, numberOfResults, offset, locale, largeRequest), Sub() RaiseEvent getUserPublicLinksDidFinish(Nothing)))
             t.Start()
         End Sub
 
@@ -251,7 +251,7 @@ Namespace API_GARRITO
         ''' interchangeable.
         ''' </summary>
         Public Function getCompanyPublicLinks(fromCompanyId As String, token As String, deviceId As String, numberOfResults As String, offset As String, locale As String, Optional largeRequest As Boolean = False) As publicLinkListResponse
-            Dim data As String = http.callRESTfunction(http.baseURL + "metadata/publicLinks/" + fromCompanyId + "/?token=" + token + "&deviceId=" + deviceId + "&numberOfResults=" + numberOfResults + "&offset=" + offset + "&locale=" + locale + "", "GET", "", Nothing, True, 0, largeRequest)
+            Dim data As String = http.callRESTfunction(http.baseURL + "metadata/publicLinks/" + fromCompanyId + "/?token=" + Uri.EscapeDataString(If(token, "")) + "&deviceId=" + Uri.EscapeDataString(If(deviceId, "")) + "&numberOfResults=" + Uri.EscapeDataString(If(numberOfResults, "")) + "&offset=" + Uri.EscapeDataString(If(offset, "")) + "&locale=" + Uri.EscapeDataString(If(locale, "")) + "", "GET", "", Nothing, True, 0, largeRequest)
             If data = "" Then
                 RaiseEvent getCompanyPublicLinksDidFinish(Nothing)
                 Return New publicLinkListResponse
@@ -265,7 +265,7 @@ Namespace API_GARRITO
         End Function
 
         Public Sub getCompanyPublicLinks_async(fromCompanyId As String, token As String, deviceId As String, numberOfResults As String, offset As String, locale As String, Optional largeRequest As Boolean = False)
-            Dim t As New Thread(Sub() getCompanyPublicLinks(fromCompanyId, token, deviceId, numberOfResults, offset, locale))
+            Dim t As New Thread(Sub() Model.http.runAsyncCall(Sub() getCompanyPublicLinks(fromCompanyId, token, deviceId, numberOfResults, offset, locale, largeRequest), Sub() RaiseEvent getCompanyPublicLinksDidFinish(Nothing)))
             t.Start()
         End Sub
 
@@ -274,7 +274,7 @@ Namespace API_GARRITO
         ''' fromCompanyId is in the path.
         ''' </summary>
         Public Function getSpecificPublicLink(fromCompanyId As String, token As String, deviceId As String, linkId As String, locale As String, Optional largeRequest As Boolean = False) As publicLinkResponse
-            Dim data As String = http.callRESTfunction(http.baseURL + "metadata/specificPublicLink/" + fromCompanyId + "/?token=" + token + "&deviceId=" + deviceId + "&linkId=" + linkId + "&locale=" + locale + "", "GET", "", Nothing, True, 0, largeRequest)
+            Dim data As String = http.callRESTfunction(http.baseURL + "metadata/specificPublicLink/" + fromCompanyId + "/?token=" + Uri.EscapeDataString(If(token, "")) + "&deviceId=" + Uri.EscapeDataString(If(deviceId, "")) + "&linkId=" + Uri.EscapeDataString(If(linkId, "")) + "&locale=" + Uri.EscapeDataString(If(locale, "")) + "", "GET", "", Nothing, True, 0, largeRequest)
             If data = "" Then
                 RaiseEvent getSpecificPublicLinkDidFinish(Nothing)
                 Return New publicLinkResponse
@@ -288,7 +288,7 @@ Namespace API_GARRITO
         End Function
 
         Public Sub getSpecificPublicLink_async(fromCompanyId As String, token As String, deviceId As String, linkId As String, locale As String, Optional largeRequest As Boolean = False)
-            Dim t As New Thread(Sub() getSpecificPublicLink(fromCompanyId, token, deviceId, linkId, locale))
+            Dim t As New Thread(Sub() Model.http.runAsyncCall(Sub() getSpecificPublicLink(fromCompanyId, token, deviceId, linkId, locale, largeRequest), Sub() RaiseEvent getSpecificPublicLinkDidFinish(Nothing)))
             t.Start()
         End Sub
 
@@ -296,7 +296,7 @@ Namespace API_GARRITO
         ''' fileId is the first argument and a path segment, giving "metadata/versions/{fileId}/".
         ''' </summary>
         Public Function getOldVersionsOfFile(fileId As String, token As String, deviceId As String, fromCompanyId As String, numberOfResults As String, offset As String, locale As String, Optional largeRequest As Boolean = False) As metadataListResponse
-            Dim data As String = http.callRESTfunction(http.baseURL + "metadata/versions/" + fileId + "/?token=" + token + "&deviceId=" + deviceId + "&fromCompanyId=" + fromCompanyId + "&numberOfResults=" + numberOfResults + "&offset=" + offset + "&locale=" + locale + "", "GET", "", Nothing, True, 0, largeRequest)
+            Dim data As String = http.callRESTfunction(http.baseURL + "metadata/versions/" + fileId + "/?token=" + Uri.EscapeDataString(If(token, "")) + "&deviceId=" + Uri.EscapeDataString(If(deviceId, "")) + "&fromCompanyId=" + Uri.EscapeDataString(If(fromCompanyId, "")) + "&numberOfResults=" + Uri.EscapeDataString(If(numberOfResults, "")) + "&offset=" + Uri.EscapeDataString(If(offset, "")) + "&locale=" + Uri.EscapeDataString(If(locale, "")) + "", "GET", "", Nothing, True, 0, largeRequest)
             If data = "" Then
                 RaiseEvent getOldVersionsOfFileDidFinish(Nothing)
                 Return New metadataListResponse
@@ -310,7 +310,7 @@ Namespace API_GARRITO
         End Function
 
         Public Sub getOldVersionsOfFile_async(fileId As String, token As String, deviceId As String, fromCompanyId As String, numberOfResults As String, offset As String, locale As String, Optional largeRequest As Boolean = False)
-            Dim t As New Thread(Sub() getOldVersionsOfFile(fileId, token, deviceId, fromCompanyId, numberOfResults, offset, locale))
+            Dim t As New Thread(Sub() Model.http.runAsyncCall(Sub() getOldVersionsOfFile(fileId, token, deviceId, fromCompanyId, numberOfResults, offset, locale, largeRequest), Sub() RaiseEvent getOldVersionsOfFileDidFinish(Nothing)))
             t.Start()
         End Sub
 
@@ -320,7 +320,7 @@ Namespace API_GARRITO
         ''' are not taken.
         ''' </summary>
         Public Function getSpecificDocuments(documentIdsSeparatedByComma As String, token As String, deviceId As String, fromCompanyId As String, locale As String, Optional largeRequest As Boolean = False) As metadataListResponse
-            Dim data As String = http.callRESTfunction(http.baseURL + "metadata/specific/" + documentIdsSeparatedByComma + "/?token=" + token + "&deviceId=" + deviceId + "&fromCompanyId=" + fromCompanyId + "&locale=" + locale + "", "GET", "", Nothing, True, 0, largeRequest)
+            Dim data As String = http.callRESTfunction(http.baseURL + "metadata/specific/" + documentIdsSeparatedByComma + "/?token=" + Uri.EscapeDataString(If(token, "")) + "&deviceId=" + Uri.EscapeDataString(If(deviceId, "")) + "&fromCompanyId=" + Uri.EscapeDataString(If(fromCompanyId, "")) + "&locale=" + Uri.EscapeDataString(If(locale, "")) + "", "GET", "", Nothing, True, 0, largeRequest)
             If data = "" Then
                 RaiseEvent getSpecificDocumentsDidFinish(Nothing)
                 Return New metadataListResponse
@@ -337,7 +337,7 @@ Namespace API_GARRITO
         ''' The argument order matches getSpecificDocuments, with the id list first and locale last.
         ''' </summary>
         Public Sub getSpecificDocuments_async(documentIdsSeparatedByComma As String, token As String, deviceId As String, fromCompanyId As String, locale As String, Optional largeRequest As Boolean = False)
-            Dim t As New Thread(Sub() getSpecificDocuments(documentIdsSeparatedByComma, token, deviceId, fromCompanyId, locale))
+            Dim t As New Thread(Sub() Model.http.runAsyncCall(Sub() getSpecificDocuments(documentIdsSeparatedByComma, token, deviceId, fromCompanyId, locale, largeRequest), Sub() RaiseEvent getSpecificDocumentsDidFinish(Nothing)))
             t.Start()
         End Sub
 

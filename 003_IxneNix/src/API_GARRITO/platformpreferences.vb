@@ -26,8 +26,8 @@ Public Class platformpreferences
         Else
             Dim json As New System.Web.Script.Serialization.JavaScriptSerializer
             json.MaxJsonLength = Int32.MaxValue - 3
-            ' Invalid JSON, or a top-level JSON value that is not an object, throws here, and
-            ' nothing catches it.
+            ' Invalid JSON, or a top-level JSON value that is not an object, throws here to the
+            ' caller; on the _async path Model.http.runAsyncCall catches it.
             Dim getList As Dictionary(Of String, Object) = json.DeserializeObject(callResult)
             Dim newObject As Object = http.deserializeDictionary(GetType(basicResponse), getList)
             RaiseEvent updatePreferencesDidFinish(newObject)
@@ -38,7 +38,7 @@ Public Class platformpreferences
     Public Sub updatePreferences_async(ByVal secret As String, ByVal locale As String, ByVal keyColor As String, ByVal apiLoginPageUrl As String, ByVal apiUrl As String, ByVal apiAppCode As String, ByVal SMTPHost As String, ByVal SMTPUser As String, ByVal SMTPPassword As String, ByVal SMTPSSL As String, ByVal autoUpdate As String, ByVal updateHour As String, ByVal updateMeridiem As String, ByVal password As String, Optional ByVal largeRequest As Boolean = False)
         ' The return value is discarded and the event is raised on this new thread. Windows Forms
         ' handlers must marshal to the UI thread before touching controls.
-        Dim thread As New System.Threading.Thread(Sub() updatePreferences(secret, locale, keyColor, apiLoginPageUrl, apiUrl, apiAppCode, SMTPHost, SMTPUser, SMTPPassword, SMTPSSL, autoUpdate, updateHour, updateMeridiem, password, False))
+        Dim thread As New System.Threading.Thread(Sub() Model.http.runAsyncCall(Sub() updatePreferences(secret, locale, keyColor, apiLoginPageUrl, apiUrl, apiAppCode, SMTPHost, SMTPUser, SMTPPassword, SMTPSSL, autoUpdate, updateHour, updateMeridiem, password, largeRequest), Sub() RaiseEvent updatePreferencesDidFinish(Nothing)))
         thread.Start()
     End Sub
 
@@ -58,7 +58,7 @@ Public Class platformpreferences
     End Function
     Public Event getPreferencesDidFinish(ByVal value As IxneNix.API_GARRITO.preferencesResponse)
     Public Sub getPreferences_async(ByVal secret As String, ByVal companyId As String, ByVal locale As String, Optional ByVal largeRequest As Boolean = False)
-        Dim thread As New System.Threading.Thread(Sub() getPreferences(secret, companyId, locale, False))
+        Dim thread As New System.Threading.Thread(Sub() Model.http.runAsyncCall(Sub() getPreferences(secret, companyId, locale, largeRequest), Sub() RaiseEvent getPreferencesDidFinish(Nothing)))
         thread.Start()
     End Sub
 

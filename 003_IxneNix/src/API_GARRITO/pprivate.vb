@@ -37,7 +37,7 @@ Public Class pprivate
     Public Event getMD5passwordOfOldCalnedexUserDidFinish(ByVal value As IxneNix.API_GARRITO.stringResponse)
     Public Sub getMD5passwordOfOldCalnedexUser_async(ByVal mail As String, ByVal secret As String, ByVal locale As String, Optional ByVal largeRequest As Boolean = False)
         ' The event fires on this background thread, and the return value is dropped.
-        Dim thread As New System.Threading.Thread(Sub() getMD5passwordOfOldCalnedexUser(mail, secret, locale, False))
+        Dim thread As New System.Threading.Thread(Sub() Model.http.runAsyncCall(Sub() getMD5passwordOfOldCalnedexUser(mail, secret, locale, largeRequest), Sub() RaiseEvent getMD5passwordOfOldCalnedexUserDidFinish(Nothing)))
         thread.Start()
     End Sub
 
@@ -58,7 +58,7 @@ Public Class pprivate
     End Function
     Public Event getCalnedexUserDidFinish(ByVal value As IxneNix.API_GARRITO.userResponse)
     Public Sub getCalnedexUser_async(ByVal mail As String, ByVal secret As String, ByVal locale As String, Optional ByVal largeRequest As Boolean = False)
-        Dim thread As New System.Threading.Thread(Sub() getCalnedexUser(mail, secret, locale, False))
+        Dim thread As New System.Threading.Thread(Sub() Model.http.runAsyncCall(Sub() getCalnedexUser(mail, secret, locale, largeRequest), Sub() RaiseEvent getCalnedexUserDidFinish(Nothing)))
         thread.Start()
     End Sub
 
@@ -80,7 +80,7 @@ Public Class pprivate
     End Function
     Public Event getInfoFromImagatzemDidFinish(ByVal value As IxneNix.API_GARRITO.nameValueResponse)
     Public Sub getInfoFromImagatzem_async(ByVal token As String, ByVal deviceId As String, ByVal SecCod As String, ByVal CliCod As String, ByVal NCamp As String, ByVal txtsearch As String, Optional ByVal largeRequest As Boolean = False)
-        Dim thread As New System.Threading.Thread(Sub() getInfoFromImagatzem(token, deviceId, SecCod, CliCod, NCamp, txtsearch, False))
+        Dim thread As New System.Threading.Thread(Sub() Model.http.runAsyncCall(Sub() getInfoFromImagatzem(token, deviceId, SecCod, CliCod, NCamp, txtsearch, largeRequest), Sub() RaiseEvent getInfoFromImagatzemDidFinish(Nothing)))
         thread.Start()
     End Sub
 

@@ -7,7 +7,7 @@ Imports System.Web.Script.Serialization
 Namespace API_GARRITO
     ''' <summary>
     ''' Wraps the upload endpoints. Every call is a POST to http.baseURL plus a fixed path, with all
-    ''' arguments joined into the query string as given. Each pair follows one pattern: a blocking
+    ''' arguments joined into the query string percent-encoded. Each pair follows one pattern: a blocking
     ''' function that returns the parsed reply and also raises a matching DidFinish event, and an
     ''' _async sub that runs that function on a new thread.
     ''' </summary>
@@ -25,7 +25,7 @@ Namespace API_GARRITO
         Public Event uploadChunkDidFinish(ByVal value As chunkUploadResponse)
 
         Public Function uploadChunk(ByVal upload_id As String, ByVal companyId As String, ByVal token As String, ByVal deviceId As String, ByVal locale As String, ByVal postStream As String, Optional ByVal largeRequest As Boolean = False) As chunkUploadResponse
-            Dim response As String = http.callRESTfunction(http.baseURL & "upload/chunkUpload/?upload_id=" & upload_id & "&companyId=" & companyId & "&token=" & token & "&deviceId=" & deviceId & "&locale=" & locale & "", "POST", postStream, Nothing, True, 0, largeRequest)
+            Dim response As String = http.callRESTfunction(http.baseURL & "upload/chunkUpload/?upload_id=" & Uri.EscapeDataString(If(upload_id, "")) & "&companyId=" & Uri.EscapeDataString(If(companyId, "")) & "&token=" & Uri.EscapeDataString(If(token, "")) & "&deviceId=" & Uri.EscapeDataString(If(deviceId, "")) & "&locale=" & Uri.EscapeDataString(If(locale, "")) & "", "POST", postStream, Nothing, True, 0, largeRequest)
 
             ' An empty reply gives event handlers Nothing, but gives the direct caller a new,
             ' default-filled instance. Callers that use both the return value and the event must
@@ -40,7 +40,7 @@ Namespace API_GARRITO
             js.MaxJsonLength = Integer.MaxValue - 3
             ' The reply must be a JSON object. A JSON array or a bare value makes this cast throw,
             ' and malformed text makes DeserializeObject throw. In both cases no event is raised
-            ' and the exception reaches the caller.
+            ' here and the exception reaches the caller.
             Dim ret As Dictionary(Of String, Object) = CType(js.DeserializeObject(response), Dictionary(Of String, Object))
             Dim obj = http.deserializeDictionary(GetType(chunkUploadResponse), ret)
             RaiseEvent uploadChunkDidFinish(CType(obj, chunkUploadResponse))
@@ -53,9 +53,9 @@ Namespace API_GARRITO
         ''' </summary>
         Public Sub uploadChunk_async(ByVal upload_id As String, ByVal companyId As String, ByVal token As String, ByVal deviceId As String, ByVal locale As String, ByVal postStream As String, Optional ByVal largeRequest As Boolean = False)
             ' A new Thread is a foreground thread by default, so the process stays alive until the
-            ' request finishes. An exception thrown on this thread is not caught here, and in .NET
-            ' an unhandled exception on any thread ends the process.
-            Dim bw As New System.Threading.Thread(Sub() uploadChunk(upload_id, companyId, token, deviceId, locale, postStream, False))
+            ' request finishes. An exception thrown on this thread is caught by
+            ' Model.http.runAsyncCall, which raises uploadChunkDidFinish with Nothing.
+            Dim bw As New System.Threading.Thread(Sub() Model.http.runAsyncCall(Sub() uploadChunk(upload_id, companyId, token, deviceId, locale, postStream, largeRequest), Sub() RaiseEvent uploadChunkDidFinish(Nothing)))
             bw.Start()
         End Sub
 
@@ -66,7 +66,7 @@ Namespace API_GARRITO
         ''' upload is identified only by upload_id and file_name in the query.
         ''' </summary>
         Public Function commitChunkedUpload(ByVal upload_id As String, ByVal token As String, ByVal deviceId As String, ByVal fromCompanyId As String, ByVal locale As String, ByVal file_name As String, Optional ByVal largeRequest As Boolean = False) As basicResponse
-            Dim response As String = http.callRESTfunction(http.baseURL & "upload/commitChunkedUpload/?upload_id=" & upload_id & "&token=" & token & "&deviceId=" & deviceId & "&fromCompanyId=" & fromCompanyId & "&locale=" & locale & "&file_name=" & file_name & "", "POST", "", Nothing, True, 0, largeRequest)
+            Dim response As String = http.callRESTfunction(http.baseURL & "upload/commitChunkedUpload/?upload_id=" & Uri.EscapeDataString(If(upload_id, "")) & "&token=" & Uri.EscapeDataString(If(token, "")) & "&deviceId=" & Uri.EscapeDataString(If(deviceId, "")) & "&fromCompanyId=" & Uri.EscapeDataString(If(fromCompanyId, "")) & "&locale=" & Uri.EscapeDataString(If(locale, "")) & "&file_name=" & Uri.EscapeDataString(If(file_name, "")) & "", "POST", "", Nothing, True, 0, largeRequest)
 
             If response = "" Then
                 RaiseEvent commitChunkedUploadDidFinish(Nothing)
@@ -81,7 +81,7 @@ Namespace API_GARRITO
         End Function
 
         Public Sub commitChunkedUpload_async(ByVal upload_id As String, ByVal token As String, ByVal deviceId As String, ByVal fromCompanyId As String, ByVal locale As String, ByVal file_name As String, Optional ByVal largeRequest As Boolean = False)
-            Dim bw As New System.Threading.Thread(Sub() commitChunkedUpload(upload_id, token, deviceId, fromCompanyId, locale, file_name, False))
+            Dim bw As New System.Threading.Thread(Sub() Model.http.runAsyncCall(Sub() commitChunkedUpload(upload_id, token, deviceId, fromCompanyId, locale, file_name, largeRequest), Sub() RaiseEvent commitChunkedUploadDidFinish(Nothing)))
             bw.Start()
         End Sub
 
@@ -92,7 +92,7 @@ Namespace API_GARRITO
         ''' reply is parsed as integerResponse instead of basicResponse.
         ''' </summary>
         Public Function commitChunkedUpload2(ByVal upload_id As String, ByVal token As String, ByVal deviceId As String, ByVal fromCompanyId As String, ByVal locale As String, ByVal file_name As String, Optional ByVal largeRequest As Boolean = False) As integerResponse
-            Dim response As String = http.callRESTfunction(http.baseURL & "upload/commitChunkedUpload2/?upload_id=" & upload_id & "&token=" & token & "&deviceId=" & deviceId & "&fromCompanyId=" & fromCompanyId & "&locale=" & locale & "&file_name=" & file_name & "", "POST", "", Nothing, True, 0, largeRequest)
+            Dim response As String = http.callRESTfunction(http.baseURL & "upload/commitChunkedUpload2/?upload_id=" & Uri.EscapeDataString(If(upload_id, "")) & "&token=" & Uri.EscapeDataString(If(token, "")) & "&deviceId=" & Uri.EscapeDataString(If(deviceId, "")) & "&fromCompanyId=" & Uri.EscapeDataString(If(fromCompanyId, "")) & "&locale=" & Uri.EscapeDataString(If(locale, "")) & "&file_name=" & Uri.EscapeDataString(If(file_name, "")) & "", "POST", "", Nothing, True, 0, largeRequest)
 
             If response = "" Then
                 RaiseEvent commitChunkedUpload2DidFinish(Nothing)
@@ -107,7 +107,7 @@ Namespace API_GARRITO
         End Function
 
         Public Sub commitChunkedUpload2_async(ByVal upload_id As String, ByVal token As String, ByVal deviceId As String, ByVal fromCompanyId As String, ByVal locale As String, ByVal file_name As String, Optional ByVal largeRequest As Boolean = False)
-            Dim bw As New System.Threading.Thread(Sub() commitChunkedUpload2(upload_id, token, deviceId, fromCompanyId, locale, file_name, False))
+            Dim bw As New System.Threading.Thread(Sub() Model.http.runAsyncCall(Sub() commitChunkedUpload2(upload_id, token, deviceId, fromCompanyId, locale, file_name, largeRequest), Sub() RaiseEvent commitChunkedUpload2DidFinish(Nothing)))
             bw.Start()
         End Sub
 
@@ -117,7 +117,7 @@ Namespace API_GARRITO
         ''' Both lists travel as single comma-joined query values, passed through unchanged.
         ''' </summary>
         Public Function saveEtBoxDocuments(ByVal token As String, ByVal deviceId As String, ByVal fromCompanyId As String, ByVal locale As String, ByVal etboxFileMD5sSeparatedByComma As String, ByVal filenamesSeparatedByComma As String, Optional ByVal largeRequest As Boolean = False) As basicResponse
-            Dim response As String = http.callRESTfunction(http.baseURL & "upload/saveEtBoxDocuments/?token=" & token & "&deviceId=" & deviceId & "&fromCompanyId=" & fromCompanyId & "&locale=" & locale & "&etboxFileMD5sSeparatedByComma=" & etboxFileMD5sSeparatedByComma & "&filenamesSeparatedByComma=" & filenamesSeparatedByComma & "", "POST", "", Nothing, True, 0, largeRequest)
+            Dim response As String = http.callRESTfunction(http.baseURL & "upload/saveEtBoxDocuments/?token=" & Uri.EscapeDataString(If(token, "")) & "&deviceId=" & Uri.EscapeDataString(If(deviceId, "")) & "&fromCompanyId=" & Uri.EscapeDataString(If(fromCompanyId, "")) & "&locale=" & Uri.EscapeDataString(If(locale, "")) & "&etboxFileMD5sSeparatedByComma=" & Uri.EscapeDataString(If(etboxFileMD5sSeparatedByComma, "")) & "&filenamesSeparatedByComma=" & Uri.EscapeDataString(If(filenamesSeparatedByComma, "")) & "", "POST", "", Nothing, True, 0, largeRequest)
 
             If response = "" Then
                 RaiseEvent saveEtBoxDocumentsDidFinish(Nothing)
@@ -132,7 +132,7 @@ Namespace API_GARRITO
         End Function
 
         Public Sub saveEtBoxDocuments_async(ByVal token As String, ByVal deviceId As String, ByVal fromCompanyId As String, ByVal locale As String, ByVal etboxFileMD5sSeparatedByComma As String, ByVal filenamesSeparatedByComma As String, Optional ByVal largeRequest As Boolean = False)
-            Dim bw As New System.Threading.Thread(Sub() saveEtBoxDocuments(token, deviceId, fromCompanyId, locale, etboxFileMD5sSeparatedByComma, filenamesSeparatedByComma, False))
+            Dim bw As New System.Threading.Thread(Sub() Model.http.runAsyncCall(Sub() saveEtBoxDocuments(token, deviceId, fromCompanyId, locale, etboxFileMD5sSeparatedByComma, filenamesSeparatedByComma, largeRequest), Sub() RaiseEvent saveEtBoxDocumentsDidFinish(Nothing)))
             bw.Start()
         End Sub
 
@@ -142,7 +142,7 @@ Namespace API_GARRITO
         ''' Same query as saveEtBoxDocuments. The reply is parsed as ListOfIntegerResponse.
         ''' </summary>
         Public Function saveEtBoxDocumentsAndReturnId(ByVal token As String, ByVal deviceId As String, ByVal fromCompanyId As String, ByVal locale As String, ByVal etboxFileMD5sSeparatedByComma As String, ByVal filenamesSeparatedByComma As String, Optional ByVal largeRequest As Boolean = False) As ListOfIntegerResponse
-            Dim response As String = http.callRESTfunction(http.baseURL & "upload/saveEtBoxDocumentsAndReturnId/?token=" & token & "&deviceId=" & deviceId & "&fromCompanyId=" & fromCompanyId & "&locale=" & locale & "&etboxFileMD5sSeparatedByComma=" & etboxFileMD5sSeparatedByComma & "&filenamesSeparatedByComma=" & filenamesSeparatedByComma & "", "POST", "", Nothing, True, 0, largeRequest)
+            Dim response As String = http.callRESTfunction(http.baseURL & "upload/saveEtBoxDocumentsAndReturnId/?token=" & Uri.EscapeDataString(If(token, "")) & "&deviceId=" & Uri.EscapeDataString(If(deviceId, "")) & "&fromCompanyId=" & Uri.EscapeDataString(If(fromCompanyId, "")) & "&locale=" & Uri.EscapeDataString(If(locale, "")) & "&etboxFileMD5sSeparatedByComma=" & Uri.EscapeDataString(If(etboxFileMD5sSeparatedByComma, "")) & "&filenamesSeparatedByComma=" & Uri.EscapeDataString(If(filenamesSeparatedByComma, "")) & "", "POST", "", Nothing, True, 0, largeRequest)
 
             If response = "" Then
                 RaiseEvent saveEtBoxDocumentsAndReturnIdDidFinish(Nothing)
@@ -157,7 +157,7 @@ Namespace API_GARRITO
         End Function
 
         Public Sub saveEtBoxDocumentsAndReturnId_async(ByVal token As String, ByVal deviceId As String, ByVal fromCompanyId As String, ByVal locale As String, ByVal etboxFileMD5sSeparatedByComma As String, ByVal filenamesSeparatedByComma As String, Optional ByVal largeRequest As Boolean = False)
-            Dim bw As New System.Threading.Thread(Sub() saveEtBoxDocumentsAndReturnId(token, deviceId, fromCompanyId, locale, etboxFileMD5sSeparatedByComma, filenamesSeparatedByComma, False))
+            Dim bw As New System.Threading.Thread(Sub() Model.http.runAsyncCall(Sub() saveEtBoxDocumentsAndReturnId(token, deviceId, fromCompanyId, locale, etboxFileMD5sSeparatedByComma, filenamesSeparatedByComma, largeRequest), Sub() RaiseEvent saveEtBoxDocumentsAndReturnIdDidFinish(Nothing)))
             bw.Start()
         End Sub
 
@@ -167,7 +167,7 @@ Namespace API_GARRITO
         ''' The event fires with Nothing on an empty reply, as with the other calls.
         ''' </summary>
         Public Function recreatePreview(ByVal fileId As String, ByVal companyId As String, ByVal token As String, ByVal deviceId As String, ByVal locale As String, Optional ByVal largeRequest As Boolean = False) As basicResponse
-            Dim response As String = http.callRESTfunction(http.baseURL & "upload/recreatePreview/?fileId=" & fileId & "&companyId=" & companyId & "&token=" & token & "&deviceId=" & deviceId & "&locale=" & locale & "", "POST", "", Nothing, True, 0, largeRequest)
+            Dim response As String = http.callRESTfunction(http.baseURL & "upload/recreatePreview/?fileId=" & Uri.EscapeDataString(If(fileId, "")) & "&companyId=" & Uri.EscapeDataString(If(companyId, "")) & "&token=" & Uri.EscapeDataString(If(token, "")) & "&deviceId=" & Uri.EscapeDataString(If(deviceId, "")) & "&locale=" & Uri.EscapeDataString(If(locale, "")) & "", "POST", "", Nothing, True, 0, largeRequest)
 
             If response = "" Then
                 RaiseEvent recreatePreviewDidFinish(Nothing)
@@ -182,7 +182,7 @@ Namespace API_GARRITO
         End Function
 
         Public Sub recreatePreview_async(ByVal fileId As String, ByVal companyId As String, ByVal token As String, ByVal deviceId As String, ByVal locale As String, Optional ByVal largeRequest As Boolean = False)
-            Dim bw As New System.Threading.Thread(Sub() recreatePreview(fileId, companyId, token, deviceId, locale, False))
+            Dim bw As New System.Threading.Thread(Sub() Model.http.runAsyncCall(Sub() recreatePreview(fileId, companyId, token, deviceId, locale, largeRequest), Sub() RaiseEvent recreatePreviewDidFinish(Nothing)))
             bw.Start()
         End Sub
 

@@ -11,16 +11,15 @@ Public Class download
         ' A new Thread is a foreground thread by default, so a pending call keeps the process
         ' alive. The return value is dropped, and the result arrives only through
         ' getSmallThumbnailsDidFinish, raised on this worker thread.
-        Dim t1 As New Threading.Thread(Sub() getSmallThumbnails(token, deviceId, locale, shaCommaSeparated, largeRequest))
+        Dim t1 As New Threading.Thread(Sub() http.runAsyncCall(Sub() getSmallThumbnails(token, deviceId, locale, shaCommaSeparated, largeRequest), Sub() RaiseEvent getSmallThumbnailsDidFinish(Nothing)))
         t1.Start()
     End Sub
 
     Public Event getSmallThumbnailsDidFinish(value As Model.API.listOfThumbnails)
 
     Public Function getSmallThumbnails(token As String, deviceId As String, locale As String, shaCommaSeparated As String, Optional largeRequest As Boolean = False) As Model.API.listOfThumbnails
-        ' Arguments are joined into the query text exactly as given, and nothing here escapes
-        ' them.
-        Dim answere As String = Model.http.callRESTfunction(Model.http.baseURL & "download/small_thumbnails/?token=" & token & "&deviceId=" & deviceId & "&locale=" & locale & "&shaCommaSeparated=" & shaCommaSeparated & "", "GET", "", Nothing, True, 0, largeRequest)
+        ' Arguments are joined into the query text percent-encoded.
+        Dim answere As String = Model.http.callRESTfunction(Model.http.baseURL & "download/small_thumbnails/?token=" & Uri.EscapeDataString(If(token, "")) & "&deviceId=" & Uri.EscapeDataString(If(deviceId, "")) & "&locale=" & Uri.EscapeDataString(If(locale, "")) & "&shaCommaSeparated=" & Uri.EscapeDataString(If(shaCommaSeparated, "")) & "", "GET", "", Nothing, True, 0, largeRequest)
         ' On an empty reply the event gets Nothing, but callers get a new empty list, so event
         ' handlers and direct callers see different values for the same outcome.
         If answere = "" Then
@@ -42,14 +41,14 @@ Public Class download
     End Function
 
     Public Sub getBigThumbnails_async(token As String, deviceId As String, locale As String, shaCommaSeparated As String, Optional largeRequest As Boolean = False)
-        Dim t1 As New Threading.Thread(Sub() getBigThumbnails(token, deviceId, locale, shaCommaSeparated, largeRequest))
+        Dim t1 As New Threading.Thread(Sub() http.runAsyncCall(Sub() getBigThumbnails(token, deviceId, locale, shaCommaSeparated, largeRequest), Sub() RaiseEvent getBigThumbnailsDidFinish(Nothing)))
         t1.Start()
     End Sub
 
     Public Event getBigThumbnailsDidFinish(value As Model.API.listOfThumbnails)
 
     Public Function getBigThumbnails(token As String, deviceId As String, locale As String, shaCommaSeparated As String, Optional largeRequest As Boolean = False) As Model.API.listOfThumbnails
-        Dim answere As String = Model.http.callRESTfunction(Model.http.baseURL & "download/big_thumbnails/?token=" & token & "&deviceId=" & deviceId & "&locale=" & locale & "&shaCommaSeparated=" & shaCommaSeparated & "", "GET", "", Nothing, True, 0, largeRequest)
+        Dim answere As String = Model.http.callRESTfunction(Model.http.baseURL & "download/big_thumbnails/?token=" & Uri.EscapeDataString(If(token, "")) & "&deviceId=" & Uri.EscapeDataString(If(deviceId, "")) & "&locale=" & Uri.EscapeDataString(If(locale, "")) & "&shaCommaSeparated=" & Uri.EscapeDataString(If(shaCommaSeparated, "")) & "", "GET", "", Nothing, True, 0, largeRequest)
         If answere = "" Then
             RaiseEvent getBigThumbnailsDidFinish(Nothing)
             Return New Model.API.listOfThumbnails
@@ -72,7 +71,7 @@ Public Class download
     Public Event downloadFileDidFinish(value As System.IO.Stream)
 
     Public Function downloadFile(fileId As String, token As String, deviceId As String, locale As String, Optional largeRequest As Boolean = False) As System.IO.Stream
-        Dim returnObj = Model.http.downloadStream(Model.http.baseURL & "download/files/" & fileId & "/?token=" & token & "&deviceId=" & deviceId & "&locale=" & locale & "")
+        Dim returnObj = Model.http.downloadStream(Model.http.baseURL & "download/files/" & fileId & "/?token=" & Uri.EscapeDataString(If(token, "")) & "&deviceId=" & Uri.EscapeDataString(If(deviceId, "")) & "&locale=" & Uri.EscapeDataString(If(locale, "")) & "", largeRequest)
         ' When the download fails both the event and the return value are Nothing, unlike the thumbnail
         ' calls, which return an empty list.
         If returnObj Is Nothing Then
@@ -93,7 +92,7 @@ Public Class download
     Public Function downloadBulk(token As String, deviceId As String, fileIdsSeparatedByComma As String, locale As String, Optional largeRequest As Boolean = False) As System.IO.Stream
         ' File ids go in as one comma-separated string, with the same failure handling as
         ' downloadFile.
-        Dim returnObj = Model.http.downloadStream(Model.http.baseURL & "download/bulk/?token=" & token & "&deviceId=" & deviceId & "&fileIdsSeparatedByComma=" & fileIdsSeparatedByComma & "&locale=" & locale & "")
+        Dim returnObj = Model.http.downloadStream(Model.http.baseURL & "download/bulk/?token=" & Uri.EscapeDataString(If(token, "")) & "&deviceId=" & Uri.EscapeDataString(If(deviceId, "")) & "&fileIdsSeparatedByComma=" & Uri.EscapeDataString(If(fileIdsSeparatedByComma, "")) & "&locale=" & Uri.EscapeDataString(If(locale, "")) & "", largeRequest)
         If returnObj Is Nothing Then
             RaiseEvent downloadBulkDidFinish(Nothing)
             Return Nothing
@@ -111,7 +110,7 @@ Public Class download
     Public Function downloadPublicFile(fileId As String, linkId As String, jsoninfo As String, recipientMail As String, Optional largeRequest As Boolean = False) As System.IO.Stream
         ' Public downloads send linkId, jsoninfo and recipientMail in place of token, deviceId and
         ' locale.
-        Dim returnObj = Model.http.downloadStream(Model.http.baseURL & "download/publicFiles/" & fileId & "/?linkId=" & linkId & "&jsoninfo=" & jsoninfo & "&recipientMail=" & recipientMail & "")
+        Dim returnObj = Model.http.downloadStream(Model.http.baseURL & "download/publicFiles/" & fileId & "/?linkId=" & Uri.EscapeDataString(If(linkId, "")) & "&jsoninfo=" & Uri.EscapeDataString(If(jsoninfo, "")) & "&recipientMail=" & Uri.EscapeDataString(If(recipientMail, "")) & "", largeRequest)
         If returnObj Is Nothing Then
             RaiseEvent downloadPublicFileDidFinish(Nothing)
             Return Nothing
@@ -126,7 +125,7 @@ Public Class download
     End Sub
     Public Event downloadPublicBulkDidFinish(value As System.IO.Stream)
     Public Function downloadPublicBulk(fileIdsSeparatedByComma As String, linkId As String, jsoninfo As String, recipientMail As String, Optional largeRequest As Boolean = False) As System.IO.Stream
-        Dim returnObj = Model.http.downloadStream(Model.http.baseURL & "download/publicBulk/?fileIdsSeparatedByComma=" & fileIdsSeparatedByComma & "&linkId=" & linkId & "&jsoninfo=" & jsoninfo & "&recipientMail=" & recipientMail & "")
+        Dim returnObj = Model.http.downloadStream(Model.http.baseURL & "download/publicBulk/?fileIdsSeparatedByComma=" & Uri.EscapeDataString(If(fileIdsSeparatedByComma, "")) & "&linkId=" & Uri.EscapeDataString(If(linkId, "")) & "&jsoninfo=" & Uri.EscapeDataString(If(jsoninfo, "")) & "&recipientMail=" & Uri.EscapeDataString(If(recipientMail, "")) & "", largeRequest)
         If returnObj Is Nothing Then
             RaiseEvent downloadPublicBulkDidFinish(Nothing)
             Return Nothing

@@ -73,10 +73,10 @@ Public Class fileActions
         ' Each call creates a new thread. IsBackground is left False, so it is a foreground thread
         ' and the process does not exit until the request returns. The result is delivered only
         ' through removeFileDidFinish, which is raised on this worker thread. Handlers that touch
-        ' UI controls must marshal back to the UI thread themselves. Nothing on this thread
-        ' catches an exception from the request or the parsing, and in .NET an unhandled exception
-        ' on any thread ends the process.
-        Dim removeFileThread As New Thread(Sub() removeFile(token, deviceID, fileIdsSeparatedByComma, locale, companyId))
+        ' UI controls must marshal back to the UI thread themselves. An exception from the
+        ' request or the parsing is caught by http.runAsyncCall, which raises the event with
+        ' Nothing.
+        Dim removeFileThread As New Thread(Sub() http.runAsyncCall(Sub() removeFile(token, deviceID, fileIdsSeparatedByComma, locale, companyId, largeRequest), Sub() RaiseEvent removeFileDidFinish(Nothing)))
         removeFileThread.Start()
     End Sub
 
@@ -109,7 +109,7 @@ Public Class fileActions
                                 ByVal locale As String, ByVal companyId As String, Optional ByVal largeRequest As Boolean = False)
         ' Runs removeFileDefinitive on its own foreground thread; the result arrives only through
         ' removeFileDefinitiveDidFinish.
-        Dim removeFileThread As New Thread(Sub() removeFileDefinitive(token, deviceID, fileIdsSeparatedByComma, locale, companyId))
+        Dim removeFileThread As New Thread(Sub() http.runAsyncCall(Sub() removeFileDefinitive(token, deviceID, fileIdsSeparatedByComma, locale, companyId, largeRequest), Sub() RaiseEvent removeFileDefinitiveDidFinish(Nothing)))
         removeFileThread.Start()
     End Sub
 
@@ -140,7 +140,7 @@ Public Class fileActions
                             ByVal locale As String, Optional ByVal largeRequest As Boolean = False)
         ' Runs restoreFile on its own foreground thread; handlers of restoreFileDidFinish run on
         ' that thread.
-        Dim restoreFileThread As New Thread(Sub() restoreFile(token, deviceID, fileIdsSeparatedByComma, locale))
+        Dim restoreFileThread As New Thread(Sub() http.runAsyncCall(Sub() restoreFile(token, deviceID, fileIdsSeparatedByComma, locale, largeRequest), Sub() RaiseEvent restoreFileDidFinish(Nothing)))
         restoreFileThread.Start()
     End Sub
 
@@ -171,7 +171,7 @@ Public Class fileActions
         Return filesResponse
     End Function
     Public Sub restoreVersionOfDocument_async(ByVal fileId As String, ByVal token As String, ByVal deviceId As String, ByVal locale As String, ByVal companyId As String, Optional ByVal largeRequest As Boolean = False)
-        Dim restoreVersionOfDocumentThread As New Thread(Sub() restoreVersionOfDocument(fileId, token, deviceId, locale, companyId))
+        Dim restoreVersionOfDocumentThread As New Thread(Sub() http.runAsyncCall(Sub() restoreVersionOfDocument(fileId, token, deviceId, locale, companyId, largeRequest), Sub() RaiseEvent restoreVersionOfDocumentDidFinish(Nothing)))
         restoreVersionOfDocumentThread.Start()
     End Sub
 
@@ -200,7 +200,7 @@ Public Class fileActions
     End Function
     Public Sub removePublicLinks_async(ByVal token As String, ByVal deviceID As String, ByVal linkIdsSeparatedByComma As String, _
         ByVal locale As String, Optional ByVal largeRequest As Boolean = False)
-        Dim removePublicLinksThread As New Thread(Sub() removePublicLinks(token, deviceID, linkIdsSeparatedByComma, locale))
+        Dim removePublicLinksThread As New Thread(Sub() http.runAsyncCall(Sub() removePublicLinks(token, deviceID, linkIdsSeparatedByComma, locale, largeRequest), Sub() RaiseEvent removePublicLinksDidFinish(Nothing)))
         removePublicLinksThread.Start()
     End Sub
 
@@ -242,7 +242,7 @@ Public Class fileActions
                                    ByVal password As String, ByVal expiryDateInUTC As String, ByVal message As String, _
                                    ByVal fromUserId As String, ByVal fromCompanyId As String, _
                                    ByVal locale As String, Optional ByVal largeRequest As Boolean = False)
-        Dim addPublicLinkThread As New Thread(Sub() addPublicLink(token, deviceID, fileIdsSeparatedByComma, password, expiryDateInUTC, message, fromUserId, fromCompanyId, locale))
+        Dim addPublicLinkThread As New Thread(Sub() http.runAsyncCall(Sub() addPublicLink(token, deviceID, fileIdsSeparatedByComma, password, expiryDateInUTC, message, fromUserId, fromCompanyId, locale, largeRequest), Sub() RaiseEvent addPublicLinkDidFinish(Nothing)))
         addPublicLinkThread.Start()
     End Sub
 
@@ -270,7 +270,7 @@ Public Class fileActions
         Return publicLinkResponse
     End Function
     Public Sub getPublicLink_async(ByVal linkId As String, ByVal password As String, ByVal jsoninfo As String, ByVal recipientMail As String, Optional ByVal largeRequest As Boolean = False)
-        Dim getPublicLinkThread As New Thread(Sub() getPublicLink(linkId, password, jsoninfo, recipientMail))
+        Dim getPublicLinkThread As New Thread(Sub() http.runAsyncCall(Sub() getPublicLink(linkId, password, jsoninfo, recipientMail, largeRequest), Sub() RaiseEvent getPublicLinkDidFinish(Nothing)))
         getPublicLinkThread.Start()
     End Sub
 
@@ -296,7 +296,7 @@ Public Class fileActions
         Return metadataResponse
     End Function
     Public Sub addAttemptToPublicLink_async(ByVal linkId As String, ByVal attempts As String, Optional ByVal largeRequest As Boolean = False)
-        Dim addAttemptToPublicLinkThread As New Thread(Sub() addAttemptToPublicLink(linkId, attempts))
+        Dim addAttemptToPublicLinkThread As New Thread(Sub() http.runAsyncCall(Sub() addAttemptToPublicLink(linkId, attempts, largeRequest), Sub() RaiseEvent addAttemptToPublicLinkDidFinish(Nothing)))
         addAttemptToPublicLinkThread.Start()
     End Sub
 
@@ -331,7 +331,7 @@ Public Class fileActions
     Public Sub sendPublicLinkByMail_async(ByVal linkId As String, ByVal token As String, ByVal deviceID As String, _
                                                     ByVal toMailsSeparatedByComma As String, ByVal CcoMailsSeparatedByComma As String, _
                                                     ByVal locale As String, Optional ByVal largeRequest As Boolean = False)
-        Dim sendPublicLinkByMailThread As New Thread(Sub() sendPublicLinkByMail(linkId, token, deviceID, toMailsSeparatedByComma, CcoMailsSeparatedByComma, locale))
+        Dim sendPublicLinkByMailThread As New Thread(Sub() http.runAsyncCall(Sub() sendPublicLinkByMail(linkId, token, deviceID, toMailsSeparatedByComma, CcoMailsSeparatedByComma, locale, largeRequest), Sub() RaiseEvent sendPublicLinkByMailDidFinish(Nothing)))
         sendPublicLinkByMailThread.Start()
     End Sub
 
@@ -366,8 +366,8 @@ Public Class fileActions
     Public Sub addMailSentEntry_async(ByVal linkId As String, ByVal token As String, ByVal deviceID As String, _
                                                     ByVal toMailsSeparatedByComma As String, ByVal CcoMailsSeparatedByComma As String, _
                                                     ByVal locale As String, Optional ByVal largeRequest As Boolean = False)
-        Dim addMailSentEntryThread As New Thread(Sub() addMailSentEntry(linkId, token, deviceID, toMailsSeparatedByComma, _
-                                                                        CcoMailsSeparatedByComma, locale))
+        Dim addMailSentEntryThread As New Thread(Sub() http.runAsyncCall(Sub() addMailSentEntry(linkId, token, deviceID, toMailsSeparatedByComma, _
+                                                                        CcoMailsSeparatedByComma, locale, largeRequest), Sub() RaiseEvent addMailSentEntryDidFinish(Nothing)))
         addMailSentEntryThread.Start()
     End Sub
 
@@ -403,8 +403,8 @@ Public Class fileActions
                                ByVal locale As String, ByVal newFileName As String, _
                                ByVal companyId As String, _
                                Optional ByVal largeRequest As Boolean = False)
-        Dim renameThread As New Thread(Sub() renameSingleFile(fileId, token, deviceID, _
-                                                              locale, newFileName, companyId))
+        Dim renameThread As New Thread(Sub() http.runAsyncCall(Sub() renameSingleFile(fileId, token, deviceID, _
+                                                              locale, newFileName, companyId, largeRequest), Sub() RaiseEvent renameSingleFileDidFinish(Nothing)))
         renameThread.Start()
     End Sub
 
@@ -475,7 +475,7 @@ Public Class fileActions
                                        Optional ByVal largeRequest As Boolean = False)
         ' Runs renameMultipleFile on its own foreground thread; the list of renamed files arrives
         ' only through renameMultipleFileDidFinish.
-        Dim renameThread As New Thread(Sub() renameMultipleFile(token, deviceID, locale, fileIdsSeparatedByComma, renameRulesJSON, companyId))
+        Dim renameThread As New Thread(Sub() http.runAsyncCall(Sub() renameMultipleFile(token, deviceID, locale, fileIdsSeparatedByComma, renameRulesJSON, companyId, largeRequest), Sub() RaiseEvent renameMultipleFileDidFinish(Nothing)))
         renameThread.Start()
     End Sub
 
@@ -519,7 +519,7 @@ Public Class fileActions
                                        ByVal encryptAsHtml As String, _
                                        ByVal companyId As String, _
                                        Optional ByVal largeRequest As Boolean = False)
-        Dim encryptThread As New Thread(Sub() encryptFiles(token, deviceID, locale, fileIdsSeparatedByComma, password, deleteOriginal, encryptAsHtml, companyId))
+        Dim encryptThread As New Thread(Sub() http.runAsyncCall(Sub() encryptFiles(token, deviceID, locale, fileIdsSeparatedByComma, password, deleteOriginal, encryptAsHtml, companyId, largeRequest), Sub() RaiseEvent encryptFilesDidFinish(Nothing)))
         encryptThread.Start()
     End Sub
 
@@ -551,7 +551,7 @@ Public Class fileActions
     End Function
     Public Sub decryptFiles_async(ByVal token As String, ByVal deviceID As String, ByVal locale As String, ByVal fileIdsSeparatedByComma As String, ByVal password As String, _
                                        ByVal companyId As String, Optional ByVal largeRequest As Boolean = False)
-        Dim decryptThread As New Thread(Sub() decryptFiles(token, deviceID, locale, fileIdsSeparatedByComma, password, companyId))
+        Dim decryptThread As New Thread(Sub() http.runAsyncCall(Sub() decryptFiles(token, deviceID, locale, fileIdsSeparatedByComma, password, companyId, largeRequest), Sub() RaiseEvent decryptFilesDidFinish(Nothing)))
         decryptThread.Start()
     End Sub
 
@@ -586,9 +586,9 @@ Public Class fileActions
                                           ByVal fileIdsSeparatedByComma As String, ByVal tagsSeparatedByComma As String, _
                                           ByVal companyId As String, _
                                           Optional ByVal largeRequest As Boolean = False)
-        Dim tagThread As New Thread(Sub() tagFiles(token, deviceID, locale, _
+        Dim tagThread As New Thread(Sub() http.runAsyncCall(Sub() tagFiles(token, deviceID, locale, _
                                                    fileIdsSeparatedByComma, tagsSeparatedByComma, _
-                                                   companyId))
+                                                   companyId, largeRequest), Sub() RaiseEvent tagFilesDidFinish(Nothing)))
         tagThread.Start()
     End Sub
 
@@ -622,9 +622,9 @@ Public Class fileActions
                                            ByVal fileIdsSeparatedByComma As String, ByVal tagsSeparatedByComma As String, _
                                            ByVal companyId As String, _
                                            Optional ByVal largeRequest As Boolean = False)
-        Dim tagThread As New Thread(Sub() untagMultipleFiles(token, deviceID, locale, _
+        Dim tagThread As New Thread(Sub() http.runAsyncCall(Sub() untagMultipleFiles(token, deviceID, locale, _
                                                    fileIdsSeparatedByComma, tagsSeparatedByComma, _
-                                                   companyId))
+                                                   companyId, largeRequest), Sub() RaiseEvent untagMultipleFilesDidFinish(Nothing)))
         tagThread.Start()
     End Sub
 
@@ -653,9 +653,9 @@ Public Class fileActions
                                            ByVal fileIdsSeparatedByComma As String, _
                                            ByVal companyId As String, _
                                            Optional ByVal largeRequest As Boolean = False)
-        Dim tagThread As New Thread(Sub() removeAllTagsFromMultipleFiles(token, deviceID, locale, _
+        Dim tagThread As New Thread(Sub() http.runAsyncCall(Sub() removeAllTagsFromMultipleFiles(token, deviceID, locale, _
                                                    fileIdsSeparatedByComma, _
-                                                   companyId))
+                                                   companyId, largeRequest), Sub() RaiseEvent removeAllTagsFromMultipleFilesDidFinish(Nothing)))
         tagThread.Start()
     End Sub
 
@@ -689,9 +689,9 @@ Public Class fileActions
                                            ByVal fileIdsSeparatedByComma As String, ByVal newOwnerId As String, _
                                            ByVal companyId As String, _
                                            Optional ByVal largeRequest As Boolean = False)
-        Dim tagThread As New Thread(Sub() changeFileOwner(token, deviceID, locale, _
+        Dim tagThread As New Thread(Sub() http.runAsyncCall(Sub() changeFileOwner(token, deviceID, locale, _
                                                    fileIdsSeparatedByComma, newOwnerId, _
-                                                   companyId))
+                                                   companyId, largeRequest), Sub() RaiseEvent changeFileOwnerDidFinish(Nothing)))
         tagThread.Start()
     End Sub
 
@@ -729,8 +729,8 @@ Public Class fileActions
                 ByVal token As String, ByVal deviceId As String, ByVal fromCompanyId As String, _
                 ByVal locale As String, _
                 Optional ByVal largeRequest As Boolean = False)
-        Dim tagThread As New Thread(Sub() getNotificationsForFile(fileId, userMail, _
-                                                   token, deviceId, fromCompanyId, locale))
+        Dim tagThread As New Thread(Sub() http.runAsyncCall(Sub() getNotificationsForFile(fileId, userMail, _
+                                                   token, deviceId, fromCompanyId, locale, largeRequest), Sub() RaiseEvent getNotificationsForFileDidFinish(Nothing)))
         tagThread.Start()
     End Sub
 
@@ -769,8 +769,8 @@ Public Class fileActions
                    ByVal token As String, ByVal deviceId As String, ByVal fromCompanyId As String, _
                    ByVal numberOfResults As String, ByVal offset As String, ByVal locale As String, _
                    Optional ByVal largeRequest As Boolean = False)
-        Dim tagThread As New Thread(Sub() getNotificationsForUser(userMail, _
-                                          token, deviceId, fromCompanyId, numberOfResults, offset, locale))
+        Dim tagThread As New Thread(Sub() http.runAsyncCall(Sub() getNotificationsForUser(userMail, _
+                                          token, deviceId, fromCompanyId, numberOfResults, offset, locale, largeRequest), Sub() RaiseEvent getNotificationsForUserDidFinish(Nothing)))
         tagThread.Start()
     End Sub
 
@@ -806,7 +806,7 @@ Public Class fileActions
     Public Sub getNotificationsForCompany_async(ByVal token As String, ByVal deviceId As String, ByVal fromCompanyId As String, _
                    ByVal numberOfResults As String, ByVal offset As String, ByVal locale As String, _
                    Optional ByVal largeRequest As Boolean = False)
-        Dim tagThread As New Thread(Sub() getNotificationsForCompany(token, deviceId, fromCompanyId, numberOfResults, offset, locale))
+        Dim tagThread As New Thread(Sub() http.runAsyncCall(Sub() getNotificationsForCompany(token, deviceId, fromCompanyId, numberOfResults, offset, locale, largeRequest), Sub() RaiseEvent getNotificationsForCompanyDidFinish(Nothing)))
         tagThread.Start()
     End Sub
 
@@ -843,8 +843,8 @@ Public Class fileActions
                  Optional ByVal largeRequest As Boolean = False)
         ' Runs setNotificationForFile on its own foreground thread; handlers of
         ' setNotificationForFileDidFinish run on that thread.
-        Dim setNotificationFileThread As New Thread(Sub() setNotificationForFile(fileIdsSeparatedByComma, userMail, _
-                    token, deviceId, fromCompanyId, locale, notificationDateInUTC, message))
+        Dim setNotificationFileThread As New Thread(Sub() http.runAsyncCall(Sub() setNotificationForFile(fileIdsSeparatedByComma, userMail, _
+                    token, deviceId, fromCompanyId, locale, notificationDateInUTC, message, largeRequest), Sub() RaiseEvent setNotificationForFileDidFinish(Nothing)))
         setNotificationFileThread.Start()
     End Sub
 
@@ -876,8 +876,8 @@ Public Class fileActions
              ByVal token As String, ByVal deviceId As String, ByVal fromCompanyId As String, _
              ByVal locale As String, _
              Optional ByVal largeRequest As Boolean = False)
-        Dim removeNotificationFileThread As New Thread(Sub() removeNotificationForFile(fileIdsSeparatedByComma, userMail, _
-                token, deviceId, fromCompanyId, locale))
+        Dim removeNotificationFileThread As New Thread(Sub() http.runAsyncCall(Sub() removeNotificationForFile(fileIdsSeparatedByComma, userMail, _
+                token, deviceId, fromCompanyId, locale, largeRequest), Sub() RaiseEvent removeNotificationForFileDidFinish(Nothing)))
         removeNotificationFileThread.Start()
     End Sub
 
@@ -909,7 +909,7 @@ Public Class fileActions
     Public Sub getDocumentTypes_async(ByVal token As String, ByVal deviceId As String, _
                     ByVal fromCompanyId As String, ByVal locale As String, _
                     Optional ByVal largeRequest As Boolean = False)
-        Dim getDocumentTypesThread As New Thread(Sub() getDocumentTypes(token, deviceId, fromCompanyId, locale))
+        Dim getDocumentTypesThread As New Thread(Sub() http.runAsyncCall(Sub() getDocumentTypes(token, deviceId, fromCompanyId, locale, largeRequest), Sub() RaiseEvent getDocumentTypesDidFinish(Nothing)))
         getDocumentTypesThread.Start()
     End Sub
 
@@ -940,7 +940,7 @@ Public Class fileActions
     Public Sub removeDocumentType_async(ByVal documentTypeId As String, ByVal token As String, ByVal deviceId As String, _
                                ByVal fromCompanyId As String, ByVal locale As String, _
                                Optional ByVal largeRequest As Boolean = False)
-        Dim removeDocumentTypeThread As New Thread(Sub() removeDocumentType(documentTypeId, token, deviceId, fromCompanyId, locale))
+        Dim removeDocumentTypeThread As New Thread(Sub() http.runAsyncCall(Sub() removeDocumentType(documentTypeId, token, deviceId, fromCompanyId, locale, largeRequest), Sub() RaiseEvent removeDocumentTypeDidFinish(Nothing)))
         removeDocumentTypeThread.Start()
     End Sub
 
@@ -973,7 +973,7 @@ Public Class fileActions
     Public Sub addDocumentType_async(ByVal token As String, ByVal deviceId As String, ByVal fromCompanyId As String, _
                                     ByVal name As String, ByVal fieldsArrayJSON As String, ByVal locale As String, _
                                     Optional ByVal largeRequest As Boolean = False)
-        Dim addDocumentTypeThread As New Thread(Sub() addDocumentType(token, deviceId, fromCompanyId, name, fieldsArrayJSON, locale))
+        Dim addDocumentTypeThread As New Thread(Sub() http.runAsyncCall(Sub() addDocumentType(token, deviceId, fromCompanyId, name, fieldsArrayJSON, locale, largeRequest), Sub() RaiseEvent addDocumentTypeDidFinish(Nothing)))
         addDocumentTypeThread.Start()
     End Sub
 
@@ -1009,7 +1009,7 @@ Public Class fileActions
                                                  ByVal documentTypeId As String, ByVal templateDocumentId As String, _
                                                  ByVal locale As String, ByVal postStream As String, _
                                                  Optional ByVal largeRequest As Boolean = False)
-        Dim addTheCoordinatesToDocumentTypeThread As New Thread(Sub() addCoordinatesToDocumentType(token, deviceId, fromCompanyId, documentTypeId, templateDocumentId, locale, postStream))
+        Dim addTheCoordinatesToDocumentTypeThread As New Thread(Sub() http.runAsyncCall(Sub() addCoordinatesToDocumentType(token, deviceId, fromCompanyId, documentTypeId, templateDocumentId, locale, postStream, largeRequest), Sub() RaiseEvent addCoordinatesToDocumentTypeDidFinish(Nothing)))
         addTheCoordinatesToDocumentTypeThread.Start()
     End Sub
 
@@ -1046,7 +1046,7 @@ Public Class fileActions
                                     ByVal documentId As String, ByVal documentTypeId As String, _
                                     ByVal nameValuePairJSON As String, ByVal locale As String, _
                                     Optional ByVal largeRequest As Boolean = False)
-        Dim tagWithDocumentTypeThread As New Thread(Sub() tagDocumentType(token, deviceId, fromCompanyId, documentId, documentTypeId, nameValuePairJSON, locale))
+        Dim tagWithDocumentTypeThread As New Thread(Sub() http.runAsyncCall(Sub() tagDocumentType(token, deviceId, fromCompanyId, documentId, documentTypeId, nameValuePairJSON, locale, largeRequest), Sub() RaiseEvent tagDocumentTypeDidFinish(Nothing)))
         tagWithDocumentTypeThread.Start()
     End Sub
 
@@ -1076,7 +1076,7 @@ Public Class fileActions
     Public Sub getDocumentType_async(ByVal fileId As String, ByVal token As String, ByVal deviceId As String, _
                     ByVal fromCompanyId As String, ByVal locale As String, _
                     Optional ByVal largeRequest As Boolean = False)
-        Dim getDocumentTypeThread As New Thread(Sub() getDocumentType(fileId, token, deviceId, fromCompanyId, locale))
+        Dim getDocumentTypeThread As New Thread(Sub() http.runAsyncCall(Sub() getDocumentType(fileId, token, deviceId, fromCompanyId, locale, largeRequest), Sub() RaiseEvent getDocumentTypeDidFinish(Nothing)))
         getDocumentTypeThread.Start()
     End Sub
 
@@ -1107,7 +1107,7 @@ Public Class fileActions
     Public Sub getFullPreview_async(ByVal fileId As String, ByVal token As String, ByVal deviceId As String, ByVal locale As String, ByVal companyId As String, ByVal offset As String, ByVal numberOfPages As String, Optional ByVal largeRequest As Boolean = False)
         ' Runs getFullPreview on its own foreground thread; the preview arrives only through
         ' getFullPreviewDidFinish, raised on that thread.
-        Dim ftpThread As New Thread(Sub() getFullPreview(fileId, token, deviceId, locale, companyId, offset, numberOfPages))
+        Dim ftpThread As New Thread(Sub() http.runAsyncCall(Sub() getFullPreview(fileId, token, deviceId, locale, companyId, offset, numberOfPages, largeRequest), Sub() RaiseEvent getFullPreviewDidFinish(Nothing)))
         ftpThread.Start()
     End Sub
 End Class

@@ -11,7 +11,7 @@ Public Class groups
 #Region "getGroupsFromCompany"
     Public Event getGroupsFromCompanyDidFinish(value As groupListResponse)
     Public Sub getGroupsFromCompany_async(companyId As String, token As String, deviceId As String, locale As String, Optional largeRequest As Boolean = False)
-        Dim oThread As New Threading.Thread(Sub() Me.getGroupsFromCompany(companyId, token, deviceId, locale, largeRequest))
+        Dim oThread As New Threading.Thread(Sub() http.runAsyncCall(Sub() Me.getGroupsFromCompany(companyId, token, deviceId, locale, largeRequest), Sub() RaiseEvent getGroupsFromCompanyDidFinish(Nothing)))
         oThread.Start()
     End Sub
     Public Function getGroupsFromCompany(companyId As String, token As String, deviceId As String, locale As String, Optional largeRequest As Boolean = False) As groupListResponse
@@ -27,7 +27,7 @@ Public Class groups
 #Region "addGroupToCompany"
     Public Event addGroupToCompanyDidFinish(value As basicResponse)
     Public Sub addGroupToCompany_async(companyId As String, token As String, deviceId As String, locale As String, name As String, description As String, Optional largeRequest As Boolean = False)
-        Dim oThread As New Threading.Thread(Sub() Me.addGroupToCompany(companyId, token, deviceId, locale, name, description, largeRequest))
+        Dim oThread As New Threading.Thread(Sub() http.runAsyncCall(Sub() Me.addGroupToCompany(companyId, token, deviceId, locale, name, description, largeRequest), Sub() RaiseEvent addGroupToCompanyDidFinish(Nothing)))
         oThread.Start()
     End Sub
     Public Function addGroupToCompany(companyId As String, token As String, deviceId As String, locale As String, name As String, description As String, Optional largeRequest As Boolean = False) As basicResponse
@@ -43,7 +43,7 @@ Public Class groups
 #Region "updateGroup"
     Public Event updateGroupDidFinish(value As basicResponse)
     Public Sub updateGroup_async(companyId As String, groupId As String, token As String, deviceId As String, locale As String, name As String, description As String, memberIdsSeparatedByComma As String, Optional largeRequest As Boolean = False)
-        Dim oThread As New Threading.Thread(Sub() Me.updateGroup(companyId, groupId, token, deviceId, locale, name, description, memberIdsSeparatedByComma, largeRequest))
+        Dim oThread As New Threading.Thread(Sub() http.runAsyncCall(Sub() Me.updateGroup(companyId, groupId, token, deviceId, locale, name, description, memberIdsSeparatedByComma, largeRequest), Sub() RaiseEvent updateGroupDidFinish(Nothing)))
         oThread.Start()
     End Sub
     Public Function updateGroup(companyId As String, groupId As String, token As String, deviceId As String, locale As String, name As String, description As String, memberIdsSeparatedByComma As String, Optional largeRequest As Boolean = False) As basicResponse
@@ -59,7 +59,7 @@ Public Class groups
 #Region "removeGroup"
     Public Event removeGroupDidFinish(value As basicResponse)
     Public Sub removeGroup_async(companyId As String, groupId As String, token As String, deviceId As String, locale As String, Optional largeRequest As Boolean = False)
-        Dim oThread As New Threading.Thread(Sub() Me.removeGroup(companyId, groupId, token, deviceId, locale, largeRequest))
+        Dim oThread As New Threading.Thread(Sub() http.runAsyncCall(Sub() Me.removeGroup(companyId, groupId, token, deviceId, locale, largeRequest), Sub() RaiseEvent removeGroupDidFinish(Nothing)))
         oThread.Start()
     End Sub
     Public Function removeGroup(companyId As String, groupId As String, token As String, deviceId As String, locale As String, Optional largeRequest As Boolean = False) As basicResponse

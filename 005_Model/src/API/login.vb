@@ -10,7 +10,7 @@ Public Class login
 #Region "createCompany"
     Public Event createCompanyDidFinish(value As basicResponse)
     Public Sub createCompany_async(name As String, mail As String, locale As String, userPassword As String, Optional largeRequest As Boolean = False)
-        Dim oThread As New Threading.Thread(Sub() Me.createCompany(name, mail, locale, userPassword, largeRequest))
+        Dim oThread As New Threading.Thread(Sub() http.runAsyncCall(Sub() Me.createCompany(name, mail, locale, userPassword, largeRequest), Sub() RaiseEvent createCompanyDidFinish(Nothing)))
         oThread.Start()
     End Sub
     Public Function createCompany(name As String, mail As String, locale As String, userPassword As String, Optional largeRequest As Boolean = False) As basicResponse
@@ -26,7 +26,7 @@ Public Class login
 #Region "tokenIsValid"
     Public Event tokenIsValidDidFinish(value As basicResponse)
     Public Sub tokenIsValid_async(token As String, deviceID As String, locale As String, Optional largeRequest As Boolean = False)
-        Dim oThread As New Threading.Thread(Sub() Me.tokenIsValid(token, deviceID, locale, largeRequest))
+        Dim oThread As New Threading.Thread(Sub() http.runAsyncCall(Sub() Me.tokenIsValid(token, deviceID, locale, largeRequest), Sub() RaiseEvent tokenIsValidDidFinish(Nothing)))
         oThread.Start()
     End Sub
     Public Function tokenIsValid(token As String, deviceID As String, locale As String, Optional largeRequest As Boolean = False) As basicResponse
@@ -42,7 +42,7 @@ Public Class login
 #Region "requestToken"
     Public Event requestTokenDidFinish(value As stringResponse)
     Public Sub requestToken_async(mail As String, password As String, deviceId As String, deviceBrand As String, locale As String, Optional largeRequest As Boolean = False)
-        Dim oThread As New Threading.Thread(Sub() Me.requestToken(mail, password, deviceId, deviceBrand, locale, largeRequest))
+        Dim oThread As New Threading.Thread(Sub() http.runAsyncCall(Sub() Me.requestToken(mail, password, deviceId, deviceBrand, locale, largeRequest), Sub() RaiseEvent requestTokenDidFinish(Nothing)))
         oThread.Start()
     End Sub
     Public Function requestToken(mail As String, password As String, deviceId As String, deviceBrand As String, locale As String, Optional largeRequest As Boolean = False) As stringResponse
@@ -58,7 +58,7 @@ Public Class login
 #Region "changeUserPassword"
     Public Event changeUserPasswordDidFinish(value As basicResponse)
     Public Sub changeUserPassword_async(mail As String, locale As String, userPassword As String, utctime As String, validationhash As String, Optional largeRequest As Boolean = False)
-        Dim oThread As New Threading.Thread(Sub() Me.changeUserPassword(mail, locale, userPassword, utctime, validationhash, largeRequest))
+        Dim oThread As New Threading.Thread(Sub() http.runAsyncCall(Sub() Me.changeUserPassword(mail, locale, userPassword, utctime, validationhash, largeRequest), Sub() RaiseEvent changeUserPasswordDidFinish(Nothing)))
         oThread.Start()
     End Sub
     Public Function changeUserPassword(mail As String, locale As String, userPassword As String, utctime As String, validationhash As String, Optional largeRequest As Boolean = False) As basicResponse

@@ -16,7 +16,7 @@ Public Class users
         ' token is a path segment here, while every other call sends it as a query value. All
         ' values are concatenated unchanged, so one holding '/', '?', '&' or '#' changes what the
         ' URL means.
-        Dim responseBody As String = callRESTfunction(baseURL + "users/token/" + token + "/?deviceId=" + deviceId + "&locale=" + locale, "GET", "", Nothing, True, , largeRequest)
+        Dim responseBody As String = callRESTfunction(baseURL + "users/token/" + token + "/?deviceId=" + Uri.EscapeDataString(If(deviceId, "")) + "&locale=" + Uri.EscapeDataString(If(locale, "")), "GET", "", Nothing, True, , largeRequest)
 
         ' VB string equality treats Nothing as equal to "", so a null body also lands here. The
         ' event then gets Nothing while the caller gets a fresh empty userResponse, so handlers
@@ -45,10 +45,10 @@ Public Class users
     End Function
     Public Sub getUserByToken_async(token As String, deviceId As String, locale As String, Optional ByVal largeRequest As Boolean = False)
         ' Handlers run on this new thread, not the caller's, so UI code must marshal back itself.
-        ' An exception from the call is not caught on this thread, which ends the process without
-        ' raising the event. The thread is a foreground thread, so the process waits for the
+        ' An exception from the call is caught by http.runAsyncCall, which raises the event with
+        ' Nothing. The thread is a foreground thread, so the process waits for the
         ' request before exiting.
-        Dim thread As New Thread(Sub() getUserByToken(token, deviceId, locale, largeRequest))
+        Dim thread As New Thread(Sub() http.runAsyncCall(Sub() getUserByToken(token, deviceId, locale, largeRequest), Sub() RaiseEvent getUserByTokenDidFinish(Nothing)))
         ' Each call starts its own thread. Overlapping calls of the same kind can finish in any
         ' order, and the event carries nothing that tells them apart.
         thread.Start()
@@ -59,7 +59,7 @@ Public Class users
     ''' userId selects the account in the path, while token only authenticates, as a query value.
     ''' </summary>
     Public Function getUserById(userId As String, token As String, deviceId As String, locale As String, Optional ByVal largeRequest As Boolean = False) As userResponse
-        Dim responseBody As String = callRESTfunction(baseURL + "users/id/" + userId + "/?token=" + token + "&deviceId=" + deviceId + "&locale=" + locale, "GET", "", Nothing, True, , largeRequest)
+        Dim responseBody As String = callRESTfunction(baseURL + "users/id/" + userId + "/?token=" + Uri.EscapeDataString(If(token, "")) + "&deviceId=" + Uri.EscapeDataString(If(deviceId, "")) + "&locale=" + Uri.EscapeDataString(If(locale, "")), "GET", "", Nothing, True, , largeRequest)
 
         If responseBody = "" Then
             RaiseEvent getUserByIdDidFinish(Nothing)
@@ -77,7 +77,7 @@ Public Class users
 
     End Function
     Public Sub getUserById_async(userId As String, token As String, deviceId As String, locale As String, Optional ByVal largeRequest As Boolean = False)
-        Dim thread As New Thread(Sub() getUserById(userId, token, deviceId, locale, largeRequest))
+        Dim thread As New Thread(Sub() http.runAsyncCall(Sub() getUserById(userId, token, deviceId, locale, largeRequest), Sub() RaiseEvent getUserByIdDidFinish(Nothing)))
         thread.Start()
     End Sub
 
@@ -87,7 +87,7 @@ Public Class users
     ''' nothing here converts it.
     ''' </summary>
     Public Function getUsersFromCompany(token As String, deviceId As String, companyId As String, locale As String, getImages As String, Optional ByVal largeRequest As Boolean = False) As userListResponse
-        Dim responseBody As String = callRESTfunction(baseURL + "users/all/?token=" + token + "&deviceId=" + deviceId + "&companyId=" + companyId + "&locale=" + locale + "&getImages=" + getImages, "GET", "", Nothing, True, , largeRequest)
+        Dim responseBody As String = callRESTfunction(baseURL + "users/all/?token=" + Uri.EscapeDataString(If(token, "")) + "&deviceId=" + Uri.EscapeDataString(If(deviceId, "")) + "&companyId=" + Uri.EscapeDataString(If(companyId, "")) + "&locale=" + Uri.EscapeDataString(If(locale, "")) + "&getImages=" + Uri.EscapeDataString(If(getImages, "")), "GET", "", Nothing, True, , largeRequest)
 
         If responseBody = "" Then
             RaiseEvent getUsersFromCompanyDidFinish(Nothing)
@@ -105,7 +105,7 @@ Public Class users
 
     End Function
     Public Sub getUsersFromCompany_async(token As String, deviceId As String, companyId As String, locale As String, getImages As String, Optional ByVal largeRequest As Boolean = False)
-        Dim thread As New Thread(Sub() getUsersFromCompany(token, deviceId, companyId, locale, getImages, largeRequest))
+        Dim thread As New Thread(Sub() http.runAsyncCall(Sub() getUsersFromCompany(token, deviceId, companyId, locale, getImages, largeRequest), Sub() RaiseEvent getUsersFromCompanyDidFinish(Nothing)))
         thread.Start()
     End Sub
 
@@ -113,7 +113,7 @@ Public Class users
     Public Function getMailboxesFromCompany(token As String, deviceId As String, companyId As String, locale As String, getImages As String, Optional ByVal largeRequest As Boolean = False) As userListResponse
         ' Same query parameters and result type as getUsersFromCompany, sent to the allmailboxes
         ' path instead.
-        Dim responseBody As String = callRESTfunction(baseURL + "users/allmailboxes/?token=" + token + "&deviceId=" + deviceId + "&companyId=" + companyId + "&locale=" + locale + "&getImages=" + getImages, "GET", "", Nothing, True, , largeRequest)
+        Dim responseBody As String = callRESTfunction(baseURL + "users/allmailboxes/?token=" + Uri.EscapeDataString(If(token, "")) + "&deviceId=" + Uri.EscapeDataString(If(deviceId, "")) + "&companyId=" + Uri.EscapeDataString(If(companyId, "")) + "&locale=" + Uri.EscapeDataString(If(locale, "")) + "&getImages=" + Uri.EscapeDataString(If(getImages, "")), "GET", "", Nothing, True, , largeRequest)
 
         If responseBody = "" Then
             RaiseEvent getMailboxesFromCompanyDidFinish(Nothing)
@@ -131,7 +131,7 @@ Public Class users
 
     End Function
     Public Sub getMailboxesFromCompany_async(token As String, deviceId As String, companyId As String, locale As String, getImages As String, Optional ByVal largeRequest As Boolean = False)
-        Dim thread As New Thread(Sub() getMailboxesFromCompany(token, deviceId, companyId, locale, getImages, largeRequest))
+        Dim thread As New Thread(Sub() http.runAsyncCall(Sub() getMailboxesFromCompany(token, deviceId, companyId, locale, getImages, largeRequest), Sub() RaiseEvent getMailboxesFromCompanyDidFinish(Nothing)))
         thread.Start()
     End Sub
 
@@ -142,7 +142,7 @@ Public Class users
     ''' path.
     ''' </summary>
     Public Function getUsersFromCompanyRequestedByAdministrator(token As String, deviceId As String, companyId As String, locale As String, getImages As String, Optional ByVal largeRequest As Boolean = False) As userListResponse
-        Dim responseBody As String = callRESTfunction(baseURL + "users/allRequestedByAdmin/?token=" + token + "&deviceId=" + deviceId + "&companyId=" + companyId + "&locale=" + locale + "&getImages=" + getImages, "GET", "", Nothing, True, , largeRequest)
+        Dim responseBody As String = callRESTfunction(baseURL + "users/allRequestedByAdmin/?token=" + Uri.EscapeDataString(If(token, "")) + "&deviceId=" + Uri.EscapeDataString(If(deviceId, "")) + "&companyId=" + Uri.EscapeDataString(If(companyId, "")) + "&locale=" + Uri.EscapeDataString(If(locale, "")) + "&getImages=" + Uri.EscapeDataString(If(getImages, "")), "GET", "", Nothing, True, , largeRequest)
 
         If responseBody = "" Then
             RaiseEvent getUsersFromCompanyRequestedByAdministratorDidFinish(Nothing)
@@ -160,7 +160,7 @@ Public Class users
 
     End Function
     Public Sub getUsersFromCompanyRequestedByAdministrator_async(token As String, deviceId As String, companyId As String, locale As String, getImages As String, Optional ByVal largeRequest As Boolean = False)
-        Dim thread As New Thread(Sub() getUsersFromCompanyRequestedByAdministrator(token, deviceId, companyId, locale, getImages, largeRequest))
+        Dim thread As New Thread(Sub() http.runAsyncCall(Sub() getUsersFromCompanyRequestedByAdministrator(token, deviceId, companyId, locale, getImages, largeRequest), Sub() RaiseEvent getUsersFromCompanyRequestedByAdministratorDidFinish(Nothing)))
         thread.Start()
     End Sub
 
@@ -170,7 +170,7 @@ Public Class users
     ''' allmailboxesRequestedByAdmin path.
     ''' </summary>
     Public Function getMailboxesFromCompanyRequestedByAdministrator(token As String, deviceId As String, companyId As String, locale As String, getImages As String, Optional ByVal largeRequest As Boolean = False) As userListResponse
-        Dim responseBody As String = callRESTfunction(baseURL + "users/allmailboxesRequestedByAdmin/?token=" + token + "&deviceId=" + deviceId + "&companyId=" + companyId + "&locale=" + locale + "&getImages=" + getImages, "GET", "", Nothing, True, , largeRequest)
+        Dim responseBody As String = callRESTfunction(baseURL + "users/allmailboxesRequestedByAdmin/?token=" + Uri.EscapeDataString(If(token, "")) + "&deviceId=" + Uri.EscapeDataString(If(deviceId, "")) + "&companyId=" + Uri.EscapeDataString(If(companyId, "")) + "&locale=" + Uri.EscapeDataString(If(locale, "")) + "&getImages=" + Uri.EscapeDataString(If(getImages, "")), "GET", "", Nothing, True, , largeRequest)
 
         If responseBody = "" Then
             RaiseEvent getMailboxesFromCompanyRequestedByAdministratorDidFinish(Nothing)
@@ -188,7 +188,7 @@ Public Class users
 
     End Function
     Public Sub getMailboxesFromCompanyRequestedByAdministrator_async(token As String, deviceId As String, companyId As String, locale As String, getImages As String, Optional ByVal largeRequest As Boolean = False)
-        Dim thread As New Thread(Sub() getMailboxesFromCompanyRequestedByAdministrator(token, deviceId, companyId, locale, getImages, largeRequest))
+        Dim thread As New Thread(Sub() http.runAsyncCall(Sub() getMailboxesFromCompanyRequestedByAdministrator(token, deviceId, companyId, locale, getImages, largeRequest), Sub() RaiseEvent getMailboxesFromCompanyRequestedByAdministratorDidFinish(Nothing)))
         thread.Start()
     End Sub
 
@@ -197,7 +197,7 @@ Public Class users
         ' This is the only call that sends a request body: postStream becomes the POST content.
         ' The profile fields and the five permission flags travel in the query string as the
         ' strings given, so an empty string still sends the key with no value.
-        Dim responseBody As String = callRESTfunction(baseURL + "users/id/" + userId + "/?token=" + token + "&deviceId=" + deviceId + "&companyId=" + companyId + "&name=" + name + "&phone=" + phone + "&nickname=" + nickname + "&canReadOthersDocuments=" + canReadOthersDocuments + "&canDelete=" + canDelete + "&canUpload=" + canUpload + "&canModify=" + canModify + "&canAdministrate=" + canAdministrate + "&locale=" + locale, "POST", postStream, Nothing, True, , largeRequest)
+        Dim responseBody As String = callRESTfunction(baseURL + "users/id/" + userId + "/?token=" + Uri.EscapeDataString(If(token, "")) + "&deviceId=" + Uri.EscapeDataString(If(deviceId, "")) + "&companyId=" + Uri.EscapeDataString(If(companyId, "")) + "&name=" + Uri.EscapeDataString(If(name, "")) + "&phone=" + Uri.EscapeDataString(If(phone, "")) + "&nickname=" + Uri.EscapeDataString(If(nickname, "")) + "&canReadOthersDocuments=" + Uri.EscapeDataString(If(canReadOthersDocuments, "")) + "&canDelete=" + Uri.EscapeDataString(If(canDelete, "")) + "&canUpload=" + Uri.EscapeDataString(If(canUpload, "")) + "&canModify=" + Uri.EscapeDataString(If(canModify, "")) + "&canAdministrate=" + Uri.EscapeDataString(If(canAdministrate, "")) + "&locale=" + Uri.EscapeDataString(If(locale, "")), "POST", postStream, Nothing, True, , largeRequest)
 
         If responseBody = "" Then
             RaiseEvent updateUserDidFinish(Nothing)
@@ -215,7 +215,7 @@ Public Class users
 
     End Function
     Public Sub updateUser_async(userId As String, token As String, deviceId As String, companyId As String, name As String, phone As String, nickname As String, canReadOthersDocuments As String, canDelete As String, canUpload As String, canModify As String, canAdministrate As String, locale As String, postStream As String, Optional ByVal largeRequest As Boolean = False)
-        Dim thread As New Thread(Sub() updateUser(userId, token, deviceId, companyId, name, phone, nickname, canReadOthersDocuments, canDelete, canUpload, canModify, canAdministrate, locale, postStream, largeRequest))
+        Dim thread As New Thread(Sub() http.runAsyncCall(Sub() updateUser(userId, token, deviceId, companyId, name, phone, nickname, canReadOthersDocuments, canDelete, canUpload, canModify, canAdministrate, locale, postStream, largeRequest), Sub() RaiseEvent updateUserDidFinish(Nothing)))
         thread.Start()
     End Sub
 
@@ -223,7 +223,7 @@ Public Class users
     Public Event updateUserOptionsDidFinish(value As basicResponse)
     Public Function updateUserOptions(userId As String, token As String, deviceId As String, version As String, locale As String, Optional ByVal largeRequest As Boolean = False) As basicResponse
         ' POST with an empty body; version travels only in the query string.
-        Dim responseBody As String = callRESTfunction(baseURL + "users/id/options/" + userId + "/?token=" + token + "&deviceId=" + deviceId + "&version=" + version + "&locale=" + locale, "POST", "", Nothing, True, , largeRequest)
+        Dim responseBody As String = callRESTfunction(baseURL + "users/id/options/" + userId + "/?token=" + Uri.EscapeDataString(If(token, "")) + "&deviceId=" + Uri.EscapeDataString(If(deviceId, "")) + "&version=" + Uri.EscapeDataString(If(version, "")) + "&locale=" + Uri.EscapeDataString(If(locale, "")), "POST", "", Nothing, True, , largeRequest)
 
         If responseBody = "" Then
             RaiseEvent updateUserOptionsDidFinish(Nothing)
@@ -241,7 +241,7 @@ Public Class users
 
     End Function
     Public Sub updateUserOptions_async(userId As String, token As String, deviceId As String, version As String, locale As String, Optional ByVal largeRequest As Boolean = False)
-        Dim thread As New Thread(Sub() updateUserOptions(userId, token, deviceId, version, locale, largeRequest))
+        Dim thread As New Thread(Sub() http.runAsyncCall(Sub() updateUserOptions(userId, token, deviceId, version, locale, largeRequest), Sub() RaiseEvent updateUserOptionsDidFinish(Nothing)))
         thread.Start()
     End Sub
 
@@ -249,7 +249,7 @@ Public Class users
     Public Function removeUserFromCompany(companyId As String, userId As String, token As String, deviceId As String, destinationUserId As String, locale As String, Optional ByVal largeRequest As Boolean = False) As basicResponse
         ' companyId and userId are both path segments here, in that order, so swapping the first
         ' two arguments addresses a different resource without any error from this method.
-        Dim responseBody As String = callRESTfunction(baseURL + "users/" + companyId + "/" + userId + "/?token=" + token + "&deviceId=" + deviceId + "&destinationUserId=" + destinationUserId + "&locale=" + locale, "POST", "", Nothing, True, , largeRequest)
+        Dim responseBody As String = callRESTfunction(baseURL + "users/" + companyId + "/" + userId + "/?token=" + Uri.EscapeDataString(If(token, "")) + "&deviceId=" + Uri.EscapeDataString(If(deviceId, "")) + "&destinationUserId=" + Uri.EscapeDataString(If(destinationUserId, "")) + "&locale=" + Uri.EscapeDataString(If(locale, "")), "POST", "", Nothing, True, , largeRequest)
 
         If responseBody = "" Then
             RaiseEvent removeUserFromCompanyDidFinish(Nothing)
@@ -267,7 +267,7 @@ Public Class users
 
     End Function
     Public Sub removeUserFromCompany_async(companyId As String, userId As String, token As String, deviceId As String, destinationUserId As String, locale As String, Optional ByVal largeRequest As Boolean = False)
-        Dim thread As New Thread(Sub() removeUserFromCompany(companyId, userId, token, deviceId, destinationUserId, locale, largeRequest))
+        Dim thread As New Thread(Sub() http.runAsyncCall(Sub() removeUserFromCompany(companyId, userId, token, deviceId, destinationUserId, locale, largeRequest), Sub() RaiseEvent removeUserFromCompanyDidFinish(Nothing)))
         thread.Start()
     End Sub
 
@@ -275,7 +275,7 @@ Public Class users
     Public Function getContacts(userId As String, token As String, deviceId As String, companyId As String, locale As String, Optional ByVal largeRequest As Boolean = False) As contactListResponse
         ' A GET scoped by both the path userId and the companyId query value; the result is parsed
         ' as a contactListResponse.
-        Dim responseBody As String = callRESTfunction(baseURL + "users/contacts/" + userId + "/?token=" + token + "&deviceId=" + deviceId + "&companyId=" + companyId + "&locale=" + locale, "GET", "", Nothing, True, , largeRequest)
+        Dim responseBody As String = callRESTfunction(baseURL + "users/contacts/" + userId + "/?token=" + Uri.EscapeDataString(If(token, "")) + "&deviceId=" + Uri.EscapeDataString(If(deviceId, "")) + "&companyId=" + Uri.EscapeDataString(If(companyId, "")) + "&locale=" + Uri.EscapeDataString(If(locale, "")), "GET", "", Nothing, True, , largeRequest)
 
         If responseBody = "" Then
             RaiseEvent getContactsDidFinish(Nothing)
@@ -293,14 +293,14 @@ Public Class users
 
     End Function
     Public Sub getContacts_async(userId As String, token As String, deviceId As String, companyId As String, locale As String, Optional ByVal largeRequest As Boolean = False)
-        Dim thread As New Thread(Sub() getContacts(userId, token, deviceId, companyId, locale, largeRequest))
+        Dim thread As New Thread(Sub() http.runAsyncCall(Sub() getContacts(userId, token, deviceId, companyId, locale, largeRequest), Sub() RaiseEvent getContactsDidFinish(Nothing)))
         thread.Start()
     End Sub
 
     Public Event addContactToUserDidFinish(value As basicResponse)
     Public Function addContactToUser(userId As String, token As String, deviceId As String, companyId As String, name As String, mail As String, locale As String, Optional ByVal largeRequest As Boolean = False) As basicResponse
         ' The new contact's name and mail go in the query string of an otherwise empty POST.
-        Dim responseBody As String = callRESTfunction(baseURL + "users/contacts/new/" + userId + "/?token=" + token + "&deviceId=" + deviceId + "&companyId=" + companyId + "&name=" + name + "&mail=" + mail + "&locale=" + locale, "POST", "", Nothing, True, , largeRequest)
+        Dim responseBody As String = callRESTfunction(baseURL + "users/contacts/new/" + userId + "/?token=" + Uri.EscapeDataString(If(token, "")) + "&deviceId=" + Uri.EscapeDataString(If(deviceId, "")) + "&companyId=" + Uri.EscapeDataString(If(companyId, "")) + "&name=" + Uri.EscapeDataString(If(name, "")) + "&mail=" + Uri.EscapeDataString(If(mail, "")) + "&locale=" + Uri.EscapeDataString(If(locale, "")), "POST", "", Nothing, True, , largeRequest)
 
         If responseBody = "" Then
             RaiseEvent addContactToUserDidFinish(Nothing)
@@ -318,14 +318,14 @@ Public Class users
 
     End Function
     Public Sub addContactToUser_async(userId As String, token As String, deviceId As String, companyId As String, name As String, mail As String, locale As String, Optional ByVal largeRequest As Boolean = False)
-        Dim thread As New Thread(Sub() addContactToUser(userId, token, deviceId, companyId, name, mail, locale, largeRequest))
+        Dim thread As New Thread(Sub() http.runAsyncCall(Sub() addContactToUser(userId, token, deviceId, companyId, name, mail, locale, largeRequest), Sub() RaiseEvent addContactToUserDidFinish(Nothing)))
         thread.Start()
     End Sub
 
     Public Event removeContactFromUserDidFinish(value As basicResponse)
     Public Function removeContactFromUser(userId As String, token As String, deviceId As String, companyId As String, mail As String, locale As String, Optional ByVal largeRequest As Boolean = False) As basicResponse
         ' Only mail identifies the contact to remove; no name is sent.
-        Dim responseBody As String = callRESTfunction(baseURL + "users/contacts/remove/" + userId + "/?token=" + token + "&deviceId=" + deviceId + "&companyId=" + companyId + "&mail=" + mail + "&locale=" + locale, "POST", "", Nothing, True, , largeRequest)
+        Dim responseBody As String = callRESTfunction(baseURL + "users/contacts/remove/" + userId + "/?token=" + Uri.EscapeDataString(If(token, "")) + "&deviceId=" + Uri.EscapeDataString(If(deviceId, "")) + "&companyId=" + Uri.EscapeDataString(If(companyId, "")) + "&mail=" + Uri.EscapeDataString(If(mail, "")) + "&locale=" + Uri.EscapeDataString(If(locale, "")), "POST", "", Nothing, True, , largeRequest)
 
         If responseBody = "" Then
             RaiseEvent removeContactFromUserDidFinish(Nothing)
@@ -343,7 +343,7 @@ Public Class users
 
     End Function
     Public Sub removeContactFromUser_async(userId As String, token As String, deviceId As String, companyId As String, mail As String, locale As String, Optional ByVal largeRequest As Boolean = False)
-        Dim thread As New Thread(Sub() removeContactFromUser(userId, token, deviceId, companyId, mail, locale, largeRequest))
+        Dim thread As New Thread(Sub() http.runAsyncCall(Sub() removeContactFromUser(userId, token, deviceId, companyId, mail, locale, largeRequest), Sub() RaiseEvent removeContactFromUserDidFinish(Nothing)))
         thread.Start()
     End Sub
 
@@ -351,7 +351,7 @@ Public Class users
     Public Function updateContactFromUser(userId As String, token As String, deviceId As String, companyId As String, oldmail As String, name As String, mail As String, locale As String, Optional ByVal largeRequest As Boolean = False) As basicResponse
         ' oldmail and mail are sent as separate keys, so passing the same address for both is
         ' allowed here and is left to the server.
-        Dim responseBody As String = callRESTfunction(baseURL + "users/contacts/update/" + userId + "/?token=" + token + "&deviceId=" + deviceId + "&companyId=" + companyId + "&oldmail=" + oldmail + "&name=" + name + "&mail=" + mail + "&locale=" + locale, "POST", "", Nothing, True, , largeRequest)
+        Dim responseBody As String = callRESTfunction(baseURL + "users/contacts/update/" + userId + "/?token=" + Uri.EscapeDataString(If(token, "")) + "&deviceId=" + Uri.EscapeDataString(If(deviceId, "")) + "&companyId=" + Uri.EscapeDataString(If(companyId, "")) + "&oldmail=" + Uri.EscapeDataString(If(oldmail, "")) + "&name=" + Uri.EscapeDataString(If(name, "")) + "&mail=" + Uri.EscapeDataString(If(mail, "")) + "&locale=" + Uri.EscapeDataString(If(locale, "")), "POST", "", Nothing, True, , largeRequest)
 
         If responseBody = "" Then
             RaiseEvent updateContactFromUserDidFinish(Nothing)
@@ -369,7 +369,7 @@ Public Class users
 
     End Function
     Public Sub updateContactFromUser_async(userId As String, token As String, deviceId As String, companyId As String, oldmail As String, name As String, mail As String, locale As String, Optional ByVal largeRequest As Boolean = False)
-        Dim thread As New Thread(Sub() updateContactFromUser(userId, token, deviceId, companyId, oldmail, name, mail, locale, largeRequest))
+        Dim thread As New Thread(Sub() http.runAsyncCall(Sub() updateContactFromUser(userId, token, deviceId, companyId, oldmail, name, mail, locale, largeRequest), Sub() RaiseEvent updateContactFromUserDidFinish(Nothing)))
         thread.Start()
     End Sub
 
@@ -377,7 +377,7 @@ Public Class users
     Public Function getCompaniesToWhichUserBelongs(token As String, deviceId As String, locale As String, Optional ByVal largeRequest As Boolean = False) As companyListResponse
         ' No user or company id is sent; the token is the only thing identifying whose companies
         ' are listed.
-        Dim responseBody As String = callRESTfunction(baseURL + "users/userCompanies/?token=" + token + "&deviceId=" + deviceId + "&locale=" + locale, "GET", "", Nothing, True, , largeRequest)
+        Dim responseBody As String = callRESTfunction(baseURL + "users/userCompanies/?token=" + Uri.EscapeDataString(If(token, "")) + "&deviceId=" + Uri.EscapeDataString(If(deviceId, "")) + "&locale=" + Uri.EscapeDataString(If(locale, "")), "GET", "", Nothing, True, , largeRequest)
 
         If responseBody = "" Then
             RaiseEvent getCompaniesToWhichUserBelongsDidFinish(Nothing)
@@ -395,7 +395,7 @@ Public Class users
 
     End Function
     Public Sub getCompaniesToWhichUserBelongs_async(token As String, deviceId As String, locale As String, Optional ByVal largeRequest As Boolean = False)
-        Dim thread As New Thread(Sub() getCompaniesToWhichUserBelongs(token, deviceId, locale, largeRequest))
+        Dim thread As New Thread(Sub() http.runAsyncCall(Sub() getCompaniesToWhichUserBelongs(token, deviceId, locale, largeRequest), Sub() RaiseEvent getCompaniesToWhichUserBelongsDidFinish(Nothing)))
         thread.Start()
     End Sub
 
@@ -405,7 +405,7 @@ Public Class users
     ''' string, so positional callers must keep that order.
     ''' </summary>
     Public Function getCompanyInfo(token As String, deviceId As String, locale As String, companyId As String, Optional ByVal largeRequest As Boolean = False) As companyResponse
-        Dim responseBody As String = callRESTfunction(baseURL + "users/companyInfo/?token=" + token + "&deviceId=" + deviceId + "&locale=" + locale + "&companyId=" + companyId, "GET", "", Nothing, True, , largeRequest)
+        Dim responseBody As String = callRESTfunction(baseURL + "users/companyInfo/?token=" + Uri.EscapeDataString(If(token, "")) + "&deviceId=" + Uri.EscapeDataString(If(deviceId, "")) + "&locale=" + Uri.EscapeDataString(If(locale, "")) + "&companyId=" + Uri.EscapeDataString(If(companyId, "")), "GET", "", Nothing, True, , largeRequest)
 
         If responseBody = "" Then
             RaiseEvent getCompanyInfoDidFinish(Nothing)
@@ -423,7 +423,7 @@ Public Class users
 
     End Function
     Public Sub getCompanyInfo_async(token As String, deviceId As String, locale As String, companyId As String, Optional ByVal largeRequest As Boolean = False)
-        Dim thread As New Thread(Sub() getCompanyInfo(token, deviceId, locale, companyId, largeRequest))
+        Dim thread As New Thread(Sub() http.runAsyncCall(Sub() getCompanyInfo(token, deviceId, locale, companyId, largeRequest), Sub() RaiseEvent getCompanyInfoDidFinish(Nothing)))
         thread.Start()
     End Sub
 
@@ -431,7 +431,7 @@ Public Class users
     Public Function setCompanyInfo(token As String, deviceId As String, locale As String, companyId As String, smtpServer As String, smtpUser As String, smtpPassword As String, smtpIsSSL As String, Optional ByVal largeRequest As Boolean = False) As basicResponse
         ' Every SMTP setting, smtpPassword included, goes in the query string and the POST body is
         ' empty. smtpIsSSL is a string sent as given.
-        Dim responseBody As String = callRESTfunction(baseURL + "users/setCompanyInfo/?token=" + token + "&deviceId=" + deviceId + "&locale=" + locale + "&companyId=" + companyId + "&smtpServer=" + smtpServer + "&smtpUser=" + smtpUser + "&smtpPassword=" + smtpPassword + "&smtpIsSSL=" + smtpIsSSL, "POST", "", Nothing, True, , largeRequest)
+        Dim responseBody As String = callRESTfunction(baseURL + "users/setCompanyInfo/?token=" + Uri.EscapeDataString(If(token, "")) + "&deviceId=" + Uri.EscapeDataString(If(deviceId, "")) + "&locale=" + Uri.EscapeDataString(If(locale, "")) + "&companyId=" + Uri.EscapeDataString(If(companyId, "")) + "&smtpServer=" + Uri.EscapeDataString(If(smtpServer, "")) + "&smtpUser=" + Uri.EscapeDataString(If(smtpUser, "")) + "&smtpPassword=" + Uri.EscapeDataString(If(smtpPassword, "")) + "&smtpIsSSL=" + Uri.EscapeDataString(If(smtpIsSSL, "")), "POST", "", Nothing, True, , largeRequest)
 
         If responseBody = "" Then
             RaiseEvent setCompanyInfoDidFinish(Nothing)
@@ -449,7 +449,7 @@ Public Class users
 
     End Function
     Public Sub setCompanyInfo_async(token As String, deviceId As String, locale As String, companyId As String, smtpServer As String, smtpUser As String, smtpPassword As String, smtpIsSSL As String, Optional ByVal largeRequest As Boolean = False)
-        Dim thread As New Thread(Sub() setCompanyInfo(token, deviceId, locale, companyId, smtpServer, smtpUser, smtpPassword, smtpIsSSL, largeRequest))
+        Dim thread As New Thread(Sub() http.runAsyncCall(Sub() setCompanyInfo(token, deviceId, locale, companyId, smtpServer, smtpUser, smtpPassword, smtpIsSSL, largeRequest), Sub() RaiseEvent setCompanyInfoDidFinish(Nothing)))
         thread.Start()
     End Sub
 
@@ -457,7 +457,7 @@ Public Class users
     Public Function sendUserSignInMail(recipientMail As String, token As String, deviceId As String, companyId As String, locale As String, isMailbox As String, Optional ByVal largeRequest As Boolean = False) As basicResponse
         ' recipientMail is a path segment rather than a query value. isMailbox is a string sent
         ' unchanged.
-        Dim responseBody As String = callRESTfunction(baseURL + "users/users/signInMail/" + recipientMail + "/?token=" + token + "&deviceId=" + deviceId + "&companyId=" + companyId + "&locale=" + locale + "&isMailbox=" + isMailbox, "POST", "", Nothing, True, , largeRequest)
+        Dim responseBody As String = callRESTfunction(baseURL + "users/users/signInMail/" + recipientMail + "/?token=" + Uri.EscapeDataString(If(token, "")) + "&deviceId=" + Uri.EscapeDataString(If(deviceId, "")) + "&companyId=" + Uri.EscapeDataString(If(companyId, "")) + "&locale=" + Uri.EscapeDataString(If(locale, "")) + "&isMailbox=" + Uri.EscapeDataString(If(isMailbox, "")), "POST", "", Nothing, True, , largeRequest)
 
         If responseBody = "" Then
             RaiseEvent sendUserSignInMailDidFinish(Nothing)
@@ -475,7 +475,7 @@ Public Class users
 
     End Function
     Public Sub sendUserSignInMail_async(recipientMail As String, token As String, deviceId As String, companyId As String, locale As String, isMailbox As String, Optional ByVal largeRequest As Boolean = False)
-        Dim thread As New Thread(Sub() sendUserSignInMail(recipientMail, token, deviceId, companyId, locale, isMailbox, largeRequest))
+        Dim thread As New Thread(Sub() http.runAsyncCall(Sub() sendUserSignInMail(recipientMail, token, deviceId, companyId, locale, isMailbox, largeRequest), Sub() RaiseEvent sendUserSignInMailDidFinish(Nothing)))
         thread.Start()
     End Sub
 
@@ -483,7 +483,7 @@ Public Class users
     Public Function sendTestMail(recipientMail As String, token As String, deviceId As String, companyId As String, locale As String, Optional ByVal largeRequest As Boolean = False) As basicResponse
         ' recipientMail is a path segment here too. Unlike sendUserSignInMail, no isMailbox value
         ' is sent.
-        Dim responseBody As String = callRESTfunction(baseURL + "users/users/testMail/" + recipientMail + "/?token=" + token + "&deviceId=" + deviceId + "&companyId=" + companyId + "&locale=" + locale, "POST", "", Nothing, True, , largeRequest)
+        Dim responseBody As String = callRESTfunction(baseURL + "users/users/testMail/" + recipientMail + "/?token=" + Uri.EscapeDataString(If(token, "")) + "&deviceId=" + Uri.EscapeDataString(If(deviceId, "")) + "&companyId=" + Uri.EscapeDataString(If(companyId, "")) + "&locale=" + Uri.EscapeDataString(If(locale, "")), "POST", "", Nothing, True, , largeRequest)
 
         If responseBody = "" Then
             RaiseEvent sendTestMailDidFinish(Nothing)
@@ -501,7 +501,7 @@ Public Class users
 
     End Function
     Public Sub sendTestMail_async(recipientMail As String, token As String, deviceId As String, companyId As String, locale As String, Optional ByVal largeRequest As Boolean = False)
-        Dim thread As New Thread(Sub() sendTestMail(recipientMail, token, deviceId, companyId, locale, largeRequest))
+        Dim thread As New Thread(Sub() http.runAsyncCall(Sub() sendTestMail(recipientMail, token, deviceId, companyId, locale, largeRequest), Sub() RaiseEvent sendTestMailDidFinish(Nothing)))
         thread.Start()
     End Sub
 
