@@ -89,7 +89,8 @@ Public Class VelbeZoTests
 
     Private Shared Function samplePdf() As String
         Dim folder = newFolder()
-        Dim path = IO.Path.Combine(folder, "Consentimiento.pdf")
+        ' "&" in the name and an upper-case extension, as users' files have them.
+        Dim path = IO.Path.Combine(folder, "Consentimiento & anexo.PDF")
         Using output = File.Create(path)
             Dim document As New iTextSharp.text.Document()
             iTextSharp.text.pdf.PdfWriter.GetInstance(document, output)
@@ -133,12 +134,14 @@ Public Class VelbeZoTests
         Dim upload As New uploadForm(New List(Of String) From {pdf}, tabletName)
         upload.Show()
         pumpUntil(Function() upload.IsDisposed)
-        Assert.Equal(File.ReadAllBytes(pdf), server.documents("Consentimiento.pdf|Tableta 1").bytes)
+        Dim original = File.ReadAllBytes(pdf)
+        Assert.Equal(original, server.documents("Consentimiento & anexo.PDF|Tableta 1").bytes)
 
         Dim request As New requestSign(pdf, tabletName)
         request.Show()
-        Dim signed = pdf.Replace(".pdf", "_signed.pdf")
+        Dim signed = Path.Combine(Path.GetDirectoryName(pdf), "Consentimiento & anexo_signed.pdf")
         pumpUntil(Function() request.IsDisposed)
+        Assert.Equal(original, File.ReadAllBytes(pdf))
         Dim text = pdfText(signed)
         Assert.Contains("Consentimiento informado", text)
         Assert.Contains("Firmado en Tableta 1", text)

@@ -134,11 +134,11 @@ Public Class requestSign
         client = New MyWebClient
         AddHandler client.DownloadProgressChanged, AddressOf client_ProgressChanged
         AddHandler client.DownloadFileCompleted, AddressOf client_DownloadCompleted
-        ' Case-sensitive, and replaces every ".pdf": C:\doc.pdf becomes C:\doc_signed.pdf.
-        definitiveSignedDocumentPath = pdfLocation.Replace(".pdf", "_signed.pdf")
+        ' Only the extension at the end is replaced, in any case: C:\doc.PDF becomes C:\doc_signed.pdf.
+        definitiveSignedDocumentPath = If(pdfLocation.ToLower().EndsWith(".pdf"), pdfLocation.Substring(0, pdfLocation.Length - ".pdf".Length), pdfLocation) & "_signed.pdf"
         ' A unique temp file receives the download and is moved into place only on completion.
         downloadPath = IO.Path.GetTempPath() & Guid.NewGuid.ToString
-        Dim url As String = http.baseURL & "pprivate/downloadDocument/signed/?token=" & localSettings.token & "&name=" & pdfName & "&tabletName=" & tabletName
+        Dim url As String = http.baseURL & "pprivate/downloadDocument/signed/?token=" & Uri.EscapeDataString(localSettings.token) & "&name=" & Uri.EscapeDataString(pdfName) & "&tabletName=" & Uri.EscapeDataString(tabletName)
         dp = New downloadProgress
         dp.Show()
         client.DownloadFileAsync(New Uri(url), downloadPath)
@@ -147,11 +147,14 @@ Public Class requestSign
 
     Private Sub client_DownloadCompleted(sender As Object, e As AsyncCompletedEventArgs)
         dp.setProgress(100)
-        If (IO.File.Exists(definitiveSignedDocumentPath)) Then
-            ' File.Move throws if the target exists, so any earlier signed copy is removed first.
-            IO.File.Delete(definitiveSignedDocumentPath)
+        ' A failed or cancelled download leaves any earlier signed copy in place.
+        If e.Error Is Nothing AndAlso Not e.Cancelled Then
+            If (IO.File.Exists(definitiveSignedDocumentPath)) Then
+                ' File.Move throws if the target exists, so any earlier signed copy is removed first.
+                IO.File.Delete(definitiveSignedDocumentPath)
+            End If
+            IO.File.Move(downloadPath, definitiveSignedDocumentPath)
         End If
-        IO.File.Move(downloadPath, definitiveSignedDocumentPath)
         dp.Close()
         Threading.Thread.Sleep(2000)
 

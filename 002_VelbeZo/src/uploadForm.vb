@@ -52,7 +52,7 @@ Public Class uploadForm
 
             Dim fileName As String
 
-            Using fs As New IO.FileStream(filepath, IO.FileMode.Open)
+            Using fs As New IO.FileStream(filepath, IO.FileMode.Open, IO.FileAccess.Read, IO.FileShare.ReadWrite)
                 Dim position As Integer = 0
                 Dim chunkSize As Integer = 64000
                 Dim fileBuffer As Byte() = New Byte(chunkSize - 1) {}
@@ -94,7 +94,7 @@ Public Class uploadForm
             End Using
 
             ' Si obtenemos más de un fichero para el iPad...
-            fileName = New IO.FileInfo(filepaths(0)).Name
+            fileName = New IO.FileInfo(filepath).Name
 
             uploadAPI.commitChunkedUpload(uploadId, localSettings.token, "-", fileName, tabletName, False)
         Next
