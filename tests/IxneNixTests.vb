@@ -184,6 +184,30 @@ Public Class IxneNixTests
             Assert.Equal(IO.Path.GetFileName(document), stored.name)
             Assert.Equal({"ETPrinter", server.userMail}, {stored.tag1, stored.tag2})
         Next
+        Dim empty = IO.Path.Combine(newFolder(), "vacio.pdf")
+        File.WriteAllBytes(empty, {})
+        Dim emptyUpload As New uploadForm(New List(Of String) From {empty})
+        emptyUpload.Show()
+        pumpUntil(Function() emptyUpload.IsDisposed)
+        Assert.Equal("vacio.pdf", server.files.First.name)
+
+        ' A session the server refuses: the upload fails, the file stays and only the error is told.
+        Dim shown As New HashSet(Of Form)
+        Dim watch As New Windows.Forms.Timer With {.Interval = 50}
+        AddHandler watch.Tick, Sub() shown.UnionWith(Application.OpenForms.Cast(Of Form).Where(Function(f) f.GetType.Name.Contains("MessageBox")))
+        watch.Start()
+        settingsCS.settingsHandler.defaultInCommonApplicationDataFromETBox("").setValue("token", "caducado")
+        Try
+            Dim refused = documentToKeep()
+            Dim refusedUpload As New uploadForm(New List(Of String) From {refused})
+            refusedUpload.Show()
+            pumpUntil(Function() refusedUpload.IsDisposed)
+            Assert.True(File.Exists(refused))
+            Assert.Single(shown)
+        Finally
+            watch.Stop()
+            server.writeDocumentServerSession()
+        End Try
         boxes.Stop()
         Assert.Single(server.smartCollections, Function(c) CStr(c("name")) = "ETPrinter")
     End Sub

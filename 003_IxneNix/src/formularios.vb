@@ -11,7 +11,8 @@ Public Class formularios
                 File.Delete(str)
             Next
 
-            Dim xmlContent As String = File.ReadAllText(rutaPlantilla)
+            ' Read with Encoding.Default, as didAccept reads it, so the names found here match its text.
+            Dim xmlContent As String = File.ReadAllText(rutaPlantilla, System.Text.Encoding.Default)
             variables = New List(Of String)
             ' A placeholder is the text between '[' and the next ']'. For "[A] x [A] [FECHA]" the
             ' list is just A, since repeats are kept once and FECHA is filled with the date.

@@ -4,13 +4,15 @@ Imports IxneNix.API_GARRITO
 
 ''' <summary>
 ''' Uploads the given files on a worker thread and tags each one. It makes sure the ETPrinter
-''' collection exists, then deletes the local files and closes.
+''' collection exists, then deletes the local files that reached the server and closes.
 ''' </summary>
 Public Class uploadForm
 
     Public Delegate Sub callBack(params As Object)
     Public Delegate Sub closecallBack()
     Public Property filepaths As New List(Of String)
+    ''' <summary>The files that reached the server: only these are deleted.</summary>
+    Private uploadedPaths As New List(Of String)
 
     Sub New(pPaths As List(Of String))
         ' La llamada a InitializeComponent() es necesaria para el Diseñador de Windows Forms.
@@ -32,8 +34,8 @@ Public Class uploadForm
         ' thread, it would do nothing.
         If Me.InvokeRequired Then
             startUploadFDoc(filepaths)
-            ' Files are deleted even when a chunk failed and the upload stopped early.
-            For Each path In filepaths
+            ' A file whose upload failed, and those after it, stay on disk.
+            For Each path In uploadedPaths
                 File.Delete(path)
             Next
             Dim d As New closecallBack(AddressOf Close)
@@ -66,7 +68,7 @@ Public Class uploadForm
             Dim rgfBuffer() As Byte
             Dim intChunkSize As Integer
 
-            Using fs As New FileStream(path, FileMode.Open)
+            Using fs As New FileStream(path, FileMode.Open, FileAccess.Read, FileShare.ReadWrite)
                 Dim intByteOffset As Integer = 0
                 intChunkSize = CInt(64 * 1000)
                 rgfBuffer = New [Byte](intChunkSize - 1) {}
@@ -108,9 +110,9 @@ Public Class uploadForm
                     'Else
                     '    - Notifique al usuario que ocurrió un error y/o timeout durante la carga de archivos.
                     Dim d As New callBack(AddressOf Me.updateProgressBar)
-                    ' Progress is per file: 128,000 of 200,000 bytes gives 64. It is posted before
-                    ' the response is checked.
-                    Dim progress As Double = (intByteOffset / totalSize)
+                    ' Progress is per file: 128,000 of 200,000 bytes gives 64, and an empty file is
+                    ' whole at once. It is posted before the response is checked.
+                    Dim progress As Double = If(totalSize = 0, 1, intByteOffset / totalSize)
                     Me.Invoke(d, New Object() {(progress * 100)})
                     ' The first chunk goes out with an empty id. Each success returns the id used
                     ' by the next chunk and by the commit.
@@ -119,14 +121,14 @@ Public Class uploadForm
                     Else
                         MsgBox(objResponse.errorMessage)
                         ' This skips the remaining files and the commit, but the collection check
-                        ' and the success message below still run.
+                        ' below still runs.
                         GoTo fin
                     End If
                 Loop While (intBytesRead >= intChunkSize)
 
             End Using
             'Llamada final al servicio web con el "Commit"...
-            objUploadFiles.commitChunkedUpload(
+            Dim commitResponse As basicResponse = objUploadFiles.commitChunkedUpload(
                         uploadId,
                         localSettings.token,
                         localSettings.computerId,
@@ -135,6 +137,12 @@ Public Class uploadForm
                         New FileInfo(path).Name,
                         False
                         )
+            ' A failed commit stops as a failed chunk does, before the newest document is tagged.
+            If Not commitResponse.success Then
+                MsgBox(commitResponse.errorMessage)
+                GoTo fin
+            End If
+            uploadedPaths.Add(path)
 
             'Comprobamos que se ha subido correctamente el documento
             Dim objDocument As metadataListResponse = objMetadata.getUserDocuments(
@@ -178,6 +186,8 @@ fin:
         ''buscamos primero la colección ETPrinter, si no la encontramos la creamos
         Dim objUsers As New users
         Dim user As userWithOptions = objUsers.getUserByToken(localSettings.token, localSettings.computerId, "es", False).user
+        ' A session the server refuses has no user, and no collections to look at.
+        If user Is Nothing Then Exit Sub
         Dim objSmartCollections As New collections
         Dim lstSmartCollections As List(Of smartCollection) = objSmartCollections.getUserSmartCollections(
                         localSettings.OTLK_selectedCompanyId,
@@ -195,7 +205,7 @@ fin:
         ' renaming means changing all three.
         Dim nameCollectionToFind As String = "ETPrinter"
 
-        If lstSmartCollections.Find(Function(x) x.name = "ETPrinter") Is Nothing Then
+        If lstSmartCollections IsNot Nothing AndAlso lstSmartCollections.Find(Function(x) x.name = "ETPrinter") Is Nothing Then
             objSmartCollections.addSmartCollection(
                     localSettings.token,
                     localSettings.computerId,
@@ -210,8 +220,10 @@ fin:
         End If
 
         ' Shown from the worker thread, it blocks that thread, so file deletion and closing wait
-        ' until it is dismissed.
-        MessageBox.Show("El documento se ha guardado correctamente en ET Documental")
+        ' until it is dismissed. It is shown only when every file reached the server.
+        If uploadedPaths.Count = filepaths.Count Then
+            MessageBox.Show("El documento se ha guardado correctamente en ET Documental")
+        End If
 
     End Sub
 
