@@ -44,6 +44,8 @@ Public Class ModelTests
         Assert.Equal(parent.idDistributor, child.parentDistributorObj.idDistributor)
         Assert.Equal("Hijo", parent.childDistributors.Single.name)
         Assert.Null(brain.getChildDistributors(child.idDistributor))
+        ' A distributor without CIF, mail, hashes, logo or other still reads as text.
+        Assert.StartsWith("0 --- Nuevo --- ", New Distributor With {.name = "Nuevo"}.ToString)
 
         Dim companies As New CompaniesBrain
         Dim companyMail = unique("empresa")
@@ -103,6 +105,8 @@ Public Class ModelTests
         Dim stored = brain.getTokenByToken(token.token)
         Assert.False(stored.isAlternativeToken)
         Assert.Equal("Con token", stored.company.name)
+        ' A token that could not be stored is refused, not handed back as valid.
+        Assert.Throws(Of Exception)(Sub() Call New TokensBrain().addToken(New Token With {.userId = "sin token"}))
         Dim alternative = brain.addToken("usuario", 55, company.idCompany, 4)
         Assert.True(brain.getToken(alternative.token).isAlternativeToken)
         brain.addToken(New Token With {.token = "manual", .userId = "u2", .idDistributor = 56, .generated = Now, .idAlternativeLogin = -1})

@@ -83,6 +83,8 @@ Public Class PdfTests
         ' up by 10 until it meets them.
         Assert.Equal(380, pdfEditor.findYPositionOfNearestText2(path, 100, 300, 200, 20))
         Assert.Equal(400, pdfEditor.findYPositionOfNearestText(New PdfReader(path), 100, 400, 200, 20))
+        ' Above y = 500 there is no text: the search stops past the top of the page (842).
+        Assert.Equal(850, pdfEditor.findYPositionOfNearestText(New PdfReader(path), 100, 500, 200, 20))
     End Sub
 
     <Fact>
@@ -122,7 +124,10 @@ Public Class PdfTests
             Next
             reader.Close()
 
-            Dim oneSigned = pdfEditor.signPdf(makePdf(1), pngImage(), "biometria")
+            ' Signing a new contrato.pdf in the same folder replaces the earlier signed copy.
+            File.Copy(makePdf(1), pdf)
+            Dim oneSigned = pdfEditor.signPdf(pdf, pngImage(), "biometria")
+            Assert.Equal(signed, oneSigned)
             Dim singleReader As New PdfReader(oneSigned)
             Assert.Single(singleReader.AcroFields.GetSignatureNames())
             singleReader.Close()

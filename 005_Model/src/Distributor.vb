@@ -9,6 +9,11 @@ Public Class Distributor
 
     Private _Companies As List(Of Company)
     ''' <summary>
+    ''' The database the distributor was read from, where its Companies, parent and children are
+    ''' read too. Nothing means the default one. It is neither a column nor serialized.
+    ''' </summary>
+    Friend databaseName As String
+    ''' <summary>
     ''' Child Company collection
     ''' </summary>
     ''' <value></value>
@@ -17,11 +22,10 @@ Public Class Distributor
     <DataMember()> _
     Public Property Companies As List(Of Company)
         Get
-            ' Every read runs a new query through a CompaniesBrain built with the default
-            ' constructor. So it uses the default database, not one given to
-            ' DistributorsBrain(databaseName). The setter discards values, so a deserialized
-            ' list is dropped, and the field only keeps the last result.
-            Dim cntsBraim As CompaniesBrain = New CompaniesBrain
+            ' Every read runs a new query through a CompaniesBrain on the database the
+            ' distributor was read from. The setter discards values, so a deserialized list is
+            ' dropped, and the field only keeps the last result.
+            Dim cntsBraim As CompaniesBrain = New CompaniesBrain(Me.databaseName)
             Me._Companies = cntsBraim.getCompanysForDistributor(Me.idDistributor)
             Return Me._Companies
         End Get
@@ -162,7 +166,7 @@ Public Class Distributor
                 Return Nothing
             End If
 
-            Dim distBraim As DistributorsBrain = New DistributorsBrain
+            Dim distBraim As DistributorsBrain = New DistributorsBrain(Me.databaseName)
             Return distBraim.getDistributor(Me.parentDistributor)
         End Get
         Set(value As Distributor)
@@ -179,9 +183,9 @@ Public Class Distributor
     <DataMember()> _
     Public Property childDistributors As List(Of Distributor)
         Get
-            ' Each read queries again on the default database. The result is Nothing when
-            ' there are no children, so callers must test for Nothing before iterating.
-            Dim distBraim As DistributorsBrain = New DistributorsBrain
+            ' Each read queries again, on the distributor's own database. The result is Nothing
+            ' when there are no children, so callers must test for Nothing before iterating.
+            Dim distBraim As DistributorsBrain = New DistributorsBrain(Me.databaseName)
             Return distBraim.getChildDistributors(Me.idDistributor)
         End Get
         Set(value As List(Of Distributor))
@@ -286,19 +290,18 @@ Public Class Distributor
     ''' As it's possible find " --- " in a string, when this method is used to parse 
     ''' information to csv, the information gets unrecoverable fast.</remarks>
     Public Overrides Function ToString() As String
-        ' Each property is dereferenced with ToString, so a Nothing name, CIF, mail, hash,
-        ' salt, logo or other throws NullReferenceException. contactMails and the Companies
-        ' list are not included.
+        ' A Nothing name, CIF, mail, hash, salt, logo or other is written as an empty value.
+        ' contactMails and the Companies list are not included.
         Return Me.idDistributor.ToString & " --- " & _
-                Me.name.ToString & " --- " & _
-                Me.CIF.ToString & " --- " & _
-                Me.mail.ToString & " --- " & _
+                Me.name?.ToString & " --- " & _
+                Me.CIF?.ToString & " --- " & _
+                Me.mail?.ToString & " --- " & _
                 Me.parentDistributor.ToString & " --- " & _
-                Me.passwordHash.ToString & " --- " & _
-                Me.passwordSalt.ToString & " --- " & _
-                Me.logoBase64.ToString & " --- " & _
+                Me.passwordHash?.ToString & " --- " & _
+                Me.passwordSalt?.ToString & " --- " & _
+                Me.logoBase64?.ToString & " --- " & _
                 Me.enabled.ToString & " --- " & _
-                Me.other.ToString
+                Me.other?.ToString
     End Function
 
 

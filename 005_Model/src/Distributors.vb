@@ -32,8 +32,7 @@ Public Class Distributors
         MyBase.databaseName = pDatabaseName
     End Sub
     ''' <summary>
-    ''' databaseName keeps the default set by persistentList. The lazy properties of Distributor
-    ''' always go through this constructor.
+    ''' databaseName keeps the default set by persistentList.
     ''' </summary>
     Sub New()
     End Sub

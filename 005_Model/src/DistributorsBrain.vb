@@ -12,6 +12,12 @@ Public Class DistributorsBrain
         Me.oDistributors = New Model.Distributors(databaseName)
     End Sub
 
+    ''' <summary>Marks a distributor as read from this brain's database, where its lazy properties read too.</summary>
+    Private Function fromThisDatabase(distributor As Distributor) As Distributor
+        distributor.databaseName = Me.oDistributors.databaseName
+        Return distributor
+    End Function
+
     ''' <summary>
     ''' A mail already registered is refused, checked by looking up the mail before inserting.
     ''' New distributors always start enabled, Nothing for other becomes an empty
@@ -57,12 +63,12 @@ Public Class DistributorsBrain
     End Sub
 
     Function getAllDistributor(Optional order As DAL.sortResultsCondition.orderWay = 1, Optional offset As Integer = 0, Optional numresults As Integer = 999999999, Optional orderByField As String = "idDistributor") As List(Of Distributor)
-        Dim ret As List(Of Distributor) = Me.oDistributors.list(New DAL.sortResultsCondition(numresults, orderByField, order, offset)).ConvertAll(Of Distributor)(Function(x As Distributor) x)
+        Dim ret As List(Of Distributor) = Me.oDistributors.list(New DAL.sortResultsCondition(numresults, orderByField, order, offset)).ConvertAll(Of Distributor)(AddressOf fromThisDatabase)
         Return ret
     End Function
 
     Function getDistributor(idDistributor As Integer) As Distributor
-        Dim ret As List(Of Distributor) = Me.oDistributors.list({New selectCondition("idDistributor", selectCondition.operatorEnum.equals, idDistributor)}).ConvertAll(Of Distributor)(Function(x As Distributor) x)
+        Dim ret As List(Of Distributor) = Me.oDistributors.list({New selectCondition("idDistributor", selectCondition.operatorEnum.equals, idDistributor)}).ConvertAll(Of Distributor)(AddressOf fromThisDatabase)
         If ret.Count > 0 Then
             Return ret(0)
         Else
@@ -75,7 +81,7 @@ Public Class DistributorsBrain
     ''' companyBelongsToDistributor depends on that check.
     ''' </summary>
     Function getChildDistributors(parentDistributor As Integer) As List(Of Distributor)
-        Dim ret As List(Of Distributor) = Me.oDistributors.list({New selectCondition("parentDistributor", selectCondition.operatorEnum.equals, parentDistributor)}).ConvertAll(Of Distributor)(Function(x As Distributor) x)
+        Dim ret As List(Of Distributor) = Me.oDistributors.list({New selectCondition("parentDistributor", selectCondition.operatorEnum.equals, parentDistributor)}).ConvertAll(Of Distributor)(AddressOf fromThisDatabase)
         If ret.Count > 0 Then
             Return ret
         Else
@@ -88,7 +94,7 @@ Public Class DistributorsBrain
     ''' in use.
     ''' </summary>
     Function getDistributorbyMail(mail As String) As Distributor
-        Dim ret As List(Of Distributor) = Me.oDistributors.list({New selectCondition("mail", selectCondition.operatorEnum.equals, mail)}).ConvertAll(Of Distributor)(Function(x As Distributor) x)
+        Dim ret As List(Of Distributor) = Me.oDistributors.list({New selectCondition("mail", selectCondition.operatorEnum.equals, mail)}).ConvertAll(Of Distributor)(AddressOf fromThisDatabase)
         If ret.Count > 0 Then
             Return ret(0)
         Else
@@ -101,7 +107,7 @@ Public Class DistributorsBrain
     ''' paging.
     ''' </summary>
     Function searchDistributor(Optional order As DAL.sortResultsCondition.orderWay = 1, Optional offset As Integer = 0, Optional numresults As Integer = 999999999, Optional conditions As selectCondition() = Nothing, Optional orderByField As String = "idDistributor") As List(Of Distributor)
-        Dim ret As List(Of Distributor) = Me.oDistributors.list(New DAL.sortResultsCondition(numresults, orderByField, order, offset), If(conditions, New selectCondition() {})).ConvertAll(Of Distributor)(Function(x As Distributor) x)
+        Dim ret As List(Of Distributor) = Me.oDistributors.list(New DAL.sortResultsCondition(numresults, orderByField, order, offset), If(conditions, New selectCondition() {})).ConvertAll(Of Distributor)(AddressOf fromThisDatabase)
         Return ret
     End Function
 

@@ -196,7 +196,7 @@ Public Class TokensBrain
 
     ''' <summary>
     ''' The token text is a new GUID in its default 36-character hyphenated form. Pass idCompany -1
-    ''' for a distributor token. The object is returned whatever synchronize reports.
+    ''' for a distributor token. Throws with the DAL message if the token could not be stored.
     ''' </summary>
     Public Function addToken(userId As String, idDistributor As Integer, idCompany As Integer, Optional idAlternativeLogin As Integer = -1) As Token
         Dim tok As String = Guid.NewGuid.ToString
@@ -209,14 +209,16 @@ Public Class TokensBrain
                 .userId = userId
             }
         Me.oTokens.add(j, True)
-        Me.oTokens.synchronize(True, False)
+        Dim res As DALOperationResult = Me.oTokens.synchronize(True, False)
+        If Not res.success Then Throw New Exception(res.errorMessage)
 
         Return j
     End Function
 
     Public Sub addToken(Token As Token)
         Me.oTokens.add(Token, True)
-        Me.oTokens.synchronize(True, False)
+        Dim res As DALOperationResult = Me.oTokens.synchronize(True, False)
+        If Not res.success Then Throw New Exception(res.errorMessage)
     End Sub
 
 

@@ -31,7 +31,8 @@ Public Class pdfEditor
         renderFilters(0) = New iTextSharp.text.pdf.parser.RegionTextRenderFilter(New System.util.RectangleJ(posx, posy, width, height))
         Dim filteredTextExtractionStrategy As New iTextSharp.text.pdf.parser.FilteredTextRenderListener(textExtractionStrategy, renderFilters)
         Dim text As String = iTextSharp.text.pdf.parser.PdfTextExtractor.GetTextFromPage(reader, reader.NumberOfPages, filteredTextExtractionStrategy)
-        If text.Trim = "" Then
+        ' The search stops at the top of the page, where no text above the point is left.
+        If text.Trim = "" AndAlso posy < reader.GetPageSize(reader.NumberOfPages).Height Then
             posy = findYPositionOfNearestText(reader, posx, posy + 10, width, height)
         End If
         Return posy
@@ -87,7 +88,8 @@ Public Class pdfEditor
                 End Using
             End If
         Next
-        File.Copy(pdfPath, finalOutputPdfPath)
+        ' A signed copy left by an earlier signing is replaced.
+        File.Copy(pdfPath, finalOutputPdfPath, True)
         Try
             File.Delete(pdfPath)
         Catch ex As Exception
