@@ -59,8 +59,6 @@ Public Class DalTests
         Dim table As New Rows
         table.add(row("ana", True, 1, 1.5))
         table.add(row("berta", False, 2, 2.5))
-        ' Without its table the insert fails, and the rows stay queued for the next synchronize.
-        Assert.False(table.synchronize().success)
         Assert.True(table.synchronize(True).success)
         table.add(row("carla", True, 3, 3.5))
         table.add(row("dora", True, 4, 4.5))

@@ -74,6 +74,8 @@ Public Class ModelTests
         Dim cif = Guid.NewGuid.ToString
         brain.addCompany("Empresa", mail, "a@x.com", cif, 77, "pwd", New CompanyOptions With {.licenceTabletLimit = 3})
         brain.addCompany(New Company With {.name = "Segunda", .mail = unique("segunda"), .idDistributor = 77, .passwordHash = "h", .passwordSalt = "s", .CIF = "C2", .contactMails = ""})
+        ' A company without contact mails is refused, and the changes after it are stored all the same.
+        brain.addCompany(New Company With {.name = "Sin contactos", .mail = unique("tercera"), .idDistributor = 77, .passwordHash = "h", .passwordSalt = "s", .CIF = "C3"})
         Dim company = brain.getCompanyByMail(mail)
         Assert.Equal(3, company.options.licenceTabletLimit)
         Assert.Equal(sha256.GetShaHash("pwd", company.passwordSalt), company.passwordHash)

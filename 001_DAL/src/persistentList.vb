@@ -188,9 +188,9 @@ Public MustInherit Class persistentList
         ' Sends every queue in one call. The three update lists line up by index, so entry i of
         ' values, column names and conditions form one update.
         Dim res As DALOperationResult = connection.insert(name, listOfAdditions, listOfRemovals, listOfNewUpdateValues, listOfUpdateColumnNames, columnsPropertiesList, listOfUpdateConditions, listOfRemoveConditions)
-        ' The queues are emptied only once insert reports success. If it reports a failure, or
-        ' throws, the queued changes remain for the next attempt.
-        If Not res.success Then Return res
+        ' Reached only if insert returns, and whatever res reports, all queues are emptied: a
+        ' refused change is reported in res and not sent again, where it would have every later
+        ' change refused with it. If insert throws, the queued changes remain for the next attempt.
         Try
             listOfAdditions.Clear()
             listOfNewUpdateValues.Clear()
