@@ -335,7 +335,7 @@ Imports System.IO
                         Dim arrayOfTheUpdate() As String = itemsToUpdateColumnNames(index)
                         Dim arrayOfTheNewValues() As Object = itemsToUpdateNewValues(index)
 
-                        Dim count As String = 0
+                        Dim count As Integer = 0
                         For Each columnName In arrayOfTheUpdate
                             Dim columnFound As sqlColumnProperties = Nothing
                             For Each column As sqlColumnProperties In columns

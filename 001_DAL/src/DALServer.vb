@@ -380,7 +380,7 @@ Imports DAL.cryptoLib
 						Dim columnsToUpdate As String() = itemsToUpdateColumnNames(currentConditionIndex)
 						Dim valuesToUpdate As Object() = itemsToUpdateNewValues(currentConditionIndex)
 
-						Dim currentValueIndex As String = 0
+						Dim currentValueIndex As Integer = 0
 						'first loop, we insert the values that are going to replace the current ones in the database
 						For Each colname In columnsToUpdate
 							Dim col As sqlColumnProperties = Nothing

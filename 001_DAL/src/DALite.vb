@@ -261,7 +261,7 @@ Public Class DALite
                             Dim updateColumnsNames() As String = itemsToUpdateColumnNames(conditionGroup)
                             Dim newValues() As Object = itemsToUpdateNewValues(conditionGroup)
 
-                            Dim incrementor As String = CStr(0)
+                            Dim incrementor As Integer = 0
                             Dim col As sqlColumnProperties
                             For Each Colum As String In updateColumnsNames
                                 col = Nothing
@@ -281,27 +281,27 @@ Public Class DALite
 
                                     Select Case col.type
                                         Case dbTypes.varchar
-                                            comando.CommandText += col.name + " = '" & newValues(CInt(incrementor)).ToString.Replace("'", "''") & "', " & vbNewLine
+                                            comando.CommandText += col.name + " = '" & newValues(incrementor).ToString.Replace("'", "''") & "', " & vbNewLine
                                         Case dbTypes.varcharMax
-                                            comando.CommandText += col.name + " = '" & newValues(CInt(incrementor)).ToString.Replace("'", "''") & "', " & vbNewLine
+                                            comando.CommandText += col.name + " = '" & newValues(incrementor).ToString.Replace("'", "''") & "', " & vbNewLine
                                         Case dbTypes.bool
-                                            If newValues(CInt(incrementor)) Then
+                                            If newValues(incrementor) Then
                                                 comando.CommandText += col.name + " = 1," & vbNewLine
                                             Else
                                                 comando.CommandText += col.name + " = 0," & vbNewLine
                                             End If
                                         Case dbTypes.int
-                                            comando.CommandText += col.name + " = " + newValues(CInt(incrementor)).ToString + ", " & vbNewLine
+                                            comando.CommandText += col.name + " = " + newValues(incrementor).ToString + ", " & vbNewLine
                                         Case dbTypes.long
-                                            comando.CommandText += col.name + " = " + newValues(CInt(incrementor)).ToString + ", " & vbNewLine
+                                            comando.CommandText += col.name + " = " + newValues(incrementor).ToString + ", " & vbNewLine
                                         Case dbTypes.serialized
-                                            comando.CommandText += col.name + " = '" + serializer.objectToString(newValues(CInt(incrementor))).Replace("'", "''") + "', " & vbNewLine
+                                            comando.CommandText += col.name + " = '" + serializer.objectToString(newValues(incrementor)).Replace("'", "''") + "', " & vbNewLine
                                         Case dbTypes.datetime
-                                            comando.CommandText += String.Concat(col.name, " = ", formatDateToUNIXtimestamp(CDate(newValues(CInt(incrementor)))).ToString(), ", " & vbNewLine)
+                                            comando.CommandText += String.Concat(col.name, " = ", formatDateToUNIXtimestamp(CDate(newValues(incrementor))).ToString(), ", " & vbNewLine)
                                         Case dbTypes.encrypted
-                                            comando.CommandText += col.name + " = '" + Encrypt.EncryptText(serializer.objectToString(newValues(CInt(incrementor)))).Replace("'", "''") + "', " & vbNewLine
+                                            comando.CommandText += col.name + " = '" + Encrypt.EncryptText(serializer.objectToString(newValues(incrementor))).Replace("'", "''") + "', " & vbNewLine
                                         Case dbTypes.float
-                                            comando.CommandText += col.name + " = " + newValues(CInt(incrementor)).ToString.Replace(",", ".") + ", " & vbNewLine
+                                            comando.CommandText += col.name + " = " + newValues(incrementor).ToString.Replace(",", ".") + ", " & vbNewLine
                                     End Select
 
                                     incrementor += 1
