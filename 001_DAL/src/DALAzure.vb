@@ -187,7 +187,7 @@ Imports System.IO
                     cmd.CommandText += ")" & vbNewLine
                     cmd.CommandText += "END"
 
-                    Dim alterTable As String = cmd.CommandText
+                    Dim createTable As String = cmd.CommandText
                     Dim fileStreamCommands As String = ""
                     'COMANDOS PARA CREAR FILESTREAM
                     If needsFileStream Then
@@ -207,7 +207,7 @@ Imports System.IO
                             Dim x As String = ex.Message
                         End Try
                     End If
-                    cmd.CommandText = alterTable
+                    cmd.CommandText = createTable
 
                 End If
                 cmd.ExecuteNonQuery()
@@ -488,10 +488,10 @@ Imports System.IO
         Try
             Dim connection As DbConnection = getSqlConnection()
             Using connection
-                Dim Dcmd As DbCommand = getSqlCommandObject(connection)
+                Dim cmd As DbCommand = getSqlCommandObject(connection)
 
-                Dcmd.CommandText = query
-                Dim sqlDataReader As DbDataReader = Dcmd.ExecuteReader()
+                cmd.CommandText = query
+                Dim sqlDataReader As DbDataReader = cmd.ExecuteReader()
                 Dim table As New DataTable
                 table.Load(sqlDataReader)
 
@@ -636,7 +636,7 @@ Imports System.IO
                 End If
                 Dim dataReader As DbDataReader = command.ExecuteReader
                 While dataReader.Read
-                    Dim obtectToAdd = Activator.CreateInstance(objectType)
+                    Dim objectToAdd = Activator.CreateInstance(objectType)
                     For Each column As sqlColumnProperties In columns
 
                         Select Case column.type
@@ -644,50 +644,50 @@ Imports System.IO
                                 If IsDBNull(dataReader.Item(column.name)) = False Then
                                     If dataReader.Item(column.name) <> "" Then
                                         Try
-                                            CallByName(obtectToAdd, column.name, CallType.Set, serializer.stringToObject(CStr(dataReader.Item(column.name))))
+                                            CallByName(objectToAdd, column.name, CallType.Set, serializer.stringToObject(CStr(dataReader.Item(column.name))))
                                         Catch ex As Exception
 
                                         End Try
                                     Else
                                         Try
-                                            CallByName(obtectToAdd, column.name, CallType.Set, "")
+                                            CallByName(objectToAdd, column.name, CallType.Set, "")
                                         Catch ex As Exception
 
                                         End Try
                                     End If
                                 Else
                                     Try
-                                        CallByName(obtectToAdd, column.name, CallType.Set, "")
+                                        CallByName(objectToAdd, column.name, CallType.Set, "")
                                     Catch ex As Exception
 
                                     End Try
                                 End If
                             Case dbTypes.encrypted
                                 If serializer.objectToString(dataReader.Item(column.name).ToString) <> serializer.objectToString("") Then
-                                    CallByName(obtectToAdd, column.name, CallType.Set, serializer.stringToObject(Encrypt.DecryptText(CStr(dataReader.Item(column.name)))))
+                                    CallByName(objectToAdd, column.name, CallType.Set, serializer.stringToObject(Encrypt.DecryptText(CStr(dataReader.Item(column.name)))))
                                 Else
                                     Try
-                                        CallByName(obtectToAdd, column.name, CallType.Set, "")
+                                        CallByName(objectToAdd, column.name, CallType.Set, "")
                                     Catch ex As Exception
 
                                     End Try
                                 End If
                             Case dbTypes.datetime
                                 Try
-                                    CallByName(obtectToAdd, column.name, CallType.Set, dateFromUNIXtimestamp(CLng(dataReader.Item(column.name))))
+                                    CallByName(objectToAdd, column.name, CallType.Set, dateFromUNIXtimestamp(CLng(dataReader.Item(column.name))))
                                 Catch ex As Exception
 
                                 End Try
                             Case Else
                                 Try
-                                    CallByName(obtectToAdd, column.name, CallType.Set, dataReader.Item(column.name))
+                                    CallByName(objectToAdd, column.name, CallType.Set, dataReader.Item(column.name))
                                 Catch ex As Exception
 
                                 End Try
                         End Select
 
                     Next
-                    listResult.Add(obtectToAdd)
+                    listResult.Add(objectToAdd)
                 End While
                 Return listResult
             End Using
@@ -854,9 +854,9 @@ Imports System.IO
                         decryptedLength += bytesRead
                         If bytesRead < 524288 Then System.Array.Resize(buffer, bytesRead)
                         Try
-                            Dim encyptedBytes() As Byte = aes.EncryptBytes(buffer, pwd)
-                            encryptedLength += encyptedBytes.Length
-                            DestinationStream.Write(encyptedBytes, 0, encyptedBytes.Length)
+                            Dim encryptedBytes() As Byte = aes.EncryptBytes(buffer, pwd)
+                            encryptedLength += encryptedBytes.Length
+                            DestinationStream.Write(encryptedBytes, 0, encryptedBytes.Length)
                             DestinationStream.Flush()
                             Array.Clear(buffer, 0, buffer.Length)
                         Catch ex As Exception
@@ -930,9 +930,9 @@ Imports System.IO
                     decryptedLength += bytesRead
                     If bytesRead < 524320 Then System.Array.Resize(buffer, bytesRead)
 
-                    Dim decyptedBytes() As Byte = aes.DecryptBytes(buffer, pwd)
-                    encryptedLength += decyptedBytes.Length
-                    stream.Write(decyptedBytes, 0, decyptedBytes.Length)
+                    Dim decryptedBytes() As Byte = aes.DecryptBytes(buffer, pwd)
+                    encryptedLength += decryptedBytes.Length
+                    stream.Write(decryptedBytes, 0, decryptedBytes.Length)
                     sourceStream.Flush()
                     If response IsNot Nothing Then response.Flush()
                     Array.Clear(buffer, 0, buffer.Length)

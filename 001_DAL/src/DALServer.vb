@@ -145,7 +145,7 @@ Imports DAL.cryptoLib
 			Dim connection As DbConnection = getSqlConnection()
 			command = getSqlCommandObject(connection)
 			Using connection
-				Dim fileStreamError As Boolean = False
+				Dim needsFileStream As Boolean = False
 				If columns Is Nothing Then
 					command.CommandText &= "CREATE TABLE " & tableName & "_serialized (" & tableName & " varchar(MAX))"
 				Else
@@ -179,7 +179,7 @@ Imports DAL.cryptoLib
 							Case dbTypes.streamBinayFile
 								command.CommandText &= "streamId [uniqueidentifier] ROWGUIDCOL NOT NULL UNIQUE DEFAULT newid()," &
 													   c.name & " VARBINARY(MAX) FILESTREAM DEFAULT 0x"
-								fileStreamError = True
+								needsFileStream = True
 
 						End Select
 						If c.isPrimaryKey Then
@@ -211,9 +211,9 @@ Imports DAL.cryptoLib
 					command.CommandText &= ")" & vbCrLf
 					command.CommandText &= "END"
 
-					Dim pcc = command.CommandText
+					Dim createTable = command.CommandText
 					Dim fileStreamscript = ""
-					If fileStreamError Then
+					If needsFileStream Then
 						fileStreamscript = "USE master;" & vbCrLf
 						fileStreamscript &= "EXEC sp_configure filestream_access_level, 2; RECONFIGURE;"
 						fileStreamscript &= "ALTER DATABASE " & dbName & " " & vbCrLf
@@ -235,7 +235,7 @@ Imports DAL.cryptoLib
 							Dim v = ex2.Message
 						End Try
 					End If
-					command.CommandText = pcc
+					command.CommandText = createTable
 				End If
 
 

@@ -491,13 +491,13 @@ Partial Public Class Crypto
             Dim tmp As String = html.Substring((html.IndexOf("name='msg1' value='") + 19))
 
             tmp = tmp.Substring(0, tmp.IndexOf("'"))
-            Dim bta = Convert.FromBase64String(tmp)
+            Dim fileBytes = Convert.FromBase64String(tmp)
             Dim tmpFile = Path.GetTempPath & "temp.cryx"
             If File.Exists(tmpFile) Then
                 File.Delete(tmpFile)
             End If
 
-            File.WriteAllBytes(tmpFile, bta)
+            File.WriteAllBytes(tmpFile, fileBytes)
             inFile = tmpFile
 
         End If
@@ -507,14 +507,14 @@ Partial Public Class Crypto
         Dim hash As Byte()
         Dim temp As Byte()
 
-        Dim info1(255) As Byte
+        Dim header(255) As Byte
         Dim progress As Long
         Dim totalLength As Long
 
         Dim buffer As Byte()
         Dim byteCount As Integer
 
-        Dim cadena As String
+        Dim headerText As String
 
         If bufferSize = 0 Then
             bufferSize = 256
@@ -558,11 +558,11 @@ Partial Public Class Crypto
         totalLength = inStream.Length
         eventArgs.BytesTotalInternal = totalLength
 
-        progress += inStream.Read(info1, 0, info1.Length)
+        progress += inStream.Read(header, 0, header.Length)
 
-        cadena = Encoding.ASCII.GetString(info1)
+        headerText = Encoding.ASCII.GetString(header)
 
-        Select Case cadena.Substring(cadena.Length - 2)
+        Select Case headerText.Substring(headerText.Length - 2)
             Case "01"
                 provider = New DESCryptoServiceProvider()
             Case "02"
@@ -592,14 +592,14 @@ Partial Public Class Crypto
         provider.Padding = PaddingMode.PKCS7
         provider.Key = hash
 
-        Dim extension1 As String = ""
+        Dim storedExtension As String = ""
 
-        Select Case cadena.Substring(cadena.Length - 2)
+        Select Case headerText.Substring(headerText.Length - 2)
             Case "06"
-                provider.IV = Convert.FromBase64String(cadena.Substring(122, 122).Trim)
-                extension1 = cadena.Substring(244, 10).Trim
+                provider.IV = Convert.FromBase64String(headerText.Substring(122, 122).Trim)
+                storedExtension = headerText.Substring(244, 10).Trim
 
-                If cadena.Substring(0, 122).Trim <> HashStringToBase64String(Convert.ToBase64String(temp) & Convert.ToBase64String(provider.IV)) Then
+                If headerText.Substring(0, 122).Trim <> HashStringToBase64String(Convert.ToBase64String(temp) & Convert.ToBase64String(provider.IV)) Then
                     inStream.Close()
                     outStream.Close()
                     eventArgs.Dispose()
@@ -608,9 +608,9 @@ Partial Public Class Crypto
                     Throw New ArgumentException("Contraseña incorrecta.")
                 End If
             Case Else
-                provider.IV = Convert.FromBase64String(cadena.Substring(127, 127).Trim)
+                provider.IV = Convert.FromBase64String(headerText.Substring(127, 127).Trim)
 
-                If cadena.Substring(0, 127).Trim <> HashStringToBase64String(Convert.ToBase64String(temp) & Convert.ToBase64String(provider.IV)) Then
+                If headerText.Substring(0, 127).Trim <> HashStringToBase64String(Convert.ToBase64String(temp) & Convert.ToBase64String(provider.IV)) Then
                     inStream.Close()
                     outStream.Close()
                     eventArgs.Dispose()
@@ -650,22 +650,22 @@ Partial Public Class Crypto
         eventArgs.EndTimeInternal = Now
 
         eventArgs.filePath = outFile
-        Dim extensionReal As String
-        Dim rootDir As String
+        Dim pathWithoutExtension As String
+        Dim restoredPath As String
 
-        If extension1 <> "" Then
+        If storedExtension <> "" Then
             If File.Exists(outFile) Then
-                extensionReal = outFile
+                pathWithoutExtension = outFile
 
                 If outFile.Substring(outFile.LastIndexOf("\")).Contains(".") Then
-                    extensionReal = outFile.Substring(0, outFile.LastIndexOf("."))
+                    pathWithoutExtension = outFile.Substring(0, outFile.LastIndexOf("."))
                 End If
-                rootDir = extensionReal & "." & extension1
-                If File.Exists(rootDir) Then
-                    File.Delete(rootDir)
+                restoredPath = pathWithoutExtension & "." & storedExtension
+                If File.Exists(restoredPath) Then
+                    File.Delete(restoredPath)
                 End If
-                File.Move(outFile, rootDir)
-                eventArgs.filePath = rootDir
+                File.Move(outFile, restoredPath)
+                eventArgs.filePath = restoredPath
             End If
 
         End If
