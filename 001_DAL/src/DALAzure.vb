@@ -54,10 +54,9 @@ Imports System.IO
     End Function
 
     Shared Function getNewSqlCommandObject(connection As DbConnection) As DbCommand
-        Dim x As Object = New SqlCommand("", connection) With {
+        Return New SqlCommand("", connection) With {
             .CommandTimeout = 0
         }
-        Return x
     End Function
 
     Private Function getSqlConnection() As DbConnection
@@ -204,7 +203,6 @@ Imports System.IO
                         Try
                             cmd.ExecuteNonQuery()
                         Catch ex As Exception
-                            Dim x As String = ex.Message
                         End Try
                     End If
                     cmd.CommandText = createTable
@@ -477,7 +475,7 @@ Imports System.IO
             Dim cmd As DbCommand = getSqlCommandObject(connection)
 
             cmd.CommandText = "Select 1"
-            Dim resultd = CInt(cmd.ExecuteScalar)
+            cmd.ExecuteScalar()
 
         End Using
     End Sub
@@ -704,14 +702,13 @@ Imports System.IO
         Using connection As DbConnection = getSqlConnection()
             command = getSqlCommandObject(connection)
             command.CommandText += "SELECT count(*) FROM [" & tablename & "] "
-            Dim result As Long = CLng(command.ExecuteScalar)
-            Return result
+            Return CLng(command.ExecuteScalar)
         End Using
     End Function
 
 
     Private Function GenerateToken() As String
-        Return Guid.NewGuid.ToString("N").ToString
+        Return Guid.NewGuid.ToString("N")
     End Function
 
 

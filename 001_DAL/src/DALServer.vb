@@ -37,7 +37,7 @@ Imports DAL.cryptoLib
 		Return getNewSqlCommandObject(connection)
 	End Function
 	Public Shared Function getNewSqlCommandObject(connection As DbConnection) As DbCommand
-		Dim comando As Object = New SqlCommand("", connection)
+		Dim comando As New SqlCommand("", connection)
 		comando.CommandTimeout = 0
 		Return comando
 	End Function
@@ -232,7 +232,6 @@ Imports DAL.cryptoLib
 						Try
 							command.ExecuteNonQuery()
 						Catch ex2 As Exception
-							Dim v = ex2.Message
 						End Try
 					End If
 					command.CommandText = createTable
@@ -565,11 +564,10 @@ Imports DAL.cryptoLib
 									If CallByName(itemToAdd, col.name, CallType.Get) Is Nothing Then
 										Throw New Exception(col.name & " no puede ser nulo")
 									End If
-									Dim val As String = "'" & formatDateToUNIXtimestamp(CDate(CallByName(itemToAdd, col.name, CallType.Get))).ToString() & "'," & vbCrLf
-									command.CommandText &= val
+									command.CommandText &= "'" & formatDateToUNIXtimestamp(CDate(CallByName(itemToAdd, col.name, CallType.Get))).ToString() & "'," & vbCrLf
 
 								Case dbTypes.encrypted
-									command.CommandText &= "'" & Encrypt.EncryptText((serializer.objectToString(CallByName(itemToAdd, col.name, CallType.Get)))).Replace("'", "''") & "'," & vbCrLf
+									command.CommandText &= "'" & Encrypt.EncryptText(serializer.objectToString(CallByName(itemToAdd, col.name, CallType.Get))).Replace("'", "''") & "'," & vbCrLf
 								Case Else
 									Throw New Exception("DB Type not found " & col.type)
 
@@ -616,7 +614,7 @@ Imports DAL.cryptoLib
 		Using connection
 			Dim command As DbCommand = getSqlCommandObject(connection)
 			command.CommandText = "Select 1"
-			Dim result As Integer = command.ExecuteScalar()
+			command.ExecuteScalar()
 		End Using
 	End Sub
 	Public Function insertSingleRow(ByVal tableName As String, ByVal itemsToAdd As List(Of Object), ByVal columns As List(Of sqlColumnProperties)) As DALOperationResult
@@ -878,7 +876,7 @@ Imports DAL.cryptoLib
 		End Using
 	End Function
 	Private Function GenerateToken() As String
-		Return Guid.NewGuid().ToString("N").ToString()
+		Return Guid.NewGuid().ToString("N")
 	End Function
 	Public Sub fileDepotInsertIntoFileBinaries(ByVal filePathInServer As String, ByVal fileId As Integer)
 		Dim result As Boolean

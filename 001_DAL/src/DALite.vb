@@ -23,7 +23,7 @@ Public Class DALite
     End Function
 
     Public Shared Function getNewSqlCommandObject(connection As DbConnection) As DbCommand
-        Dim comando As Object = New SQLiteCommand(connection)
+        Dim comando As New SQLiteCommand(connection)
         comando.CommandTimeout = 0
         Return comando
     End Function
@@ -116,11 +116,6 @@ Public Class DALite
                 End If
 
                 comando.CommandText += ");" & vbNewLine
-
-                Dim text As String = comando.CommandText
-
-
-                comando.CommandText = text
 
                 comando.ExecuteNonQuery()
 
@@ -429,7 +424,7 @@ Public Class DALite
             Dim command As DbCommand = getSqlCommandObject(connection)
             command.CommandText = "Select 1"
 
-            Dim count As Integer = command.ExecuteScalar
+            command.ExecuteScalar()
         End Using
     End Sub
 
@@ -695,8 +690,7 @@ Public Class DALite
 
 #Region "HASH"
     Private Function GenerateToken() As String
-        Dim Item As System.Guid = Guid.NewGuid
-        Return Item.ToString("N").ToString
+        Return Guid.NewGuid.ToString("N")
     End Function
 #End Region
 

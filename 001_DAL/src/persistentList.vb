@@ -78,16 +78,14 @@ Public MustInherit Class persistentList
     ''' </summary>
     Private ReadOnly Property mutablelist(ByVal selectOrderConditions As sortResultsCondition, ParamArray conditions() As selectCondition) As List(Of Object)
         Get
-            Dim columnsPropertiesList As List(Of sqlColumnProperties) = Nothing
-            columnsPropertiesList = databaseTypesOfObjectProperties()
+            Dim columnsPropertiesList As List(Of sqlColumnProperties) = databaseTypesOfObjectProperties()
             Return connection.getList(name, columnsPropertiesList, getObjectType(), selectOrderConditions, conditions)
         End Get
     End Property
 
     Private ReadOnly Property mutablelist(ParamArray conditions() As selectCondition) As List(Of Object)
         Get
-            Dim columnsPropertiesList As List(Of sqlColumnProperties) = Nothing
-            columnsPropertiesList = databaseTypesOfObjectProperties()
+            Dim columnsPropertiesList As List(Of sqlColumnProperties) = databaseTypesOfObjectProperties()
             Return connection.getList(name, columnsPropertiesList, getObjectType(), conditions)
         End Get
     End Property
@@ -179,8 +177,7 @@ Public MustInherit Class persistentList
     End Sub
 
     Public Function synchronize(Optional ByVal createTableIfNotExists As Boolean = False, Optional ByVal checkColumnsAreCorrect As Boolean = False) As DALOperationResult
-        Dim columnsPropertiesList As List(Of sqlColumnProperties) = Nothing
-        columnsPropertiesList = databaseTypesOfObjectProperties()
+        Dim columnsPropertiesList As List(Of sqlColumnProperties) = databaseTypesOfObjectProperties()
         If createTableIfNotExists Then
             connection.createTableIfNotExists(name, columnsPropertiesList)
         End If
