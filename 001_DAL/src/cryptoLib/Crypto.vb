@@ -3,7 +3,8 @@ Imports System.Security.Cryptography
 Imports System.IO
 
 Namespace cryptoLib
-Partial Public Class Crypto
+Public Class Crypto
+    Implements IDisposable
 
     Public Function HashStringToBase64String( _
             ByVal value As String) As String
@@ -85,11 +86,6 @@ Partial Public Class Crypto
 
     End Function
 
-End Class
-End Namespace
-
-Namespace cryptoLib
-Partial Public Class Crypto
 
     ''' <summary>
     ''' Encrypts the specified String using the Rijndael encryption algorithm, and returns the encrypted data 
@@ -918,11 +914,6 @@ Partial Public Class Crypto
         Return ret1
     End Function
 
-End Class
-End Namespace
-
-Namespace cryptoLib
-Partial Public Class Crypto
 
     ''' <summary>
     ''' Creates a hash of the specified file and returns the hash as a Base64 string.
@@ -1037,11 +1028,6 @@ Partial Public Class Crypto
 
     End Function
 
-End Class
-End Namespace
-
-Namespace cryptoLib
-Partial Public Class Crypto
 
     ''' <summary>
     ''' Overwrites the specified file, and optionally deletes the file.
@@ -1168,12 +1154,6 @@ Partial Public Class Crypto
     End Sub
 
 
-End Class
-End Namespace
-
-Namespace cryptoLib
-Partial Public Class Crypto
-    Implements IDisposable
 
 
 #Region "generales"
