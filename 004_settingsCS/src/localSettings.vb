@@ -37,8 +37,7 @@ Public Class localSettings
         Get
             ' Each read makes a new GUID, so two reads give two different folders. Keep the result
             ' if it is needed again. The folder is not created here.
-            Dim dir = "C:\inetpub\wwwotros\API Firmas\auxiliar\temp\" & Guid.NewGuid.ToString()
-            Return dir
+            Return "C:\inetpub\wwwotros\API Firmas\auxiliar\temp\" & Guid.NewGuid.ToString()
         End Get
     End Property
 

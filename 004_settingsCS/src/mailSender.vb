@@ -46,9 +46,6 @@ Public Class mailSender
 
     Sub sendMailWithoutTryCatch(ByVal sendToAdresses() As String, ByVal ccoAdresses() As String, ByVal subject As String, ByVal htmlbody As String, Optional ByVal rutaAdjunto As String = "", Optional ByVal imagePathArray() As String = Nothing)
 
-        Dim correoTmp As String = subject
-
-
         Dim correo As New System.Net.Mail.MailMessage(New MailAddress(fromMail), New MailAddress(sendToAdresses(0)))
 
         Dim l As List(Of String) = sendToAdresses.ToList
@@ -63,7 +60,7 @@ Public Class mailSender
             correo.Bcc.Add(String.Join(",", ccoAdresses))
         End If
 
-        correo.Subject = correoTmp.Trim
+        correo.Subject = subject.Trim
         correo.Body = htmlbody
         correo.Priority = MailPriority.Normal
         correo.IsBodyHtml = True

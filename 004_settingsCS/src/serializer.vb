@@ -26,8 +26,7 @@ Public Class serializer
         Dim bformatter As BinaryFormatter = New BinaryFormatter()
         Using (memStream)
             memStream.Position = 0
-            Dim result As Object = bformatter.Deserialize(memStream)
-            Return result
+            Return bformatter.Deserialize(memStream)
         End Using
     End Function
 End Class
