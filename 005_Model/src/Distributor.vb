@@ -25,8 +25,8 @@ Public Class Distributor
             ' Every read runs a new query through a CompaniesBrain on the database the
             ' distributor was read from. The setter discards values, so a deserialized list is
             ' dropped, and the field only keeps the last result.
-            Dim cntsBraim As CompaniesBrain = New CompaniesBrain(Me.databaseName)
-            Me._Companies = cntsBraim.getCompanysForDistributor(Me.idDistributor)
+            Dim brain As CompaniesBrain = New CompaniesBrain(Me.databaseName)
+            Me._Companies = brain.getCompanysForDistributor(Me.idDistributor)
             Return Me._Companies
         End Get
         Set(value As List(Of Company))
@@ -166,8 +166,8 @@ Public Class Distributor
                 Return Nothing
             End If
 
-            Dim distBraim As DistributorsBrain = New DistributorsBrain(Me.databaseName)
-            Return distBraim.getDistributor(Me.parentDistributor)
+            Dim brain As DistributorsBrain = New DistributorsBrain(Me.databaseName)
+            Return brain.getDistributor(Me.parentDistributor)
         End Get
         Set(value As Distributor)
             'Do nothing
@@ -185,8 +185,8 @@ Public Class Distributor
         Get
             ' Each read queries again, on the distributor's own database. The result is Nothing
             ' when there are no children, so callers must test for Nothing before iterating.
-            Dim distBraim As DistributorsBrain = New DistributorsBrain(Me.databaseName)
-            Return distBraim.getChildDistributors(Me.idDistributor)
+            Dim brain As DistributorsBrain = New DistributorsBrain(Me.databaseName)
+            Return brain.getChildDistributors(Me.idDistributor)
         End Get
         Set(value As List(Of Distributor))
             'Intentionally do nothing

@@ -9,15 +9,15 @@ Public Class SignatureCountPerMonth
     Inherits persistentList
 
     Public Overrides Function databaseTypesOfObjectProperties() As System.Collections.Generic.List(Of sqlColumnProperties)
-        Dim databaseOSCO As New List(Of sqlColumnProperties)
+        Dim columns As New List(Of sqlColumnProperties)
         ' idSignatureCountPerMonth is the only column flagged True. All five columns are int,
         ' matching the Integer properties.
-        databaseOSCO.Add(New sqlColumnProperties("idSignatureCountPerMonth", dbTypes.int, True))
-        databaseOSCO.Add(New sqlColumnProperties("yyyymm", dbTypes.int, False))
-        databaseOSCO.Add(New sqlColumnProperties("idDistributor", dbTypes.int, False))
-        databaseOSCO.Add(New sqlColumnProperties("idCompany", dbTypes.int, False))
-        databaseOSCO.Add(New sqlColumnProperties("totalCount", dbTypes.int, False))
-        Return databaseOSCO
+        columns.Add(New sqlColumnProperties("idSignatureCountPerMonth", dbTypes.int, True))
+        columns.Add(New sqlColumnProperties("yyyymm", dbTypes.int, False))
+        columns.Add(New sqlColumnProperties("idDistributor", dbTypes.int, False))
+        columns.Add(New sqlColumnProperties("idCompany", dbTypes.int, False))
+        columns.Add(New sqlColumnProperties("totalCount", dbTypes.int, False))
+        Return columns
     End Function
 
     Public Overrides Function getObjectType() As System.Type

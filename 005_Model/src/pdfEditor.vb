@@ -226,8 +226,8 @@ Class Cert
         Using certStream As New System.IO.FileStream(Path, System.IO.FileMode.Open, System.IO.FileAccess.Read)
             pk12 = New Pkcs12StoreBuilder().Build() : pk12.Load(certStream, m_password.ToCharArray())
         End Using
-        For Each Alias1 As Object In pk12.Aliases
-            keyAlias = CStr(Alias1)
+        For Each entryAlias As Object In pk12.Aliases
+            keyAlias = CStr(entryAlias)
             If pk12.IsKeyEntry(keyAlias) Then
                 Exit For
             End If
