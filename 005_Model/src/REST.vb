@@ -34,12 +34,9 @@ Public Class http
 
     Public Shared Function deserializeDictionary(ByVal resultType As Type, ByVal dict As Dictionary(Of String, Object)) As Object
         Dim obj = Activator.CreateInstance(resultType, True)
-        Dim i As Integer = 0
         For Each key In dict.Keys
             If dict(key) IsNot Nothing Then
-                If dict(key) Is Nothing Then
-                    Continue For
-                ElseIf dict(key).GetType Is GetType(Object()) Then 'nesting: list of custom objects 
+                If dict(key).GetType Is GetType(Object()) Then 'nesting: list of custom objects 
                     Dim list = Activator.CreateInstance(resultType.GetProperty(key).PropertyType, True)
                     Try
                         For Each item As Dictionary(Of String, Object) In dict(key)
@@ -49,8 +46,7 @@ Public Class http
                         CallByName(obj, key, CallType.Set, list)
                     Catch ex As Exception
                         For Each item In dict(key)
-                            Dim resultobj = item
-                            list.Add(resultobj)
+                            list.Add(item)
                         Next
                         CallByName(obj, key, CallType.Set, list)
                     End Try
@@ -173,7 +169,6 @@ Public Class http
                 End Try
 
             End If
-            i += 1
         Next
 
         Return obj

@@ -229,7 +229,6 @@ Public Class SignatureCountPerMonthBrain
             ' that share a month key are summed.
             month = obj.yyyymm.ToString.Substring(4)
             If dic.ContainsKey(month) Then
-                Dim i As Int32 = dic(month)
                 dic(month) = dic(month) + obj.totalCount
             Else
                 dic.Add(month, obj.totalCount)
@@ -258,7 +257,6 @@ Public Class SignatureCountPerMonthBrain
         For Each obj As SignatureCountPerMonthObj In objList
             month = obj.yyyymm.ToString.Substring(4)
             If dic.ContainsKey(month) Then
-                Dim i As Int32 = dic(month)
                 dic(month) = dic(month) + obj.totalCount
             Else
                 dic.Add(month, obj.totalCount)

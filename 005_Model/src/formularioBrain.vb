@@ -78,8 +78,7 @@ Public Class formulario
     ''' </summary>
     Public ReadOnly Property md5 As String
         Get
-            Dim hashValue As String = settingsCS.md5Class.GetMd5Hash(Me.ToString)
-            Return hashValue
+            Return settingsCS.md5Class.GetMd5Hash(Me.ToString)
         End Get
     End Property
 
@@ -93,8 +92,7 @@ Public Class formulario
             For Each campo As camposFormulario In campos
                 reallyBigString += campo.ToString
             Next
-            Dim hashValue As String = settingsCS.md5Class.GetMd5Hash(reallyBigString)
-            Return hashValue
+            Return settingsCS.md5Class.GetMd5Hash(reallyBigString)
         End Get
     End Property
 

@@ -181,7 +181,7 @@ Public Class signatureEvent
         documentName = pdocumentName
     End Sub
     Public Sub GetSignatureDictionary(sig As iTextSharp.text.pdf.PdfDictionary) Implements iTextSharp.text.pdf.PdfSignatureAppearance.ISignatureEvent.GetSignatureDictionary
-        Dim timeStamp As Long = Now.Ticks.ToString
+        Dim timeStamp As Long = Now.Ticks
         Dim validationHash As String = settingsCS.sha256.GetShaHash(signatureAPIVersion & originalSHA & documentName & timeStamp.ToString & "VALIDATION_SALT")
         sig.Put(New iTextSharp.text.pdf.PdfName("validationHash"), New PdfString(validationHash))
         sig.Put(New iTextSharp.text.pdf.PdfName("encryptedBiometric64"), New PdfString(settingsCS.Encrypt.EncryptText(biometricDataBase64, validationHash)))
