@@ -157,32 +157,32 @@ Public Class formulariosPacienteBrain
         End Using
 
         Using doc2 As PdfDocument = New PdfDocument()
-            Dim loadedDocument1 As PdfLoadedDocument = New PdfLoadedDocument(memStr)
+            Dim loadedDocument As PdfLoadedDocument = New PdfLoadedDocument(memStr)
             doc2.PageSettings.Margins.All = 0
-            For i = 0 To loadedDocument1.Pages.Count - 1
-                Dim Template As PdfTemplate = loadedDocument1.Pages(i).CreateTemplate()
+            For i = 0 To loadedDocument.Pages.Count - 1
+                Dim Template As PdfTemplate = loadedDocument.Pages(i).CreateTemplate()
                 doc2.Pages.Add()
                 ' Page i of doc2 exists here because exactly one page is added per loop.
                 doc2.Pages(i).Graphics.DrawPdfTemplate(Template, New PointF(0, 0))
             Next
 
             ' Create footer template.
-            Dim headerTemplate As PdfPageTemplateElement
+            Dim footerTemplate As PdfPageTemplateElement
             ' With empty text only the gray line shows in the footer.
             Dim footerText As String = ""
             ' Create font and brush.
             Dim font1 As PdfFont = fontNormalQuestionNumber
             Dim brush1 As PdfBrush = PdfBrushes.Black
-            headerTemplate = New PdfPageTemplateElement(50, 0, doc2.Pages(0).GetClientSize().Width, 50)
+            footerTemplate = New PdfPageTemplateElement(50, 0, doc2.Pages(0).GetClientSize().Width, 50)
             ' Set pen.
             Dim pen1 As PdfPen = PdfPens.Gray
             ' Draw the line.
-            headerTemplate.Graphics.DrawLine(pen1, 20, 0, headerTemplate.Width - 20, 0)
+            footerTemplate.Graphics.DrawLine(pen1, 20, 0, footerTemplate.Width - 20, 0)
             ' Draw the string.
-            headerTemplate.Graphics.DrawString(footerText, font1, brush1, New System.Drawing.PointF(headerTemplate.Width / 2, 10), New PdfStringFormat() With {.Alignment = PdfTextAlignment.Center})
+            footerTemplate.Graphics.DrawString(footerText, font1, brush1, New System.Drawing.PointF(footerTemplate.Width / 2, 10), New PdfStringFormat() With {.Alignment = PdfTextAlignment.Center})
 
             ' Add footer template.
-            doc2.Template.Bottom = headerTemplate
+            doc2.Template.Bottom = footerTemplate
             doc2.Save(pathT)
         End Using
 
