@@ -115,9 +115,9 @@ Module Main
         End If
 
         If (localSettings.signatureMode = "fixed") Then
-            Dim chooseSignLocationFormularioQueContieneOtroFormulario As New chooseSignLocation(pdflocation)
-            Dim resultadoDialogoDondeSeEligeLaPosicionDeLaFirma = chooseSignLocationFormularioQueContieneOtroFormulario.ShowDialog()
-            If (resultadoDialogoDondeSeEligeLaPosicionDeLaFirma = DialogResult.Cancel) Then
+            Dim chooseSignLocationForm As New chooseSignLocation(pdflocation)
+            Dim signLocationResult = chooseSignLocationForm.ShowDialog()
+            If (signLocationResult = DialogResult.Cancel) Then
                 Application.Exit()
                 Environment.Exit(0)
             End If
@@ -137,10 +137,10 @@ Module Main
             requestSignForm.ShowDialog()
 
         Else
-            Dim uploadFormularioQueSubeArchivos As uploadForm = New uploadForm(New List(Of String) From {pdflocation}, selectedTabletName)
-            uploadFormularioQueSubeArchivos.ShowDialog()
-            Dim requestSignFormularioQuePideFirmasEnElTablet = New requestSign(pdflocation, selectedTabletName)
-            requestSignFormularioQuePideFirmasEnElTablet.ShowDialog()
+            Dim uploadFilesForm As uploadForm = New uploadForm(New List(Of String) From {pdflocation}, selectedTabletName)
+            uploadFilesForm.ShowDialog()
+            Dim requestSignDialog = New requestSign(pdflocation, selectedTabletName)
+            requestSignDialog.ShowDialog()
         End If
         Application.Exit()
         Environment.Exit(0)

@@ -14,7 +14,7 @@ Public Class tipoFirma
         ' Closing without pressing either button leaves the mode empty and ends the whole process.
         If localSettings.signatureMode = "" Then
             Application.Exit()
-            System.Environment.[Exit](0)
+            Environment.Exit(0)
         End If
     End Sub
 

@@ -79,8 +79,8 @@ Public Class uploadForm
                     ' Si hay que actualizar la barra de progreso
                     Dim d As New callBack(AddressOf updateProgressBar)
                     ' After 64000 of 150000 bytes this gives 42.67, shown as 43.
-                    Dim remaining As Double = position / filesize
-                    Me.Invoke(d, New Object() {remaining * 100})
+                    Dim done As Double = position / filesize
+                    Me.Invoke(d, New Object() {done * 100})
 
                     If apiResp.success Then
                         uploadId = apiResp.upload_id

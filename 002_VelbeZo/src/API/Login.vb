@@ -15,10 +15,10 @@ Namespace API
                 Return New tokenResponse()
             End If
 
-            Dim jsTest As New JavaScriptSerializer()
-            jsTest.MaxJsonLength = Int32.MaxValue - 3
+            Dim jss As New JavaScriptSerializer()
+            jss.MaxJsonLength = Int32.MaxValue - 3
             Dim deserializedResult As Dictionary(Of String, Object)
-            deserializedResult = jsTest.DeserializeObject(result)
+            deserializedResult = jss.DeserializeObject(result)
 
             Dim obj = http.deserializeDictionary(GetType(tokenResponse), deserializedResult)
 
@@ -45,10 +45,10 @@ Namespace API
                 Return New stringResponse()
             End If
 
-            Dim jsTest As New JavaScriptSerializer()
-            jsTest.MaxJsonLength = Int32.MaxValue - 3
+            Dim jss As New JavaScriptSerializer()
+            jss.MaxJsonLength = Int32.MaxValue - 3
             Dim deserializedResult As Dictionary(Of String, Object)
-            deserializedResult = jsTest.DeserializeObject(result)
+            deserializedResult = jss.DeserializeObject(result)
 
             Dim obj = http.deserializeDictionary(GetType(stringResponse), deserializedResult)
 
@@ -76,10 +76,10 @@ Namespace API
                 Return New stringResponse()
             End If
 
-            Dim jsTest As New JavaScriptSerializer()
-            jsTest.MaxJsonLength = Int32.MaxValue - 3
+            Dim jss As New JavaScriptSerializer()
+            jss.MaxJsonLength = Int32.MaxValue - 3
             Dim deserializedResult As Dictionary(Of String, Object)
-            deserializedResult = jsTest.DeserializeObject(result)
+            deserializedResult = jss.DeserializeObject(result)
 
             Dim obj = http.deserializeDictionary(GetType(stringResponse), deserializedResult)
 
@@ -107,10 +107,10 @@ Namespace API
                 Return New basicResponse()
             End If
 
-            Dim jsTest As New JavaScriptSerializer()
-            jsTest.MaxJsonLength = Int32.MaxValue - 3
+            Dim jss As New JavaScriptSerializer()
+            jss.MaxJsonLength = Int32.MaxValue - 3
             Dim deserializedResult As Dictionary(Of String, Object)
-            deserializedResult = jsTest.DeserializeObject(result)
+            deserializedResult = jss.DeserializeObject(result)
 
             Dim obj = http.deserializeDictionary(GetType(basicResponse), deserializedResult)
 
@@ -138,10 +138,10 @@ Namespace API
                 Return New DistributorOtherInfo()
             End If
 
-            Dim jsTest As New JavaScriptSerializer()
-            jsTest.MaxJsonLength = Int32.MaxValue - 3
+            Dim jss As New JavaScriptSerializer()
+            jss.MaxJsonLength = Int32.MaxValue - 3
             Dim deserializedResult As Dictionary(Of String, Object)
-            deserializedResult = jsTest.DeserializeObject(result)
+            deserializedResult = jss.DeserializeObject(result)
 
             Dim obj = http.deserializeDictionary(GetType(DistributorOtherInfo), deserializedResult)
 
@@ -169,10 +169,10 @@ Namespace API
                 Return New Token()
             End If
 
-            Dim jsTest As New JavaScriptSerializer()
-            jsTest.MaxJsonLength = Int32.MaxValue - 3
+            Dim jss As New JavaScriptSerializer()
+            jss.MaxJsonLength = Int32.MaxValue - 3
             Dim deserializedResult As Dictionary(Of String, Object)
-            deserializedResult = jsTest.DeserializeObject(result)
+            deserializedResult = jss.DeserializeObject(result)
 
             Dim obj = http.deserializeDictionary(GetType(Token), deserializedResult)
 
@@ -200,10 +200,10 @@ Namespace API
                 Return New SignedDocumentHash()
             End If
 
-            Dim jsTest As New JavaScriptSerializer()
-            jsTest.MaxJsonLength = Int32.MaxValue - 3
+            Dim jss As New JavaScriptSerializer()
+            jss.MaxJsonLength = Int32.MaxValue - 3
             Dim deserializedResult As Dictionary(Of String, Object)
-            deserializedResult = jsTest.DeserializeObject(result)
+            deserializedResult = jss.DeserializeObject(result)
 
             Dim obj = http.deserializeDictionary(GetType(SignedDocumentHash), deserializedResult)
 
@@ -230,10 +230,10 @@ Namespace API
                 Return New formulariosPacienteObj()
             End If
 
-            Dim jsTest As New JavaScriptSerializer()
-            jsTest.MaxJsonLength = Int32.MaxValue - 3
+            Dim jss As New JavaScriptSerializer()
+            jss.MaxJsonLength = Int32.MaxValue - 3
             Dim deserializedResult As Dictionary(Of String, Object)
-            deserializedResult = jsTest.DeserializeObject(result)
+            deserializedResult = jss.DeserializeObject(result)
 
             Dim obj = http.deserializeDictionary(GetType(formulariosPacienteObj), deserializedResult)
 
@@ -260,10 +260,10 @@ Namespace API
                 Return New formulario()
             End If
 
-            Dim jsTest As New JavaScriptSerializer()
-            jsTest.MaxJsonLength = Int32.MaxValue - 3
+            Dim jss As New JavaScriptSerializer()
+            jss.MaxJsonLength = Int32.MaxValue - 3
             Dim deserializedResult As Dictionary(Of String, Object)
-            deserializedResult = jsTest.DeserializeObject(result)
+            deserializedResult = jss.DeserializeObject(result)
 
             Dim obj = http.deserializeDictionary(GetType(formulario), deserializedResult)
 
@@ -290,10 +290,10 @@ Namespace API
                 Return New respuestas()
             End If
 
-            Dim jsTest As New JavaScriptSerializer()
-            jsTest.MaxJsonLength = Int32.MaxValue - 3
+            Dim jss As New JavaScriptSerializer()
+            jss.MaxJsonLength = Int32.MaxValue - 3
             Dim deserializedResult As Dictionary(Of String, Object)
-            deserializedResult = jsTest.DeserializeObject(result)
+            deserializedResult = jss.DeserializeObject(result)
 
             Dim obj = http.deserializeDictionary(GetType(respuestas), deserializedResult)
 
@@ -320,10 +320,10 @@ Namespace API
                 Return New camposFormulario()
             End If
 
-            Dim jsTest As New JavaScriptSerializer()
-            jsTest.MaxJsonLength = Int32.MaxValue - 3
+            Dim jss As New JavaScriptSerializer()
+            jss.MaxJsonLength = Int32.MaxValue - 3
             Dim deserializedResult As Dictionary(Of String, Object)
-            deserializedResult = jsTest.DeserializeObject(result)
+            deserializedResult = jss.DeserializeObject(result)
 
             Dim obj = http.deserializeDictionary(GetType(camposFormulario), deserializedResult)
 
@@ -350,10 +350,10 @@ Namespace API
                 Return New Tablet()
             End If
 
-            Dim jsTest As New JavaScriptSerializer()
-            jsTest.MaxJsonLength = Int32.MaxValue - 3
+            Dim jss As New JavaScriptSerializer()
+            jss.MaxJsonLength = Int32.MaxValue - 3
             Dim deserializedResult As Dictionary(Of String, Object)
-            deserializedResult = jsTest.DeserializeObject(result)
+            deserializedResult = jss.DeserializeObject(result)
 
             Dim obj = http.deserializeDictionary(GetType(Tablet), deserializedResult)
 
