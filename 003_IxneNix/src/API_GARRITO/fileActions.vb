@@ -62,8 +62,8 @@ Public Class fileActions
     ' DidFinish events can arrive in any order. The thread is a foreground thread (IsBackground
     ' defaults to False), so a request still in flight keeps the process alive after the main form
     ' closes.
-    Dim rmt1 As New System.Threading.Thread(Sub() Model.http.runAsyncCall(Sub() removeFile(token, deviceID, fileIdsSeparatedByComma, locale, companyId, largeRequest), Sub() RaiseEvent removeFileDidFinish(Nothing)))
-    rmt1.Start()
+    Dim thread As New System.Threading.Thread(Sub() Model.http.runAsyncCall(Sub() removeFile(token, deviceID, fileIdsSeparatedByComma, locale, companyId, largeRequest), Sub() RaiseEvent removeFileDidFinish(Nothing)))
+    thread.Start()
     End Sub
    Public Event removeFileDefinitiveDidFinish(ByVal value As basicResponse)
    ''' <summary>
@@ -86,8 +86,8 @@ Public Class fileActions
     Public Sub removeFileDefinitive_async(ByVal token As String, ByVal deviceID As String, ByVal fileIdsSeparatedByComma As String, ByVal locale As String, ByVal companyId As String, Optional ByVal largeRequest As Boolean = False)
     ' The lambda captures the parameters by value at call time. Changing the caller's variables
     ' after this call has no effect on the request.
-    Dim rmt1 As New System.Threading.Thread(Sub() Model.http.runAsyncCall(Sub() removeFileDefinitive(token, deviceID, fileIdsSeparatedByComma, locale, companyId, largeRequest), Sub() RaiseEvent removeFileDefinitiveDidFinish(Nothing)))
-    rmt1.Start()
+    Dim thread As New System.Threading.Thread(Sub() Model.http.runAsyncCall(Sub() removeFileDefinitive(token, deviceID, fileIdsSeparatedByComma, locale, companyId, largeRequest), Sub() RaiseEvent removeFileDefinitiveDidFinish(Nothing)))
+    thread.Start()
     End Sub
    Public Event restoreFileDidFinish(ByVal value As basicResponse)
    ''' <summary>
@@ -109,8 +109,8 @@ Public Class fileActions
     Public Sub restoreFile_async(ByVal token As String, ByVal deviceID As String, ByVal fileIdsSeparatedByComma As String, ByVal locale As String, Optional ByVal largeRequest As Boolean = False)
     ' The arguments are positional. If restoreFile's parameter list is reordered, this call must
     ' be updated to match or it will send values under the wrong names.
-    Dim rmt1 As New System.Threading.Thread(Sub() Model.http.runAsyncCall(Sub() restoreFile(token, deviceID, fileIdsSeparatedByComma, locale, largeRequest), Sub() RaiseEvent restoreFileDidFinish(Nothing)))
-    rmt1.Start()
+    Dim thread As New System.Threading.Thread(Sub() Model.http.runAsyncCall(Sub() restoreFile(token, deviceID, fileIdsSeparatedByComma, locale, largeRequest), Sub() RaiseEvent restoreFileDidFinish(Nothing)))
+    thread.Start()
     End Sub
    Public Event restoreVersionOfDocumentDidFinish(ByVal value As versionsMetadataListResponse)
    ''' <summary>
@@ -133,8 +133,8 @@ Public Class fileActions
        Return result
    End Function
     Public Sub restoreVersionOfDocument_async(ByVal fileId As String, ByVal token As String, ByVal deviceId As String, ByVal locale As String, ByVal companyId As String, Optional ByVal largeRequest As Boolean = False)
-    Dim rmt1 As New System.Threading.Thread(Sub() Model.http.runAsyncCall(Sub() restoreVersionOfDocument(fileId, token, deviceId, locale, companyId, largeRequest), Sub() RaiseEvent restoreVersionOfDocumentDidFinish(Nothing)))
-    rmt1.Start()
+    Dim thread As New System.Threading.Thread(Sub() Model.http.runAsyncCall(Sub() restoreVersionOfDocument(fileId, token, deviceId, locale, companyId, largeRequest), Sub() RaiseEvent restoreVersionOfDocumentDidFinish(Nothing)))
+    thread.Start()
     End Sub
    Public Event removePublicLinksDidFinish(ByVal value As basicResponse)
    ''' <summary>
@@ -154,8 +154,8 @@ Public Class fileActions
        Return result
    End Function
     Public Sub removePublicLinks_async(ByVal token As String, ByVal deviceID As String, ByVal linkIdsSeparatedByComma As String, ByVal locale As String, Optional ByVal largeRequest As Boolean = False)
-    Dim rmt1 As New System.Threading.Thread(Sub() Model.http.runAsyncCall(Sub() removePublicLinks(token, deviceID, linkIdsSeparatedByComma, locale, largeRequest), Sub() RaiseEvent removePublicLinksDidFinish(Nothing)))
-    rmt1.Start()
+    Dim thread As New System.Threading.Thread(Sub() Model.http.runAsyncCall(Sub() removePublicLinks(token, deviceID, linkIdsSeparatedByComma, locale, largeRequest), Sub() RaiseEvent removePublicLinksDidFinish(Nothing)))
+    thread.Start()
     End Sub
    Public Event addPublicLinkDidFinish(ByVal value As publicLinkResponse)
    ''' <summary>
@@ -177,8 +177,8 @@ Public Class fileActions
        Return result
    End Function
     Public Sub addPublicLink_async(ByVal token As String, ByVal deviceID As String, ByVal fileIdsSeparatedByComma As String, ByVal password As String, ByVal expiryDateInUTC As String, ByVal message As String, ByVal fromUserId As String, ByVal fromCompanyId As String, ByVal locale As String, Optional ByVal largeRequest As Boolean = False)
-    Dim rmt1 As New System.Threading.Thread(Sub() Model.http.runAsyncCall(Sub() addPublicLink(token, deviceID, fileIdsSeparatedByComma, password, expiryDateInUTC, message, fromUserId, fromCompanyId, locale, largeRequest), Sub() RaiseEvent addPublicLinkDidFinish(Nothing)))
-    rmt1.Start()
+    Dim thread As New System.Threading.Thread(Sub() Model.http.runAsyncCall(Sub() addPublicLink(token, deviceID, fileIdsSeparatedByComma, password, expiryDateInUTC, message, fromUserId, fromCompanyId, locale, largeRequest), Sub() RaiseEvent addPublicLinkDidFinish(Nothing)))
+    thread.Start()
     End Sub
    Public Event getPublicLinkDidFinish(ByVal value As publicLinkForEndUserResponse)
    ''' <summary>
@@ -200,8 +200,8 @@ Public Class fileActions
        Return result
    End Function
     Public Sub getPublicLink_async(ByVal linkId As String, ByVal password As String, ByVal jsoninfo As String, ByVal recipientMail As String, Optional ByVal largeRequest As Boolean = False)
-    Dim rmt1 As New System.Threading.Thread(Sub() Model.http.runAsyncCall(Sub() getPublicLink(linkId, password, jsoninfo, recipientMail, largeRequest), Sub() RaiseEvent getPublicLinkDidFinish(Nothing)))
-    rmt1.Start()
+    Dim thread As New System.Threading.Thread(Sub() Model.http.runAsyncCall(Sub() getPublicLink(linkId, password, jsoninfo, recipientMail, largeRequest), Sub() RaiseEvent getPublicLinkDidFinish(Nothing)))
+    thread.Start()
     End Sub
    Public Event addAttemptToPublicLinkDidFinish(ByVal value As basicResponse)
    ''' <summary>
@@ -221,8 +221,8 @@ Public Class fileActions
        Return result
    End Function
     Public Sub addAttemptToPublicLink_async(ByVal linkId As String, ByVal attempts As String, Optional ByVal largeRequest As Boolean = False)
-    Dim rmt1 As New System.Threading.Thread(Sub() Model.http.runAsyncCall(Sub() addAttemptToPublicLink(linkId, attempts, largeRequest), Sub() RaiseEvent addAttemptToPublicLinkDidFinish(Nothing)))
-    rmt1.Start()
+    Dim thread As New System.Threading.Thread(Sub() Model.http.runAsyncCall(Sub() addAttemptToPublicLink(linkId, attempts, largeRequest), Sub() RaiseEvent addAttemptToPublicLinkDidFinish(Nothing)))
+    thread.Start()
     End Sub
    Public Event sendPublicLinkByMailDidFinish(ByVal value As basicResponse)
    Public Function sendPublicLinkByMail(ByVal linkId As String, ByVal token As String, ByVal deviceID As String, ByVal toMailsSeparatedByComma As String, ByVal CcoMailsSeparatedByComma As String, ByVal locale As String, Optional ByVal largeRequest As Boolean = False) As basicResponse
@@ -239,8 +239,8 @@ Public Class fileActions
        Return result
    End Function
     Public Sub sendPublicLinkByMail_async(ByVal linkId As String, ByVal token As String, ByVal deviceID As String, ByVal toMailsSeparatedByComma As String, ByVal CcoMailsSeparatedByComma As String, ByVal locale As String, Optional ByVal largeRequest As Boolean = False)
-    Dim rmt1 As New System.Threading.Thread(Sub() Model.http.runAsyncCall(Sub() sendPublicLinkByMail(linkId, token, deviceID, toMailsSeparatedByComma, CcoMailsSeparatedByComma, locale, largeRequest), Sub() RaiseEvent sendPublicLinkByMailDidFinish(Nothing)))
-    rmt1.Start()
+    Dim thread As New System.Threading.Thread(Sub() Model.http.runAsyncCall(Sub() sendPublicLinkByMail(linkId, token, deviceID, toMailsSeparatedByComma, CcoMailsSeparatedByComma, locale, largeRequest), Sub() RaiseEvent sendPublicLinkByMailDidFinish(Nothing)))
+    thread.Start()
     End Sub
    Public Event addMailSentEntryDidFinish(ByVal value As basicResponse)
    ''' <summary>
@@ -260,8 +260,8 @@ Public Class fileActions
        Return result
    End Function
     Public Sub addMailSentEntry_async(ByVal linkId As String, ByVal token As String, ByVal deviceID As String, ByVal toMailsSeparatedByComma As String, ByVal CcoMailsSeparatedByComma As String, ByVal locale As String, Optional ByVal largeRequest As Boolean = False)
-    Dim rmt1 As New System.Threading.Thread(Sub() Model.http.runAsyncCall(Sub() addMailSentEntry(linkId, token, deviceID, toMailsSeparatedByComma, CcoMailsSeparatedByComma, locale, largeRequest), Sub() RaiseEvent addMailSentEntryDidFinish(Nothing)))
-    rmt1.Start()
+    Dim thread As New System.Threading.Thread(Sub() Model.http.runAsyncCall(Sub() addMailSentEntry(linkId, token, deviceID, toMailsSeparatedByComma, CcoMailsSeparatedByComma, locale, largeRequest), Sub() RaiseEvent addMailSentEntryDidFinish(Nothing)))
+    thread.Start()
     End Sub
    Public Event renameSingleFileDidFinish(ByVal value As basicResponse)
    ''' <summary>
@@ -282,8 +282,8 @@ Public Class fileActions
        Return result
    End Function
     Public Sub renameSingleFile_async(ByVal fileId As String, ByVal token As String, ByVal deviceID As String, ByVal locale As String, ByVal newFileName As String, ByVal companyId As String, Optional ByVal largeRequest As Boolean = False)
-    Dim rmt1 As New System.Threading.Thread(Sub() Model.http.runAsyncCall(Sub() renameSingleFile(fileId, token, deviceID, locale, newFileName, companyId, largeRequest), Sub() RaiseEvent renameSingleFileDidFinish(Nothing)))
-    rmt1.Start()
+    Dim thread As New System.Threading.Thread(Sub() Model.http.runAsyncCall(Sub() renameSingleFile(fileId, token, deviceID, locale, newFileName, companyId, largeRequest), Sub() RaiseEvent renameSingleFileDidFinish(Nothing)))
+    thread.Start()
     End Sub
    Public Event renameMultipleFileDidFinish(ByVal value As metadataListResponse)
    ''' <summary>
@@ -305,8 +305,8 @@ Public Class fileActions
        Return result
    End Function
     Public Sub renameMultipleFile_async(ByVal token As String, ByVal deviceID As String, ByVal locale As String, ByVal fileIdsSeparatedByComma As String, ByVal renameRulesJSON As String, ByVal companyId As String, Optional ByVal largeRequest As Boolean = False)
-    Dim rmt1 As New System.Threading.Thread(Sub() Model.http.runAsyncCall(Sub() renameMultipleFile(token, deviceID, locale, fileIdsSeparatedByComma, renameRulesJSON, companyId, largeRequest), Sub() RaiseEvent renameMultipleFileDidFinish(Nothing)))
-    rmt1.Start()
+    Dim thread As New System.Threading.Thread(Sub() Model.http.runAsyncCall(Sub() renameMultipleFile(token, deviceID, locale, fileIdsSeparatedByComma, renameRulesJSON, companyId, largeRequest), Sub() RaiseEvent renameMultipleFileDidFinish(Nothing)))
+    thread.Start()
     End Sub
    Public Event encryptFilesDidFinish(ByVal value As metadataListResponse)
    ''' <summary>
@@ -326,8 +326,8 @@ Public Class fileActions
        Return result
    End Function
     Public Sub encryptFiles_async(ByVal token As String, ByVal deviceID As String, ByVal locale As String, ByVal fileIdsSeparatedByComma As String, ByVal password As String, ByVal deleteOriginal As String, ByVal encryptAsHtml As String, ByVal companyId As String, Optional ByVal largeRequest As Boolean = False)
-    Dim rmt1 As New System.Threading.Thread(Sub() Model.http.runAsyncCall(Sub() encryptFiles(token, deviceID, locale, fileIdsSeparatedByComma, password, deleteOriginal, encryptAsHtml, companyId, largeRequest), Sub() RaiseEvent encryptFilesDidFinish(Nothing)))
-    rmt1.Start()
+    Dim thread As New System.Threading.Thread(Sub() Model.http.runAsyncCall(Sub() encryptFiles(token, deviceID, locale, fileIdsSeparatedByComma, password, deleteOriginal, encryptAsHtml, companyId, largeRequest), Sub() RaiseEvent encryptFilesDidFinish(Nothing)))
+    thread.Start()
     End Sub
    Public Event decryptFilesDidFinish(ByVal value As metadataListResponse)
    ''' <summary>
@@ -347,8 +347,8 @@ Public Class fileActions
        Return result
    End Function
     Public Sub decryptFiles_async(ByVal token As String, ByVal deviceID As String, ByVal locale As String, ByVal fileIdsSeparatedByComma As String, ByVal password As String, ByVal companyId As String, Optional ByVal largeRequest As Boolean = False)
-    Dim rmt1 As New System.Threading.Thread(Sub() Model.http.runAsyncCall(Sub() decryptFiles(token, deviceID, locale, fileIdsSeparatedByComma, password, companyId, largeRequest), Sub() RaiseEvent decryptFilesDidFinish(Nothing)))
-    rmt1.Start()
+    Dim thread As New System.Threading.Thread(Sub() Model.http.runAsyncCall(Sub() decryptFiles(token, deviceID, locale, fileIdsSeparatedByComma, password, companyId, largeRequest), Sub() RaiseEvent decryptFilesDidFinish(Nothing)))
+    thread.Start()
     End Sub
    Public Event tagFilesDidFinish(ByVal value As metadataListResponse)
    ''' <summary>
@@ -368,8 +368,8 @@ Public Class fileActions
        Return result
    End Function
     Public Sub tagFiles_async(ByVal token As String, ByVal deviceID As String, ByVal locale As String, ByVal fileIdsSeparatedByComma As String, ByVal tagsSeparatedByComma As String, ByVal companyId As String, Optional ByVal largeRequest As Boolean = False)
-    Dim rmt1 As New System.Threading.Thread(Sub() Model.http.runAsyncCall(Sub() tagFiles(token, deviceID, locale, fileIdsSeparatedByComma, tagsSeparatedByComma, companyId, largeRequest), Sub() RaiseEvent tagFilesDidFinish(Nothing)))
-    rmt1.Start()
+    Dim thread As New System.Threading.Thread(Sub() Model.http.runAsyncCall(Sub() tagFiles(token, deviceID, locale, fileIdsSeparatedByComma, tagsSeparatedByComma, companyId, largeRequest), Sub() RaiseEvent tagFilesDidFinish(Nothing)))
+    thread.Start()
     End Sub
    Public Event untagMultipleFilesDidFinish(ByVal value As basicResponse)
    ''' <summary>
@@ -389,8 +389,8 @@ Public Class fileActions
        Return result
    End Function
     Public Sub untagMultipleFiles_async(ByVal token As String, ByVal deviceID As String, ByVal locale As String, ByVal fileIdsSeparatedByComma As String, ByVal tagsSeparatedByComma As String, ByVal companyId As String, Optional ByVal largeRequest As Boolean = False)
-    Dim rmt1 As New System.Threading.Thread(Sub() Model.http.runAsyncCall(Sub() untagMultipleFiles(token, deviceID, locale, fileIdsSeparatedByComma, tagsSeparatedByComma, companyId, largeRequest), Sub() RaiseEvent untagMultipleFilesDidFinish(Nothing)))
-    rmt1.Start()
+    Dim thread As New System.Threading.Thread(Sub() Model.http.runAsyncCall(Sub() untagMultipleFiles(token, deviceID, locale, fileIdsSeparatedByComma, tagsSeparatedByComma, companyId, largeRequest), Sub() RaiseEvent untagMultipleFilesDidFinish(Nothing)))
+    thread.Start()
     End Sub
    Public Event removeAllTagsFromMultipleFilesDidFinish(ByVal value As basicResponse)
    ''' <summary>
@@ -409,8 +409,8 @@ Public Class fileActions
        Return result
    End Function
     Public Sub removeAllTagsFromMultipleFiles_async(ByVal token As String, ByVal deviceID As String, ByVal locale As String, ByVal fileIdsSeparatedByComma As String, ByVal companyId As String, Optional ByVal largeRequest As Boolean = False)
-    Dim rmt1 As New System.Threading.Thread(Sub() Model.http.runAsyncCall(Sub() removeAllTagsFromMultipleFiles(token, deviceID, locale, fileIdsSeparatedByComma, companyId, largeRequest), Sub() RaiseEvent removeAllTagsFromMultipleFilesDidFinish(Nothing)))
-    rmt1.Start()
+    Dim thread As New System.Threading.Thread(Sub() Model.http.runAsyncCall(Sub() removeAllTagsFromMultipleFiles(token, deviceID, locale, fileIdsSeparatedByComma, companyId, largeRequest), Sub() RaiseEvent removeAllTagsFromMultipleFilesDidFinish(Nothing)))
+    thread.Start()
     End Sub
    Public Event changeFileOwnerDidFinish(ByVal value As basicResponse)
    ''' <summary>
@@ -429,8 +429,8 @@ Public Class fileActions
        Return result
    End Function
     Public Sub changeFileOwner_async(ByVal token As String, ByVal deviceID As String, ByVal locale As String, ByVal fileIdsSeparatedByComma As String, ByVal newOwnerId As String, ByVal companyId As String, Optional ByVal largeRequest As Boolean = False)
-    Dim rmt1 As New System.Threading.Thread(Sub() Model.http.runAsyncCall(Sub() changeFileOwner(token, deviceID, locale, fileIdsSeparatedByComma, newOwnerId, companyId, largeRequest), Sub() RaiseEvent changeFileOwnerDidFinish(Nothing)))
-    rmt1.Start()
+    Dim thread As New System.Threading.Thread(Sub() Model.http.runAsyncCall(Sub() changeFileOwner(token, deviceID, locale, fileIdsSeparatedByComma, newOwnerId, companyId, largeRequest), Sub() RaiseEvent changeFileOwnerDidFinish(Nothing)))
+    thread.Start()
     End Sub
    Public Event getNotificationsForFileDidFinish(ByVal value As fileNotificationResponse)
    ''' <summary>
@@ -451,8 +451,8 @@ Public Class fileActions
        Return result
    End Function
     Public Sub getNotificationsForFile_async(ByVal fileId As String, ByVal userMail As String, ByVal token As String, ByVal deviceId As String, ByVal fromCompanyId As String, ByVal locale As String, Optional ByVal largeRequest As Boolean = False)
-    Dim rmt1 As New System.Threading.Thread(Sub() Model.http.runAsyncCall(Sub() getNotificationsForFile(fileId, userMail, token, deviceId, fromCompanyId, locale, largeRequest), Sub() RaiseEvent getNotificationsForFileDidFinish(Nothing)))
-    rmt1.Start()
+    Dim thread As New System.Threading.Thread(Sub() Model.http.runAsyncCall(Sub() getNotificationsForFile(fileId, userMail, token, deviceId, fromCompanyId, locale, largeRequest), Sub() RaiseEvent getNotificationsForFileDidFinish(Nothing)))
+    thread.Start()
     End Sub
    Public Event getNotificationsForUserDidFinish(ByVal value As fileNotificationListResponse)
    ''' <summary>
@@ -474,8 +474,8 @@ Public Class fileActions
        Return result
    End Function
     Public Sub getNotificationsForUser_async(ByVal userMail As String, ByVal token As String, ByVal deviceId As String, ByVal fromCompanyId As String, ByVal numberOfResults As String, ByVal offset As String, ByVal locale As String, Optional ByVal largeRequest As Boolean = False)
-    Dim rmt1 As New System.Threading.Thread(Sub() Model.http.runAsyncCall(Sub() getNotificationsForUser(userMail, token, deviceId, fromCompanyId, numberOfResults, offset, locale, largeRequest), Sub() RaiseEvent getNotificationsForUserDidFinish(Nothing)))
-    rmt1.Start()
+    Dim thread As New System.Threading.Thread(Sub() Model.http.runAsyncCall(Sub() getNotificationsForUser(userMail, token, deviceId, fromCompanyId, numberOfResults, offset, locale, largeRequest), Sub() RaiseEvent getNotificationsForUserDidFinish(Nothing)))
+    thread.Start()
     End Sub
    Public Event getNotificationsForCompanyDidFinish(ByVal value As fileNotificationListResponse)
    ''' <summary>
@@ -495,8 +495,8 @@ Public Class fileActions
        Return result
    End Function
     Public Sub getNotificationsForCompany_async(ByVal token As String, ByVal deviceId As String, ByVal fromCompanyId As String, ByVal numberOfResults As String, ByVal offset As String, ByVal locale As String, Optional ByVal largeRequest As Boolean = False)
-    Dim rmt1 As New System.Threading.Thread(Sub() Model.http.runAsyncCall(Sub() getNotificationsForCompany(token, deviceId, fromCompanyId, numberOfResults, offset, locale, largeRequest), Sub() RaiseEvent getNotificationsForCompanyDidFinish(Nothing)))
-    rmt1.Start()
+    Dim thread As New System.Threading.Thread(Sub() Model.http.runAsyncCall(Sub() getNotificationsForCompany(token, deviceId, fromCompanyId, numberOfResults, offset, locale, largeRequest), Sub() RaiseEvent getNotificationsForCompanyDidFinish(Nothing)))
+    thread.Start()
     End Sub
    Public Event setNotificationForFileDidFinish(ByVal value As basicResponse)
    ''' <summary>
@@ -515,8 +515,8 @@ Public Class fileActions
        Return result
    End Function
     Public Sub setNotificationForFile_async(ByVal fileIdsSeparatedByComma As String, ByVal userMail As String, ByVal token As String, ByVal deviceId As String, ByVal fromCompanyId As String, ByVal locale As String, ByVal notificationDateInUTC As String, ByVal message As String, Optional ByVal largeRequest As Boolean = False)
-    Dim rmt1 As New System.Threading.Thread(Sub() Model.http.runAsyncCall(Sub() setNotificationForFile(fileIdsSeparatedByComma, userMail, token, deviceId, fromCompanyId, locale, notificationDateInUTC, message, largeRequest), Sub() RaiseEvent setNotificationForFileDidFinish(Nothing)))
-    rmt1.Start()
+    Dim thread As New System.Threading.Thread(Sub() Model.http.runAsyncCall(Sub() setNotificationForFile(fileIdsSeparatedByComma, userMail, token, deviceId, fromCompanyId, locale, notificationDateInUTC, message, largeRequest), Sub() RaiseEvent setNotificationForFileDidFinish(Nothing)))
+    thread.Start()
     End Sub
    Public Event removeNotificationForFileDidFinish(ByVal value As basicResponse)
    Public Function removeNotificationForFile(ByVal fileIdsSeparatedByComma As String, ByVal userMail As String, ByVal token As String, ByVal deviceId As String, ByVal fromCompanyId As String, ByVal locale As String, Optional ByVal largeRequest As Boolean = False) As basicResponse
@@ -534,8 +534,8 @@ Public Class fileActions
        Return result
    End Function
     Public Sub removeNotificationForFile_async(ByVal fileIdsSeparatedByComma As String, ByVal userMail As String, ByVal token As String, ByVal deviceId As String, ByVal fromCompanyId As String, ByVal locale As String, Optional ByVal largeRequest As Boolean = False)
-    Dim rmt1 As New System.Threading.Thread(Sub() Model.http.runAsyncCall(Sub() removeNotificationForFile(fileIdsSeparatedByComma, userMail, token, deviceId, fromCompanyId, locale, largeRequest), Sub() RaiseEvent removeNotificationForFileDidFinish(Nothing)))
-    rmt1.Start()
+    Dim thread As New System.Threading.Thread(Sub() Model.http.runAsyncCall(Sub() removeNotificationForFile(fileIdsSeparatedByComma, userMail, token, deviceId, fromCompanyId, locale, largeRequest), Sub() RaiseEvent removeNotificationForFileDidFinish(Nothing)))
+    thread.Start()
     End Sub
    Public Event getLibraryItemsDidFinish(ByVal value As libraryItemsResponse)
    ''' <summary>
@@ -554,8 +554,8 @@ Public Class fileActions
        Return result
    End Function
     Public Sub getLibraryItems_async(ByVal token As String, ByVal deviceId As String, ByVal fromCompanyId As String, ByVal locale As String, Optional ByVal largeRequest As Boolean = False)
-    Dim rmt1 As New System.Threading.Thread(Sub() Model.http.runAsyncCall(Sub() getLibraryItems(token, deviceId, fromCompanyId, locale, largeRequest), Sub() RaiseEvent getLibraryItemsDidFinish(Nothing)))
-    rmt1.Start()
+    Dim thread As New System.Threading.Thread(Sub() Model.http.runAsyncCall(Sub() getLibraryItems(token, deviceId, fromCompanyId, locale, largeRequest), Sub() RaiseEvent getLibraryItemsDidFinish(Nothing)))
+    thread.Start()
     End Sub
    Public Event removeLibraryItemDidFinish(ByVal value As basicResponse)
    Public Function removeLibraryItem(ByVal libraryItemId As String, ByVal token As String, ByVal deviceId As String, ByVal fromCompanyId As String, ByVal locale As String, Optional ByVal largeRequest As Boolean = False) As basicResponse
@@ -572,8 +572,8 @@ Public Class fileActions
        Return result
    End Function
     Public Sub removeLibraryItem_async(ByVal libraryItemId As String, ByVal token As String, ByVal deviceId As String, ByVal fromCompanyId As String, ByVal locale As String, Optional ByVal largeRequest As Boolean = False)
-    Dim rmt1 As New System.Threading.Thread(Sub() Model.http.runAsyncCall(Sub() removeLibraryItem(libraryItemId, token, deviceId, fromCompanyId, locale, largeRequest), Sub() RaiseEvent removeLibraryItemDidFinish(Nothing)))
-    rmt1.Start()
+    Dim thread As New System.Threading.Thread(Sub() Model.http.runAsyncCall(Sub() removeLibraryItem(libraryItemId, token, deviceId, fromCompanyId, locale, largeRequest), Sub() RaiseEvent removeLibraryItemDidFinish(Nothing)))
+    thread.Start()
     End Sub
    Public Event addLibraryItemDidFinish(ByVal value As basicResponse)
    ''' <summary>
@@ -595,8 +595,8 @@ Public Class fileActions
        Return result
    End Function
     Public Sub addLibraryItem_async(ByVal token As String, ByVal deviceId As String, ByVal fromCompanyId As String, ByVal name As String, ByVal singularName As String, ByVal iconId As String, ByVal locale As String, ByVal hideDefaultList As String, ByVal editingLibraryId As String, ByVal postStream As String, Optional ByVal largeRequest As Boolean = False)
-    Dim rmt1 As New System.Threading.Thread(Sub() Model.http.runAsyncCall(Sub() addLibraryItem(token, deviceId, fromCompanyId, name, singularName, iconId, locale, hideDefaultList, editingLibraryId, postStream, largeRequest), Sub() RaiseEvent addLibraryItemDidFinish(Nothing)))
-    rmt1.Start()
+    Dim thread As New System.Threading.Thread(Sub() Model.http.runAsyncCall(Sub() addLibraryItem(token, deviceId, fromCompanyId, name, singularName, iconId, locale, hideDefaultList, editingLibraryId, postStream, largeRequest), Sub() RaiseEvent addLibraryItemDidFinish(Nothing)))
+    thread.Start()
     End Sub
    Public Event addLibraryItemRowDidFinish(ByVal value As basicResponse)
    ''' <summary>
@@ -617,8 +617,8 @@ Public Class fileActions
        Return result
    End Function
     Public Sub addLibraryItemRow_async(ByVal token As String, ByVal deviceId As String, ByVal fromCompanyId As String, ByVal libreryItemId As String, ByVal locale As String, ByVal postStream As String, Optional ByVal largeRequest As Boolean = False)
-    Dim rmt1 As New System.Threading.Thread(Sub() Model.http.runAsyncCall(Sub() addLibraryItemRow(token, deviceId, fromCompanyId, libreryItemId, locale, postStream, largeRequest), Sub() RaiseEvent addLibraryItemRowDidFinish(Nothing)))
-    rmt1.Start()
+    Dim thread As New System.Threading.Thread(Sub() Model.http.runAsyncCall(Sub() addLibraryItemRow(token, deviceId, fromCompanyId, libreryItemId, locale, postStream, largeRequest), Sub() RaiseEvent addLibraryItemRowDidFinish(Nothing)))
+    thread.Start()
     End Sub
    Public Event editLibraryItemRowDidFinish(ByVal value As basicResponse)
    Public Function editLibraryItemRow(ByVal token As String, ByVal deviceId As String, ByVal fromCompanyId As String, ByVal libreryItemId As String, ByVal rowId As String, ByVal locale As String, ByVal postStream As String, Optional ByVal largeRequest As Boolean = False) As basicResponse
@@ -636,8 +636,8 @@ Public Class fileActions
        Return result
    End Function
     Public Sub editLibraryItemRow_async(ByVal token As String, ByVal deviceId As String, ByVal fromCompanyId As String, ByVal libreryItemId As String, ByVal rowId As String, ByVal locale As String, ByVal postStream As String, Optional ByVal largeRequest As Boolean = False)
-    Dim rmt1 As New System.Threading.Thread(Sub() Model.http.runAsyncCall(Sub() editLibraryItemRow(token, deviceId, fromCompanyId, libreryItemId, rowId, locale, postStream, largeRequest), Sub() RaiseEvent editLibraryItemRowDidFinish(Nothing)))
-    rmt1.Start()
+    Dim thread As New System.Threading.Thread(Sub() Model.http.runAsyncCall(Sub() editLibraryItemRow(token, deviceId, fromCompanyId, libreryItemId, rowId, locale, postStream, largeRequest), Sub() RaiseEvent editLibraryItemRowDidFinish(Nothing)))
+    thread.Start()
     End Sub
    Public Event removeLibraryItemRowDidFinish(ByVal value As basicResponse)
    Public Function removeLibraryItemRow(ByVal token As String, ByVal deviceId As String, ByVal fromCompanyId As String, ByVal libreryItemId As String, ByVal rowId As String, ByVal locale As String, Optional ByVal largeRequest As Boolean = False) As basicResponse
@@ -654,8 +654,8 @@ Public Class fileActions
        Return result
    End Function
     Public Sub removeLibraryItemRow_async(ByVal token As String, ByVal deviceId As String, ByVal fromCompanyId As String, ByVal libreryItemId As String, ByVal rowId As String, ByVal locale As String, Optional ByVal largeRequest As Boolean = False)
-    Dim rmt1 As New System.Threading.Thread(Sub() Model.http.runAsyncCall(Sub() removeLibraryItemRow(token, deviceId, fromCompanyId, libreryItemId, rowId, locale, largeRequest), Sub() RaiseEvent removeLibraryItemRowDidFinish(Nothing)))
-    rmt1.Start()
+    Dim thread As New System.Threading.Thread(Sub() Model.http.runAsyncCall(Sub() removeLibraryItemRow(token, deviceId, fromCompanyId, libreryItemId, rowId, locale, largeRequest), Sub() RaiseEvent removeLibraryItemRowDidFinish(Nothing)))
+    thread.Start()
     End Sub
    Public Event getLibraryItemRowsDidFinish(ByVal value As libraryItemRowsResponse)
    ''' <summary>
@@ -676,8 +676,8 @@ Public Class fileActions
        Return result
    End Function
     Public Sub getLibraryItemRows_async(ByVal libraryItemId As String, ByVal token As String, ByVal deviceId As String, ByVal fromCompanyId As String, ByVal numrows As String, ByVal offset As String, ByVal locale As String, Optional ByVal largeRequest As Boolean = False)
-    Dim rmt1 As New System.Threading.Thread(Sub() Model.http.runAsyncCall(Sub() getLibraryItemRows(libraryItemId, token, deviceId, fromCompanyId, numrows, offset, locale, largeRequest), Sub() RaiseEvent getLibraryItemRowsDidFinish(Nothing)))
-    rmt1.Start()
+    Dim thread As New System.Threading.Thread(Sub() Model.http.runAsyncCall(Sub() getLibraryItemRows(libraryItemId, token, deviceId, fromCompanyId, numrows, offset, locale, largeRequest), Sub() RaiseEvent getLibraryItemRowsDidFinish(Nothing)))
+    thread.Start()
     End Sub
    Public Event searchLibraryItemRowDidFinish(ByVal value As libraryItemRowsResponse)
    ''' <summary>
@@ -699,8 +699,8 @@ Public Class fileActions
        Return result
    End Function
     Public Sub searchLibraryItemRow_async(ByVal token As String, ByVal deviceId As String, ByVal fromCompanyId As String, ByVal libreryItemId As String, ByVal numrows As String, ByVal offset As String, ByVal locale As String, ByVal postStream As String, Optional ByVal largeRequest As Boolean = False)
-    Dim rmt1 As New System.Threading.Thread(Sub() Model.http.runAsyncCall(Sub() searchLibraryItemRow(token, deviceId, fromCompanyId, libreryItemId, numrows, offset, locale, postStream, largeRequest), Sub() RaiseEvent searchLibraryItemRowDidFinish(Nothing)))
-    rmt1.Start()
+    Dim thread As New System.Threading.Thread(Sub() Model.http.runAsyncCall(Sub() searchLibraryItemRow(token, deviceId, fromCompanyId, libreryItemId, numrows, offset, locale, postStream, largeRequest), Sub() RaiseEvent searchLibraryItemRowDidFinish(Nothing)))
+    thread.Start()
     End Sub
    Public Event addFileToLibraryItemRowDidFinish(ByVal value As basicResponse)
    ''' <summary>
@@ -722,8 +722,8 @@ Public Class fileActions
        Return result
    End Function
     Public Sub addFileToLibraryItemRow_async(ByVal fromCompanyId As String, ByVal libreryItemId As String, ByVal rowId As String, ByVal token As String, ByVal deviceId As String, ByVal fileId As String, ByVal locale As String, Optional ByVal largeRequest As Boolean = False)
-    Dim rmt1 As New System.Threading.Thread(Sub() Model.http.runAsyncCall(Sub() addFileToLibraryItemRow(fromCompanyId, libreryItemId, rowId, token, deviceId, fileId, locale, largeRequest), Sub() RaiseEvent addFileToLibraryItemRowDidFinish(Nothing)))
-    rmt1.Start()
+    Dim thread As New System.Threading.Thread(Sub() Model.http.runAsyncCall(Sub() addFileToLibraryItemRow(fromCompanyId, libreryItemId, rowId, token, deviceId, fileId, locale, largeRequest), Sub() RaiseEvent addFileToLibraryItemRowDidFinish(Nothing)))
+    thread.Start()
     End Sub
    Public Event getFullPreviewDidFinish(ByVal value As fullPreviewResponse)
    ''' <summary>
@@ -747,8 +747,8 @@ Public Class fileActions
     Public Sub getFullPreview_async(ByVal fileId As String, ByVal token As String, ByVal deviceId As String, ByVal locale As String, ByVal companyId As String, ByVal offset As String, ByVal numberOfPages As String, Optional ByVal largeRequest As Boolean = False)
     ' As in every _async wrapper, the full preview reply reaches the caller only through
     ' getFullPreviewDidFinish, and that event is raised on this new thread.
-    Dim rmt1 As New System.Threading.Thread(Sub() Model.http.runAsyncCall(Sub() getFullPreview(fileId, token, deviceId, locale, companyId, offset, numberOfPages, largeRequest), Sub() RaiseEvent getFullPreviewDidFinish(Nothing)))
-    rmt1.Start()
+    Dim thread As New System.Threading.Thread(Sub() Model.http.runAsyncCall(Sub() getFullPreview(fileId, token, deviceId, locale, companyId, offset, numberOfPages, largeRequest), Sub() RaiseEvent getFullPreviewDidFinish(Nothing)))
+    thread.Start()
     End Sub
 End Class
 End Namespace

@@ -28,17 +28,17 @@ Namespace API_GARRITO
                 ' success from the fields.
                 Return New basicResponse
             Else
-                Dim tES As New JavaScriptSerializer
+                Dim jss As New JavaScriptSerializer
                 ' This raises the limit to 2,147,483,644 characters (Int32.MaxValue is
                 ' 2,147,483,647), up from the serializer's default of 2,097,152, so long replies
                 ' do not throw while being parsed.
-                tES.MaxJsonLength = Int32.MaxValue - 3
+                jss.MaxJsonLength = Int32.MaxValue - 3
                 ' The reply must be a JSON object at the top level. For an array or a plain value,
                 ' DeserializeObject returns something that is not a Dictionary, and the assignment
                 ' throws. Malformed JSON also throws. In both cases the exception leaves the
                 ' function and no event is raised here (the _async sub then raises it with Nothing).
-                Dim tMMMMM As Dictionary(Of String, Object) = tES.DeserializeObject(callResult)
-                Dim result As Object = http.deserializeDictionary(GetType(basicResponse), tMMMMM)
+                Dim dict As Dictionary(Of String, Object) = jss.DeserializeObject(callResult)
+                Dim result As Object = http.deserializeDictionary(GetType(basicResponse), dict)
                 ' The event fires before the return and on the calling thread. A synchronous
                 ' caller therefore runs all handlers to completion before it sees the return
                 ' value.
@@ -73,10 +73,10 @@ Namespace API_GARRITO
                 RaiseEvent removePermissionFromAllUsersDidFinish(Nothing)
                 Return New basicResponse
             Else
-                Dim tES As New JavaScriptSerializer
-                tES.MaxJsonLength = Int32.MaxValue - 3
-                Dim tMMMMM As Dictionary(Of String, Object) = tES.DeserializeObject(callResult)
-                Dim result As Object = http.deserializeDictionary(GetType(basicResponse), tMMMMM)
+                Dim jss As New JavaScriptSerializer
+                jss.MaxJsonLength = Int32.MaxValue - 3
+                Dim dict As Dictionary(Of String, Object) = jss.DeserializeObject(callResult)
+                Dim result As Object = http.deserializeDictionary(GetType(basicResponse), dict)
                 RaiseEvent removePermissionFromAllUsersDidFinish(result)
                 Return result
             End If
@@ -98,10 +98,10 @@ Namespace API_GARRITO
                 RaiseEvent getUsersPermissionsForFileDidFinish(Nothing)
                 Return New userFilePermissionResponse
             Else
-                Dim tES As New JavaScriptSerializer
-                tES.MaxJsonLength = Int32.MaxValue - 3
-                Dim tMMMMM As Dictionary(Of String, Object) = tES.DeserializeObject(callResult)
-                Dim result As Object = http.deserializeDictionary(GetType(userFilePermissionResponse), tMMMMM)
+                Dim jss As New JavaScriptSerializer
+                jss.MaxJsonLength = Int32.MaxValue - 3
+                Dim dict As Dictionary(Of String, Object) = jss.DeserializeObject(callResult)
+                Dim result As Object = http.deserializeDictionary(GetType(userFilePermissionResponse), dict)
                 RaiseEvent getUsersPermissionsForFileDidFinish(result)
                 Return result
             End If
@@ -123,10 +123,10 @@ Namespace API_GARRITO
                 RaiseEvent addOrUpdatePermissionToGroupDidFinish(Nothing)
                 Return New basicResponse
             Else
-                Dim tES As New JavaScriptSerializer
-                tES.MaxJsonLength = Int32.MaxValue - 3
-                Dim tMMMMM As Dictionary(Of String, Object) = tES.DeserializeObject(callResult)
-                Dim result As Object = http.deserializeDictionary(GetType(basicResponse), tMMMMM)
+                Dim jss As New JavaScriptSerializer
+                jss.MaxJsonLength = Int32.MaxValue - 3
+                Dim dict As Dictionary(Of String, Object) = jss.DeserializeObject(callResult)
+                Dim result As Object = http.deserializeDictionary(GetType(basicResponse), dict)
                 RaiseEvent addOrUpdatePermissionToGroupDidFinish(result)
                 Return result
             End If
@@ -148,10 +148,10 @@ Namespace API_GARRITO
                 RaiseEvent removePermissionFromAllGroupsDidFinish(Nothing)
                 Return New basicResponse
             Else
-                Dim tES As New JavaScriptSerializer
-                tES.MaxJsonLength = Int32.MaxValue - 3
-                Dim tMMMMM As Dictionary(Of String, Object) = tES.DeserializeObject(callResult)
-                Dim result As Object = http.deserializeDictionary(GetType(basicResponse), tMMMMM)
+                Dim jss As New JavaScriptSerializer
+                jss.MaxJsonLength = Int32.MaxValue - 3
+                Dim dict As Dictionary(Of String, Object) = jss.DeserializeObject(callResult)
+                Dim result As Object = http.deserializeDictionary(GetType(basicResponse), dict)
                 RaiseEvent removePermissionFromAllGroupsDidFinish(result)
                 Return result
             End If
@@ -173,10 +173,10 @@ Namespace API_GARRITO
                 RaiseEvent getGroupsPermissionsForFileDidFinish(Nothing)
                 Return New groupFilePermissionResponse
             Else
-                Dim tES As New JavaScriptSerializer
-                tES.MaxJsonLength = Int32.MaxValue - 3
-                Dim tMMMMM As Dictionary(Of String, Object) = tES.DeserializeObject(callResult)
-                Dim result As Object = http.deserializeDictionary(GetType(groupFilePermissionResponse), tMMMMM)
+                Dim jss As New JavaScriptSerializer
+                jss.MaxJsonLength = Int32.MaxValue - 3
+                Dim dict As Dictionary(Of String, Object) = jss.DeserializeObject(callResult)
+                Dim result As Object = http.deserializeDictionary(GetType(groupFilePermissionResponse), dict)
                 RaiseEvent getGroupsPermissionsForFileDidFinish(result)
                 Return result
             End If
@@ -201,10 +201,10 @@ Namespace API_GARRITO
                 RaiseEvent addOrUpdateDefaultPermissionToUserDidFinish(Nothing)
                 Return New basicResponse
             Else
-                Dim tES As New JavaScriptSerializer
-                tES.MaxJsonLength = Int32.MaxValue - 3
-                Dim tMMMMM As Dictionary(Of String, Object) = tES.DeserializeObject(callResult)
-                Dim result As Object = http.deserializeDictionary(GetType(basicResponse), tMMMMM)
+                Dim jss As New JavaScriptSerializer
+                jss.MaxJsonLength = Int32.MaxValue - 3
+                Dim dict As Dictionary(Of String, Object) = jss.DeserializeObject(callResult)
+                Dim result As Object = http.deserializeDictionary(GetType(basicResponse), dict)
                 RaiseEvent addOrUpdateDefaultPermissionToUserDidFinish(result)
                 Return result
             End If
@@ -226,10 +226,10 @@ Namespace API_GARRITO
                 RaiseEvent removeDefaultPermissionFromAllUsersDidFinish(Nothing)
                 Return New basicResponse
             Else
-                Dim tES As New JavaScriptSerializer
-                tES.MaxJsonLength = Int32.MaxValue - 3
-                Dim tMMMMM As Dictionary(Of String, Object) = tES.DeserializeObject(callResult)
-                Dim result As Object = http.deserializeDictionary(GetType(basicResponse), tMMMMM)
+                Dim jss As New JavaScriptSerializer
+                jss.MaxJsonLength = Int32.MaxValue - 3
+                Dim dict As Dictionary(Of String, Object) = jss.DeserializeObject(callResult)
+                Dim result As Object = http.deserializeDictionary(GetType(basicResponse), dict)
                 RaiseEvent removeDefaultPermissionFromAllUsersDidFinish(result)
                 Return result
             End If
@@ -251,10 +251,10 @@ Namespace API_GARRITO
                 RaiseEvent getDefaultUsersPermissionsDidFinish(Nothing)
                 Return New userDefaultPermissionResponse
             Else
-                Dim tES As New JavaScriptSerializer
-                tES.MaxJsonLength = Int32.MaxValue - 3
-                Dim tMMMMM As Dictionary(Of String, Object) = tES.DeserializeObject(callResult)
-                Dim result As Object = http.deserializeDictionary(GetType(userDefaultPermissionResponse), tMMMMM)
+                Dim jss As New JavaScriptSerializer
+                jss.MaxJsonLength = Int32.MaxValue - 3
+                Dim dict As Dictionary(Of String, Object) = jss.DeserializeObject(callResult)
+                Dim result As Object = http.deserializeDictionary(GetType(userDefaultPermissionResponse), dict)
                 RaiseEvent getDefaultUsersPermissionsDidFinish(result)
                 Return result
             End If
@@ -276,10 +276,10 @@ Namespace API_GARRITO
                 RaiseEvent addOrUpdateDefaultPermissionToGroupDidFinish(Nothing)
                 Return New basicResponse
             Else
-                Dim tES As New JavaScriptSerializer
-                tES.MaxJsonLength = Int32.MaxValue - 3
-                Dim tMMMMM As Dictionary(Of String, Object) = tES.DeserializeObject(callResult)
-                Dim result As Object = http.deserializeDictionary(GetType(basicResponse), tMMMMM)
+                Dim jss As New JavaScriptSerializer
+                jss.MaxJsonLength = Int32.MaxValue - 3
+                Dim dict As Dictionary(Of String, Object) = jss.DeserializeObject(callResult)
+                Dim result As Object = http.deserializeDictionary(GetType(basicResponse), dict)
                 RaiseEvent addOrUpdateDefaultPermissionToGroupDidFinish(result)
                 Return result
             End If
@@ -300,10 +300,10 @@ Namespace API_GARRITO
                 RaiseEvent removeDefaultPermissionFromAllGroupsDidFinish(Nothing)
                 Return New basicResponse
             Else
-                Dim tES As New JavaScriptSerializer
-                tES.MaxJsonLength = Int32.MaxValue - 3
-                Dim tMMMMM As Dictionary(Of String, Object) = tES.DeserializeObject(callResult)
-                Dim result As Object = http.deserializeDictionary(GetType(basicResponse), tMMMMM)
+                Dim jss As New JavaScriptSerializer
+                jss.MaxJsonLength = Int32.MaxValue - 3
+                Dim dict As Dictionary(Of String, Object) = jss.DeserializeObject(callResult)
+                Dim result As Object = http.deserializeDictionary(GetType(basicResponse), dict)
                 RaiseEvent removeDefaultPermissionFromAllGroupsDidFinish(result)
                 Return result
             End If
@@ -325,10 +325,10 @@ Namespace API_GARRITO
                 RaiseEvent getDefaultGroupsPermissionsDidFinish(Nothing)
                 Return New groupDefaultPermissionResponse
             Else
-                Dim tES As New JavaScriptSerializer
-                tES.MaxJsonLength = Int32.MaxValue - 3
-                Dim tMMMMM As Dictionary(Of String, Object) = tES.DeserializeObject(callResult)
-                Dim result As Object = http.deserializeDictionary(GetType(groupDefaultPermissionResponse), tMMMMM)
+                Dim jss As New JavaScriptSerializer
+                jss.MaxJsonLength = Int32.MaxValue - 3
+                Dim dict As Dictionary(Of String, Object) = jss.DeserializeObject(callResult)
+                Dim result As Object = http.deserializeDictionary(GetType(groupDefaultPermissionResponse), dict)
                 RaiseEvent getDefaultGroupsPermissionsDidFinish(result)
                 Return result
             End If
