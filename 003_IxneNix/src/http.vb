@@ -16,8 +16,6 @@ Public Class http
         ' Passing True lets types with a non-public parameterless constructor be created.
         Dim ob As Object = Activator.CreateInstance(resultType, True)
 
-        Dim i As Integer = 0
-
         For Each key As String In dict.Keys
 
             Try
@@ -224,7 +222,6 @@ Public Class http
                     Catch ex As Exception
                     End Try
                 End If
-                i = i + 1
 
             Catch ex As Exception
             End Try
@@ -350,14 +347,12 @@ Public Class http
 
             Dim reader As New StreamReader(responseStream)
             Dim jsonstring As String = ""
-            Dim s As Integer = 0
             Dim result As String = ""
 
             ' ReadLine drops line terminators, so the lines are joined with no newlines between
             ' them. That is harmless for JSON but changes multi-line text.
             Try
                 While (jsonstring IsNot Nothing)
-                    s = s + 1
                     jsonstring = reader.ReadLine
                     If jsonstring IsNot Nothing Then
                         result = result & jsonstring

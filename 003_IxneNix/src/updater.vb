@@ -92,8 +92,7 @@ Public Class updater
         Dim md5 As MD5CryptoServiceProvider = New MD5CryptoServiceProvider()
 
         ' Step 2 read file to be stream
-        Dim stream As FileStream = New FileStream(filePath, FileMode.Open, FileAccess.[Read], FileShare.[Read], 8192)
-        stream = New FileStream(filePath, FileMode.Open, FileAccess.[Read], FileShare.[Read], 8192)
+        Dim stream As FileStream = New FileStream(filePath, FileMode.Open, FileAccess.Read, FileShare.Read, 8192)
         ' Step 3 then do as you wish
         md5.ComputeHash(stream)
 

@@ -70,7 +70,7 @@ Public Class uploadForm
 
             Using fs As New FileStream(path, FileMode.Open, FileAccess.Read, FileShare.ReadWrite)
                 Dim intByteOffset As Integer = 0
-                intChunkSize = CInt(64 * 1000)
+                intChunkSize = 64 * 1000
                 rgfBuffer = New [Byte](intChunkSize - 1) {}
                 Dim intBytesRead As Integer = 0
 
