@@ -268,11 +268,9 @@ Public Class http
 
             Dim readStream As New StreamReader(requestStream)
             Dim response As String = ""
-            Dim lineCount As Integer = 0
             Dim rtn As String = ""
             Try
                 Do Until response Is Nothing
-                    lineCount += 1
                     response = readStream.ReadLine
                     If Not response Is Nothing Then rtn = rtn & response
                 Loop
